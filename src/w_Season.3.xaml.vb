@@ -1,0 +1,4 @@
+Partial Public Class w_Season
+    Inherits System.Windows.Window
+
+End Class
