@@ -141,6 +141,7 @@ Public Class c_Data
     Public SeasonString As String
     Public Registered As Boolean
     Public MID As String
+    Public Dortatec As Boolean
     Public NoRP As Boolean
     ''' <summary>
     ''' New on a structure gives the default Color, with all four channels zero.

@@ -62,6 +62,7 @@ Friend Class c_Game
     Public Starters As c_Starters
 
     Public Input As Boolean
+    Public VC As Integer
     ''' <summary>
     ''' glTeam(1) holds two entries but Team(2) holds three. Both arrays start filled with Nothing.
     ''' </summary>

@@ -1018,34 +1018,34 @@ Module m_Startup_InitialLoad
     ''' The WAR-Seasons folder must already exist.
     ''' </summary>
     Sub ExportForWAR(ByVal sYear As String)
-        For i2 = 0 To Library_AllProjects.glSeasons.Count - 1
-            Library_AllProjects.glYear = Library_AllProjects.glSeasons(i2)
+        For i2 = 0 To m_Def_Globals.glSeasons.Count - 1
+            m_Def_Globals.glYear = m_Def_Globals.glSeasons(i2)
             If glYear = sYear Then
                 Dim sDir As String = Library_AllProjects.glUserPath & "seasons\" & Trim(glYear) & "\"
-                LSBinary(Library_AllProjects.glUIDDB, sDir & "UID.re4", True)
-                LSBinary(Library_AllProjects.glTeamsDB, sDir & "Teams.re4", True)
+                LSBinary(m_Def_Globals.glUIDDB, sDir & "UID.re4", True)
+                LSBinary(m_Def_Globals.glTeamsDB, sDir & "Teams.re4", True)
 
-                For i = 1 To Library_AllProjects.glUIDDB.Count - 1
+                For i = 1 To m_Def_Globals.glUIDDB.Count - 1
                     Dim inTeamCount As Integer = 0
                     Dim inTeam As Integer = 0
                     For j = 0 To 5
-                        If Library_AllProjects.glUIDDB(i).ReverseID_BT(j) > 0 Then
-                            If inTeam = 0 Then inTeam = Library_AllProjects.glUIDDB(i).ReverseID_BT(j)
+                        If m_Def_Globals.glUIDDB(i).ReverseID_BT(j) > 0 Then
+                            If inTeam = 0 Then inTeam = m_Def_Globals.glUIDDB(i).ReverseID_BT(j)
                             inTeamCount += 1
                         End If
                     Next
-                    Dim strLine As String = Library_AllProjects.glUIDDB(i).cName & "," & Library_AllProjects.glUIDDB(i).sName & "," & Library_AllProjects.glUIDDB(i).Year & "," & Library_AllProjects.glUIDDB(i).UID
+                    Dim strLine As String = m_Def_Globals.glUIDDB(i).cName & "," & m_Def_Globals.glUIDDB(i).sName & "," & m_Def_Globals.glUIDDB(i).Year & "," & m_Def_Globals.glUIDDB(i).UID
                     ' Exactly one team slot gives that team's short name; zero or several give
                     ' "2TM".
                     If inTeamCount = 1 Then
-                        strLine = strLine & "," & Library_AllProjects.glTeamsDB(inTeam).sName
+                        strLine = strLine & "," & m_Def_Globals.glTeamsDB(inTeam).sName
                     Else
                         strLine &= ",2TM"
                     End If
                     ' sYear is reused here, so later outer iterations compare glYear with this
                     ' player's year rather than the argument. Rows are appended to the file for
                     ' the player's own year.
-                    sYear = Library_AllProjects.glUIDDB(i).Year
+                    sYear = m_Def_Globals.glUIDDB(i).Year
                     Dim fs As New System.IO.FileStream(Library_AllProjects.glUserPath & "WAR-Seasons\" & sYear & ".txt", IO.FileMode.Append, IO.FileAccess.Write)
                     Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(fs)
                     sw.WriteLine(strLine)
@@ -1066,32 +1066,32 @@ Module m_Startup_InitialLoad
     Sub ExportForStarts(ByVal sYear As String)
 
         For i = 0 To 0
-            Library_AllProjects.glYear = CInt(Library_AllProjects.glData.Year)
-            Dim sDir As String = Library_AllProjects.glUserPath & "seasons\" & Trim(Library_AllProjects.glYear) & "\"
-            LSBinary(Library_AllProjects.glBattersDB, sDir & "Batters.re4", True)
+            m_Def_Globals.glYear = CInt(m_Def_Globals.glData.Year)
+            Dim sDir As String = Library_AllProjects.glUserPath & "seasons\" & Trim(m_Def_Globals.glYear) & "\"
+            LSBinary(m_Def_Globals.glBattersDB, sDir & "Batters.re4", True)
 
             ' Only the file for sYear is cleared, while rows are appended to the file for each
             ' batter's own year.
             If IO.File.Exists(Library_AllProjects.glPath & "Data\Lineup\" & sYear & ".txt") Then
                 Kill(Library_AllProjects.glPath & "Data\Lineup\" & sYear & ".txt")
             End If
-            For i2 = 1 To Library_AllProjects.glBattersDB.Count - 1
-                Dim strUIDS As String = Library_AllProjects.glBattersDB(i2).UIDS
-                Dim inYear As Integer = Library_AllProjects.glBattersDB(i2).Year
+            For i2 = 1 To m_Def_Globals.glBattersDB.Count - 1
+                Dim strUIDS As String = m_Def_Globals.glBattersDB(i2).UIDS
+                Dim inYear As Integer = m_Def_Globals.glBattersDB(i2).Year
                 Dim inLineupG(10, 2), inLineup(9, 2) As Integer
                 ' This totals every row with the same UIDS and Year. Each such row then writes its
                 ' own line carrying the same totals.
-                For j = 1 To Library_AllProjects.glBattersDB.Count - 1
-                    If Library_AllProjects.glBattersDB(j).UIDS = strUIDS Then
-                        If Library_AllProjects.glBattersDB(j).Year = inYear Then
+                For j = 1 To m_Def_Globals.glBattersDB.Count - 1
+                    If m_Def_Globals.glBattersDB(j).UIDS = strUIDS Then
+                        If m_Def_Globals.glBattersDB(j).Year = inYear Then
                             For k1 = 0 To 10
                                 For k2 = 0 To 2
-                                    inLineupG(k1, k2) += Library_AllProjects.glBattersDB(j).Stats.LineupG(k1, k2)
+                                    inLineupG(k1, k2) += m_Def_Globals.glBattersDB(j).Stats.LineupG(k1, k2)
                                 Next
                             Next
                             For k1 = 0 To 9
                                 For k2 = 0 To 2
-                                    inLineup(k1, k2) += Library_AllProjects.glBattersDB(j).Stats.Lineup(k1, k2)
+                                    inLineup(k1, k2) += m_Def_Globals.glBattersDB(j).Stats.Lineup(k1, k2)
                                 Next
                             Next
                         End If

@@ -420,18 +420,5 @@ Partial Public Class w_Season
     Friend WithEvents img_replay_logo As Image
     Friend WithEvents stk_batoptions As StackPanel
     Friend WithEvents stk_pitchoptions As StackPanel
-    Friend WithEvents bdr_fieldborder As Border
-    Friend WithEvents g_fieldsub1 As Grid
-    Friend WithEvents stk_fieldsub As StackPanel
-    Friend WithEvents g_fieldsub As Grid
-    Friend WithEvents g_sub_header As Grid
-    Friend WithEvents g_sub_body As Grid
-    Friend WithEvents stk_sub_footer As StackPanel
-    Friend WithEvents grd_icons As Grid
-    Friend WithEvents stk_iconsnew As StackPanel
-    Friend WithEvents grd_dice As Grid
-    Friend WithEvents stk_dice As StackPanel
-    Friend WithEvents sv_Chartbookpic As ScrollViewer
-    Friend WithEvents stk_Chartbookpic As StackPanel
 
 End Class
