@@ -184,8 +184,8 @@ Module Display_Enc_Help
     ''' </summary>
     Public Sub ShowMainEncHelp(ByVal bOverride As Boolean)
         If Not bOverride Then
-            If glEncUserOptions.Help(6) = True Then Exit Sub
-            glEncUserOptions.Help(6) = True
+            If glEncUserOptions.Help(7) = True Then Exit Sub
+            glEncUserOptions.Help(7) = True
             SaveEncUserOptions()
         End If
         HickoryNotes()
