@@ -20,9 +20,9 @@ Module m_Startup_InitialLoad
 
             iCount = 101
             Try
-                Library_AllProjects.glUserPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Northwind Games\Baseball\"
+                Library_AllProjects.glUserPath = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\LansaDex\Baseball\"
             Catch
-                Library_AllProjects.glUserPath = "C:\Northwind Games\Baseball"
+                Library_AllProjects.glUserPath = "C:\LansaDex\Baseball\"
             End Try
 
             iCount = 1
