@@ -1,5 +1,5 @@
 Module AI_DuringGGame
-    Public Sub PreABAI(ByVal bOver As Boolean)
+    Public Sub PreABAI(Optional ByVal bOver As Boolean = False)
         Dim bFirstABPerformed As Boolean = False
         glGame(glData.RTSGame).CanAIUndo = False
         glGame(glData.RTSGame).CanOverRide = False ' If we don't here, it stays true, even if AI does nothing

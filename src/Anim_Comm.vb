@@ -24,7 +24,7 @@ Module Anim_Comm
     ''' Loads section sY of description file sS into Comm_Des and queues each line. An empty sS
     ''' skips loading and replays the lines already in Comm_Des.
     ''' </summary>
-    Public Sub ShowChartBook(sS As String, sY As String, Optional BlankLine As Boolean = False,
+    Public Sub ShowChartBook(Optional sS As String = "", Optional sY As String = "", Optional BlankLine As Boolean = False,
                              Optional noDelay As Boolean = False)
         Dim F As Integer, l As Integer, i As Integer
         Dim FL As Boolean, Desc As Collection(Of String) = New Collection(Of String)

@@ -81,7 +81,7 @@ Module Anim_Display
             Next
         End If
     End Sub
-    Public Sub CopyBaseAnim(Batter As Boolean)
+    Public Sub CopyBaseAnim(Optional Batter As Boolean = True)
         Dim i As Int32
         ' When Batter is False, index 0 is skipped and only the runners on base are copied.
         If Batter = False Then i = 1 Else i = 0

@@ -1959,7 +1959,7 @@ Module Display_Dice
         End If
     End Sub
 
-    Sub SetFinalDice(sD1 As Integer, sD2 As Integer, sD3 As Integer, sD4 As Integer, Optional Animate As Boolean = False)
+    Sub SetFinalDice(sD1 As Integer, Optional sD2 As Integer = 0, Optional sD3 As Integer = 0, Optional sD4 As Integer = 0, Optional Animate As Boolean = False)
         If glGame(glData.RTSGame).Auto Then Exit Sub
         Dim sImgSrc As String = ""
         Dim BMS(4) As Integer

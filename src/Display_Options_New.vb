@@ -2119,7 +2119,7 @@ Module Display_Options_New
 
         Return tb
     End Function
-    Public Function GetTextBox(Width As Integer, bLeft As Boolean) As TextBox
+    Public Function GetTextBox(Width As Integer, Optional bLeft As Boolean = False) As TextBox
         Dim tb = New TextBox
         tb.Background = Brushes.White
         tb.Foreground = Brushes.Black

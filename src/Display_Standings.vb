@@ -419,7 +419,7 @@ Module Display_Standings
                         Dim lbl As New Label
                         lbl.Background = New SolidColorBrush(Colors.WhiteSmoke) : lbl.Opacity = 0.4
                         Grid.SetRow(lbl, iRow + iRowAdd) : Grid.SetColumnSpan(lbl, 5) : Grid.SetColumn(lbl, iColAdd)
-                        .Children.Add(lbl)
+                        glSeasonW.g_Standings.Children.Add(lbl)
                     End If
 
                     For x As Integer = 0 To 4

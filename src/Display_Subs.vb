@@ -16,7 +16,7 @@ Module Display_Subs
     ''' A height of 0 or less keeps the WPF default of one star, so the row shares whatever space is
     ''' left.
     ''' </summary>
-    Public Sub AddGridRow(ByRef g As Windows.Controls.Grid, ByVal height As Integer)
+    Public Sub AddGridRow(ByRef g As Windows.Controls.Grid, Optional ByVal height As Integer = 0)
         Dim pGrid As New Windows.Controls.RowDefinition
         If height > 0 Then pGrid.Height = New System.Windows.GridLength(height)
         g.RowDefinitions.Add(pGrid)

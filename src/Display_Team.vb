@@ -14,6 +14,10 @@ Module Display_Team
     ''' ShowTeamSummary_NextGame.
     ''' </summary>
     Private mNG As Int32 = 0
+    ''' <summary>
+    ''' Loop counter shared by the team screens' For loops.
+    ''' </summary>
+    Private Str As Integer
 
     Public Sub DisplayTeam(ByVal ID As Int32, Optional ByVal ReShow As Boolean = False)
         ' When leaving menu 7 (usage), UpdateTeamUsage runs before TeamMenu is replaced, so the

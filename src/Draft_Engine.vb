@@ -354,7 +354,7 @@ Module Draft_Engine
     ''' </summary>
     Sub SetDraftUsage()
         Dim totG As Integer = 0
-        Dim MainG As Integer = 0
+        Dim MainGTot As Integer = 0
         Dim maint() As Integer
         Dim maing() As Integer
         Dim count As Integer = 0

@@ -413,7 +413,7 @@ Partial Module Enc_Create
             ' Slot 0 gets a field from the loop above and is then increased by one for this log
             ' line. Since both are additions, the order of these two steps does not matter.
             .BatSplits(iSplit).ReplayStats(0) += 1
-            EncBatPTotals(.BatSplits(iSplit).ReplayStats())
+            EncBatPTotals(.BatSplits(iSplit).ReplayStats)
         End With
 
 
@@ -428,7 +428,7 @@ Partial Module Enc_Create
             For X = 0 To (Len("0304312205060708091011121314151617181925202123262724") / 2) - 2
                 .PitchSplits(iSplit).ReplayStats(X) += glLogP(iLoop).Data(Val(Mid("0304312205060708091011121314151617181925202123262724", (1 + X * 2), 2)))
             Next X
-            EncPitchPTotals(.PitchSplits(iSplit).ReplayStats())
+            EncPitchPTotals(.PitchSplits(iSplit).ReplayStats)
         End With
 
     End Sub
@@ -516,7 +516,7 @@ Partial Module Enc_Create
                             .BatSplitPark(iSplit).ReplayStats(X) += glLogB(iLoop).Data(Val(Mid("03250405060708091011121314151617241823221920212729262800", (1 + X * 2), 2)))
                         Next X
 
-                        EncBatPTotals(.BatSplitPark(iSplit).ReplayStats())
+                        EncBatPTotals(.BatSplitPark(iSplit).ReplayStats)
                     End With
 
                     ' TEAM
@@ -546,7 +546,7 @@ Partial Module Enc_Create
                             .BatSplitTeam(iSplit).ReplayStats(X) += glLogB(iLoop).Data(Val(Mid("03250405060708091011121314151617241823221920212729262800", (1 + X * 2), 2)))
                         Next X
 
-                        EncBatPTotals(.BatSplitTeam(iSplit).ReplayStats())
+                        EncBatPTotals(.BatSplitTeam(iSplit).ReplayStats)
                     End With
 
                 End If
@@ -619,7 +619,7 @@ Partial Module Enc_Create
                         .PitchSplitPark(iSplit).ReplayStats(X) += glLogP(iLoop).Data(Val(Mid("0304312205060708091011121314151617181925202123262724", (1 + X * 2), 2)))
                     Next X
 
-                    EncPitchPTotals(.PitchSplitPark(iSplit).ReplayStats())
+                    EncPitchPTotals(.PitchSplitPark(iSplit).ReplayStats)
 
                     ' TEAM
                     Dim lgT As Integer
@@ -643,7 +643,7 @@ Partial Module Enc_Create
                         .PitchSplitTeam(iSplit).ReplayStats(X) += glLogP(iLoop).Data(Val(Mid("0304312205060708091011121314151617181925202123262724", (1 + X * 2), 2)))
                     Next X
 
-                    EncPitchPTotals(.PitchSplitTeam(iSplit).ReplayStats())
+                    EncPitchPTotals(.PitchSplitTeam(iSplit).ReplayStats)
                 End With
 
 

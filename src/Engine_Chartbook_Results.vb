@@ -7,7 +7,7 @@ Module Engine_Chartbook_Results
     ''' Chooses the chartbook text by depth, with bShort taking priority if both flags are set. Outs
     ''' is read after FlyOut() has run, so the test sees whatever count FlyOut leaves.
     ''' </summary>
-    Sub NewFlyOut(ByVal SF As Boolean, Optional ByVal bShort As Boolean = False, Optional ByVal bDeep As Boolean = False)
+    Sub NewFlyOut(Optional ByVal SF As Boolean = False, Optional ByVal bShort As Boolean = False, Optional ByVal bDeep As Boolean = False)
 
         GetCommFielder(1)
         If bShort = True Then

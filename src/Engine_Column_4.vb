@@ -132,7 +132,7 @@ Module Engine_Column_4
     ''' With otherAdvance, fSingleWins picks between Hit(1,0) and Hit(1,1). Advance separately sets
     ''' BaseResult 8 for a runner on second when fSingleWins is False.
     ''' </summary>
-    Sub SingleOffGlove(DR As String, Advance As Boolean, Optional otherAdvance As Boolean = False)
+    Sub SingleOffGlove(DR As String, Optional Advance As Boolean = False, Optional otherAdvance As Boolean = False)
         glComm.Misc = "off fielder's glove" : glComm.DR = DR
         Anim_Comm.ShowChartBook("General", "singlemisc")
         If otherAdvance = True Then

@@ -4,7 +4,7 @@ Imports VB = Microsoft.VisualBasic
 
 Module Engine_Hits
     'Hits
-    Public Sub Hit(sHit As Integer, sXtra As Integer)
+    Public Sub Hit(sHit As Integer, Optional sXtra As Integer = 0)
         Dim nP As Integer
 
         ' With ReduceHR on, a home run becomes the first of single, double or triple whose check

@@ -3,6 +3,17 @@
 ''' once to request a defensive re-roll and again to resolve it.
 ''' </summary>
 Module Engine_RP_011
+    ' Indexes into Dice.RarePlayRoll and Dice.ErrorDice: 0 holds the combined roll, 1 and 2 the single dice.
+    Private Const DIE1 As Integer = 0
+    Private Const DIE2 As Integer = 1
+    Private Const DIE3 As Integer = 2
+    ' Values of glGame().Outs.
+    Private Const NO_OUTS As Integer = 0
+    Private Const ONEOUT As Integer = 1
+    Private Const TWOOUTS As Integer = 2
+    ' pitch.NeedReRoll 0 asks for no further roll.
+    Private Const NO_REROLL As Integer = 0
+
     Public Sub RP011()
 
         ' The roll is stored on the play record before dispatch. A roll outside 2 to 12, or an out

@@ -191,7 +191,7 @@ Module Engine_Results
 
     End Sub
 
-    Public Sub StandardSingle(ByVal Add As Integer, Optional ByVal bLooping As Boolean = False, Optional ByVal Misc As Boolean = False, Optional ByVal Ump As Boolean = False)
+    Public Sub StandardSingle(Optional ByVal Add As Integer = 0, Optional ByVal bLooping As Boolean = False, Optional ByVal Misc As Boolean = False, Optional ByVal Ump As Boolean = False)
 
         Anim_Comm.GetCommFielder(1)
         ' Misc wins over bLooping, which wins over Ump, so only one chart is shown.

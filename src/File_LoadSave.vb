@@ -380,7 +380,7 @@ Module File_LoadSave
 
     End Function
 
-    Public Sub LoadGame(ByVal sID As Integer, ByVal RTS As Integer)
+    Public Sub LoadGame(ByVal sID As Integer, Optional ByVal RTS As Integer = 0)
 
         DeSerializeBinary(glGA(RTS), glUserPath & "\Seasons\" & glYear & "\SaveGame\" & Right("0000" & Format(sID, ""), 4) & "_GA.sav")
         DeSerializeBinary(glGame(RTS), glUserPath & "\Seasons\" & glYear & "\SaveGame\" & Right("0000" & Format(sID, ""), 4) & "_Game.sav")
@@ -488,7 +488,7 @@ Module File_LoadSave
         UpdateScheduleSave(0)
     End Sub
 
-    Public Sub LoadUndo(ByVal sInn As Boolean)
+    Public Sub LoadUndo(Optional ByVal sInn As Boolean = False)
 
 
         CreateDir(glUserPath & "seasons\" & glYear & "\undo")
@@ -748,7 +748,7 @@ Module File_LoadSave
 
     End Sub
 
-    Public Function fLoad_GA(ByVal iID As Integer, ByVal RTS As Integer, ByVal ClearG As Boolean) As Boolean
+    Public Function fLoad_GA(ByVal iID As Integer, Optional ByVal RTS As Integer = 0, Optional ByVal ClearG As Boolean = True) As Boolean
 
         fLoad_GA = False
         Dim sID As String

@@ -189,7 +189,7 @@ Module Library_AllProjects
             Next iPark
         Loop Until Done = True
     End Sub
-    Sub SetGrid(g As Grid, iRow As Integer, iCol As Integer, Height As Single, sWidth As String)
+    Sub SetGrid(g As Grid, iRow As Integer, Optional iCol As Integer = 0, Optional Height As Single = 0, Optional sWidth As String = "")
         g.RowDefinitions.Clear()
         g.ColumnDefinitions.Clear()
         For iR = 1 To iRow
@@ -378,10 +378,10 @@ Module Library_AllProjects
                 Return
             Catch ex As IOException
                 iC += 1
-                Threading.Thread.Sleep(100)
+                System.Threading.Thread.Sleep(100)
             Catch ex As UnauthorizedAccessException
                 iC += 1
-                Threading.Thread.Sleep(100)
+                System.Threading.Thread.Sleep(100)
             Catch ex As Exception
                 MsgBox("File Error - " & sFile & vbCrLf & ex.Message)
                 Return
@@ -407,7 +407,7 @@ Module Library_AllProjects
         Loop Until isLoaded = True Or iCount = 100
         If isLoaded = False Then MsgBox("File Error - " & sFile)
     End Sub
-    Sub LSBinary(ByRef Obj As Object, sFile As String, bLoad As Boolean)
+    Sub LSBinary(ByRef Obj As Object, sFile As String, Optional bLoad As Boolean = False)
         If bLoad Then
             DeSerializeBinary(Obj, sFile)
         Else
@@ -507,10 +507,10 @@ Module Library_AllProjects
                 Return
             Catch ex As IOException
                 iC += 1
-                Threading.Thread.Sleep(100)
+                System.Threading.Thread.Sleep(100)
             Catch ex As UnauthorizedAccessException
                 iC += 1
-                Threading.Thread.Sleep(100)
+                System.Threading.Thread.Sleep(100)
             Catch ex As Exception
                 MsgBox("File Error - " & sFile & vbCrLf & ex.Message)
                 Return

@@ -671,7 +671,7 @@ Module Library_Baseball
     ''' hand when that hand is 1 or 2. Passing Bats = 0 looks up the current batter first. A Throws
     ''' value of 0 is returned as 1.
     ''' </summary>
-    Public Function fGetPitcherHand_New(ByVal Bats As Integer) As Integer
+    Public Function fGetPitcherHand_New(Optional ByVal Bats As Integer = 0) As Integer
         Dim i As Integer = glGame(glData.RTSGame).Team(1 - glGame(glData.RTSGame).Bat).PitcherUp
         i = glGA(glData.RTSGame).Team(1 - glGame(glData.RTSGame).Bat).PitchStats(i).id
         fGetPitcherHand_New = glGame(glData.RTSGame).glTeam(1 - glGame(glData.RTSGame).Bat).PitchRoster(i).Throws

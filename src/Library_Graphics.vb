@@ -576,7 +576,7 @@ Module Library_Graphics
     End If
 
   End Function
-  Public Function fGetBallParkPic(ByVal BallPark As c_BallParkDB, ByVal Type As Integer, ByVal Team As Boolean, ByVal Boxscore As Boolean) As String
+  Public Function fGetBallParkPic(ByVal BallPark As c_BallParkDB, ByVal Type As Integer, Optional ByVal Team As Boolean = False, Optional ByVal Boxscore As Boolean = False) As String
     fGetBallParkPic = ""
 
     Dim Era As Integer
@@ -845,7 +845,7 @@ Module Library_Graphics
     End Try
 
   End Sub
-  Public Function GetTeamColor(ByVal t As Integer, ByVal iWhich As Integer) As System.Windows.Media.Color
+  Public Function GetTeamColor(ByVal t As Integer, Optional ByVal iWhich As Integer = 1) As System.Windows.Media.Color
     Dim i As Long
     ' Team 0 gets white text on black. Index 0 of the colour arrays holds the main colours;
     ' GetTeamColorR reads index 1.

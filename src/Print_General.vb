@@ -1,3 +1,5 @@
+Imports System.Drawing
+
 Module Print_General
     Private mFont As String = "Arial"
 

@@ -330,6 +330,17 @@ Module Test_Output
 
     End Sub
 
+    ''' <summary>
+    ''' Start-up trace checkpoint (InitialLoad): appends Text to StartupCheck.txt while glData.Joe
+    ''' is set.
+    ''' </summary>
+    Public Sub OutPutJoe(ByVal Text As String)
+
+        If glData.Joe = False Then Exit Sub
+        WriteTestDortatec(glUserPath + "StartupCheck.txt", Text)
+
+    End Sub
+
     Public Sub OutputTalterio(ByVal Text As String)
         Dim text1 As String
         ' Appends to Reg_Check.txt under glUserPath, which also needs a trailing separator.

@@ -124,7 +124,7 @@ Module Display_Stadium
 
     End Sub
 
-    Public Sub SetParkDisplay(ByVal Custom As Boolean, ByVal Type As Integer, ByVal BoxScore As Boolean)
+    Public Sub SetParkDisplay(Optional ByVal Custom As Boolean = True, Optional ByVal Type As Integer = 1, Optional ByVal BoxScore As Boolean = False)
 
         GetParkDescriptions()
 

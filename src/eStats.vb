@@ -10,4 +10,8 @@ Public Enum eStats
     Stats_PP = 45
     Stats_PF = 25
     Stats_GL = 65
+    ' Indexes of glGame().Radio_Stats (runs, hits, errors of the inning), cleared after a simulated stretch.
+    simble = 1
+    simsteal = 2
+    simpitch = 3
 End Enum

@@ -8,7 +8,7 @@ Partial Module file_LoadSaveSeason
     ''' The data repairs run only on load, after all files are read. They change memory, and
     ''' most of them reach disk only through a later save.
     ''' </summary>
-    Public Sub LoadSaveSeason(bLoad As Boolean, Optional bFromDraft As Boolean = False)
+    Public Sub LoadSaveSeason(Optional bLoad As Boolean = False, Optional bFromDraft As Boolean = False)
         ' iBreak only records how far the method has got. The same numbers are reused in later
         ' stages (24 to 32 appear twice), so a value alone does not identify one step.
         Dim iBreak = 0

@@ -8,7 +8,7 @@ Module m_Register_LoadSeasons
     ''' year arrays. sCheckReg is not read. On any exception the message box shows the stage held in
     ''' sCheck, and the lists stay as far as they got.
     ''' </summary>
-    Public Sub GetSeasons(sCheckReg As Boolean)
+    Public Sub GetSeasons(Optional sCheckReg As Boolean = False)
         Dim sCheck As String = ""
 
         Try

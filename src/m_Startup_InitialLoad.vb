@@ -204,7 +204,11 @@ Module m_Startup_InitialLoad
 
 
             iCount = 14
-            LSBinary(glTBC, glPath & "data\TBC.re4", True)
+            If File.Exists(glPath & "data\TBC.re4") Then
+                LSBinary(glTBC, glPath & "data\TBC.re4", True)
+            Else
+                LegacyLoadTBC()
+            End If
 
             iCount = 15
             ' This may load only the placeholder written at step 10.

@@ -1,0 +1,3 @@
+Public Class c_StatSplit
+
+End Class
