@@ -358,7 +358,7 @@ Module Display_Dice
                 If glGame(glData.RTSGame).pitch.OptionTeam = glGame(glData.RTSGame).Bat And AmIFieldingTeam() Then
                     'already Received the option the other game
                     If glInternet.OptionReceived > 0 Then
-                        glGame(glData.RTSGame).pitch.CBOption = glInternet.OptionReceived
+                        glGame(glData.RTSGame).pitch.OptionSelected = glInternet.OptionReceived
                         FinishOption()
                     Else
                         'need to Wait for the option
@@ -369,7 +369,7 @@ Module Display_Dice
                 If glGame(glData.RTSGame).pitch.OptionTeam = 1 - glGame(glData.RTSGame).Bat And AmIBattingTeam() Then
                     'already Received the option the other game
                     If glInternet.OptionReceived > 0 Then
-                        glGame(glData.RTSGame).pitch.CBOption = glInternet.OptionReceived
+                        glGame(glData.RTSGame).pitch.OptionSelected = glInternet.OptionReceived
                         FinishOption()
                     Else
                         'need to Wait for the option

@@ -9,13 +9,13 @@ Module Engine_Chartbook_Options_Finish
         ' this copy.
         Dim Opt As Integer = glGame(glData.RTSGame).pitch.CBOption
         If glInternet.Connected Then
-            ' The choice is sent only when the option belongs to the side not batting (1 - Bat).
-            ' The message carries the option number, not the selection made.
+            ' The side that owns the option sends the selection made; the other side waits for it
+            ' in FallThrough.
             If glGame(glData.RTSGame).pitch.OptionTeam = (1 - glGame(glData.RTSGame).Bat) And AmIFieldingTeam() Then
-                SendMessage("#OPTION:" & Format(Opt))
+                SendMessage("#OPTION:" & Format(glGame(glData.RTSGame).pitch.OptionSelected))
             End If
-            If glGame(glData.RTSGame).pitch.OptionTeam = (1 - glGame(glData.RTSGame).Bat) And AmIBattingTeam() Then
-                SendMessage("#OPTION:" & Format(Opt))
+            If glGame(glData.RTSGame).pitch.OptionTeam = glGame(glData.RTSGame).Bat And AmIBattingTeam() Then
+                SendMessage("#OPTION:" & Format(glGame(glData.RTSGame).pitch.OptionSelected))
             End If
         End If
         ' Opt already holds the option, so CBOption is cleared before the Select runs. A branch

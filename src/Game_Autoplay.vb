@@ -73,6 +73,9 @@ Module Game_Autoplay
             Case "RTS_Resume"
                 Game_RTS.ResumeRTS()
 
+            Case "Internet"
+                PlayNext(iSSaveGame())
+
             Case "Import"
                 glData.Lock = True
                 Mouse.OverrideCursor = Cursors.Wait
@@ -347,6 +350,7 @@ Module Game_Autoplay
             ' No play buttons are shown once the season is over or the unregistered limit is
             ' reached.
             If fSeasonOver() = False And Not RegisterRestrict() Then
+                If glInternet.Connected And glInternet.AmIServer Then .Add(AddButton("Internet Game", "Internet", 1, 0, 0, True, False, False, False, 1, False, 0, 1, False, False, False))
                 If glRTS.InProgress Then
                     .Add(AddButton("Resume Game Simulcast", "RTS_Resume", 1, 0, 0, True, False, False, False, 1, False, 0, 1, False, False, False))
                 Else

@@ -97,6 +97,7 @@ Module Internet_Data
 			If Com(0) = "OPTION" Then
 				glInternet.OptionReceived = Val(Com(1))
 				If glInternet.WaitOption = True Then
+					glGame(glData.RTSGame).pitch.OptionSelected = glInternet.OptionReceived
 					FinishOption()
 				End If
 			End If
