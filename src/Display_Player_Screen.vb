@@ -287,7 +287,7 @@ Module Display_Player_Screen
 
         GetPitcherSplits()
         Dim g As Grid = GetStatsGrid("Splits", Split(PITCH_HEAD, "*"))
-        Dim sSplits() As String = Split("Away*Home*Mar/Apr*May*June*July*August*Sep/Oct*Starter*Reliever*Win*Loss*No Decision", "*")
+        Dim sSplits() As String = Split("Home*Away*Mar/Apr*May*June*July*August*Sep/Oct*Starter*Reliever*Win*Loss*No Decision", "*")
         For r As Integer = 0 To glSplits.Count - 1
             Select Case r
                 Case 0 : AddGroupLine(g, "Home or Away")
