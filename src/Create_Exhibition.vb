@@ -311,9 +311,8 @@ Module Create_Exhibition
         SetNewSeasonStuff()
         ResetSeason(False)
 
-        SetMainSeasons(False)
         glSeasonW.g_Exhibition.Children.Clear()
-        ShowMainScreen_Ex(False)
+        ShowMainScreen_Ex()
     End Sub
 
     ''' <summary>

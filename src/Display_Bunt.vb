@@ -56,20 +56,8 @@ Module Display_Bunt
             iRoll = glGame(glData.RTSGame).Dice.Dice_Other(1) + glGame(glData.RTSGame).Dice.Dice_Other(2)
         End If
 
-        Dim L1 As Single = GetFontSize(10, False)
-        Dim CellHeight As Single = glSeasonW.ActualHeight / 50
-        Dim myGrid As New Grid
-        myGrid.Background = New SolidColorBrush(Colors.White)
-        For q As Integer = 0 To 11
-            myGrid.RowDefinitions.Add(New RowDefinition With {.Height = New GridLength(CellHeight)})
-        Next
-        myGrid.ColumnDefinitions.Add(New ColumnDefinition With {.Width = New GridLength(glSeasonW.ActualWidth * 0.02)})
-        myGrid.ColumnDefinitions.Add(New ColumnDefinition With {.Width = New GridLength(glSeasonW.ActualWidth * 0.06)})
-        Dim myWidth As Single = glSeasonW.ActualWidth * 0.08
-        Dim myHeight As Single = CellHeight * 12
-
         Dim sTitle() As String = {"", "Bunt for Hit", "Sacrifice", "Squeeze"}
-        AddTB(myGrid, sTitle(iType), L1, 0, 0, Colors.Black, "CB", 1, 2, 0, 0, "", False)
+        Dim myGrid As Grid = NewChart(12, sTitle(iType))
 
         For q As Integer = 1 To 11
             Dim iResult As Integer = glBunt(iType, q, iCol)
@@ -82,16 +70,10 @@ Module Display_Bunt
             End Select
             Dim ETC As String = ""
             If iRoll > 0 And iRoll <> q + 1 Then ETC = "="
-            AddBorder(myGrid, q, 0, Colors.Black, Colors.Transparent, 1, 1, 1, "ML" & ETC)
-            AddTB(myGrid, Format(q + 1, ""), L1, q, 0, Colors.Black, "C" & ETC, 1, 1, 0, 0, "", False)
-            AddBorder(myGrid, q, 1, Colors.Black, BackColour, 1, 1, 1, "MR" & ETC)
-            AddTB(myGrid, " " & fBuntText(iResult) & " ", L1, q, 1, Colors.Black, "CB" & ETC, 1, 1, 0, 0, "", False)
+            AddChartRow(myGrid, q, Format(q + 1, ""), BackColour, fBuntText(iResult), ETC)
         Next
 
-        myGrid.SetValue(Canvas.LeftProperty, glSeasonW.cnvField.ActualWidth - (myWidth * 1.02))
-        myGrid.SetValue(Canvas.TopProperty, glSeasonW.cnvField.ActualHeight - (myHeight * 1.01))
-        myGrid.Tag = "Bunt"
-        glSeasonW.cnvField.Children.Add(myGrid)
+        PlaceChart(myGrid, 1.02)
     End Sub
 
     ''' <summary>
@@ -114,31 +96,15 @@ Module Display_Bunt
         End If
         Dim RollNum As Integer = glGame(glData.RTSGame).Dice.FielderDie
 
-        Dim L1 As Single = GetFontSize(10, False)
         Dim CellHeight As Single = glSeasonW.ActualHeight / 50
-        Dim myGrid As New Grid
-        myGrid.Background = New SolidColorBrush(Colors.White)
-        For q As Integer = 0 To 8
-            myGrid.RowDefinitions.Add(New RowDefinition With {.Height = New GridLength(CellHeight)})
-        Next
-        myGrid.ColumnDefinitions.Add(New ColumnDefinition With {.Width = New GridLength(glSeasonW.ActualWidth * 0.02)})
-        myGrid.ColumnDefinitions.Add(New ColumnDefinition With {.Width = New GridLength(glSeasonW.ActualWidth * 0.06)})
-        Dim myWidth As Single = glSeasonW.ActualWidth * 0.08
-        Dim myHeight As Single = CellHeight * 9
-
-        AddTB(myGrid, sTitle, L1, 0, 0, Colors.Black, "CB", 1, 2, 0, 0, "", False)
+        Dim myGrid As Grid = NewChart(9, sTitle)
         For q As Integer = 1 To 6
-            Dim bOut As Boolean = q > iChance
             Dim ETC As String = ""
             If RollNum > 0 And RollNum <> q Then ETC = "="
-            AddBorder(myGrid, q, 0, Colors.Black, Colors.Transparent, 1, 1, 1, "ML" & ETC)
-            AddTB(myGrid, Format(q, ""), L1, q, 0, Colors.Black, "C" & ETC, 1, 1, 0, 0, "", False)
-            If bOut Then
-                AddBorder(myGrid, q, 1, Colors.Black, Color.FromRgb(241, 35, 39), 1, 1, 1, "MR" & ETC)
-                AddTB(myGrid, " OUT ", L1, q, 1, Colors.Black, "CB" & ETC, 1, 1, 0, 0, "", False)
+            If q > iChance Then
+                AddChartRow(myGrid, q, Format(q, ""), Color.FromRgb(241, 35, 39), "OUT", ETC)
             Else
-                AddBorder(myGrid, q, 1, Colors.Black, Color.FromRgb(26, 189, 25), 1, 1, 1, "MR" & ETC)
-                AddTB(myGrid, " SAFE ", L1, q, 1, Colors.Black, "CB" & ETC, 1, 1, 0, 0, "", False)
+                AddChartRow(myGrid, q, Format(q, ""), Color.FromRgb(26, 189, 25), "SAFE", ETC)
             End If
         Next
 
@@ -156,11 +122,40 @@ Module Display_Bunt
         End If
 
         ' Beside the bunt chart, which takes the bottom right corner.
-        myGrid.SetValue(Canvas.LeftProperty, glSeasonW.cnvField.ActualWidth - (myWidth * 2.1))
-        myGrid.SetValue(Canvas.TopProperty, glSeasonW.cnvField.ActualHeight - (myHeight * 1.01))
+        PlaceChart(myGrid, 2.1)
+        mUmp = myGrid
+    End Sub
+
+    ''' <summary>A white chart of nRows rows, its title over the roll and result columns.</summary>
+    Private Function NewChart(nRows As Integer, sTitle As String) As Grid
+        Dim myGrid As New Grid
+        myGrid.Background = New SolidColorBrush(Colors.White)
+        For q As Integer = 1 To nRows
+            myGrid.RowDefinitions.Add(New RowDefinition With {.Height = New GridLength(glSeasonW.ActualHeight / 50)})
+        Next
+        myGrid.ColumnDefinitions.Add(New ColumnDefinition With {.Width = New GridLength(glSeasonW.ActualWidth * 0.02)})
+        myGrid.ColumnDefinitions.Add(New ColumnDefinition With {.Width = New GridLength(glSeasonW.ActualWidth * 0.06)})
+        AddTB(myGrid, sTitle, GetFontSize(10, False), 0, 0, Colors.Black, "CB", 1, 2, 0, 0, "", False)
+        Return myGrid
+    End Function
+
+    ''' <summary>Row q of a chart: the roll, and its result on BackColour; ETC "=" fades a row not rolled.</summary>
+    Private Sub AddChartRow(myGrid As Grid, q As Integer, sRoll As String, BackColour As Color, sResult As String, ETC As String)
+        Dim L1 As Single = GetFontSize(10, False)
+        AddBorder(myGrid, q, 0, Colors.Black, Colors.Transparent, 1, 1, 1, "ML" & ETC)
+        AddTB(myGrid, sRoll, L1, q, 0, Colors.Black, "C" & ETC, 1, 1, 0, 0, "", False)
+        AddBorder(myGrid, q, 1, Colors.Black, BackColour, 1, 1, 1, "MR" & ETC)
+        AddTB(myGrid, " " & sResult & " ", L1, q, 1, Colors.Black, "CB" & ETC, 1, 1, 0, 0, "", False)
+    End Sub
+
+    ''' <summary>
+    ''' Puts a chart (Tag "Bunt") at the bottom of the field, dWidths chart widths in from the right.
+    ''' </summary>
+    Private Sub PlaceChart(myGrid As Grid, dWidths As Double)
+        myGrid.SetValue(Canvas.LeftProperty, glSeasonW.cnvField.ActualWidth - glSeasonW.ActualWidth * 0.08 * dWidths)
+        myGrid.SetValue(Canvas.TopProperty, glSeasonW.cnvField.ActualHeight - glSeasonW.ActualHeight / 50 * myGrid.RowDefinitions.Count * 1.01)
         myGrid.Tag = "Bunt"
         glSeasonW.cnvField.Children.Add(myGrid)
-        mUmp = myGrid
     End Sub
 
 End Module

@@ -47,6 +47,8 @@ Module Display_Enc_BookCover
     Public Sub SetUpMainEncyclopediaScreenNew(ByVal bFlag As Boolean)
         If bFlag Then
             HideMainScreen()
+            ' The main screen's tabs stay hidden until EncClose goes back through ShowMainScreenMenu(1).
+            glSeasonW.dp_mnumain.Visibility = Visibility.Collapsed
             LoadEncUserOptions()
             glData.Encyclopedia = True
         End If
@@ -171,13 +173,28 @@ Module Display_Enc_BookCover
     Public Sub EncSelect(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
         e.Handled = True
         If fBlock() Then Exit Sub
-        glData.Encname = CStr(CType(sender, FrameworkElement).Tag)
+        OpenEnc(CStr(CType(sender, FrameworkElement).Tag))
+    End Sub
+
+    ''' <summary>
+    ''' Loads encyclopedia sName with no player or franchise chosen and shows its front page.
+    ''' </summary>
+    Private Sub OpenEnc(ByVal sName As String)
+        glData.Encname = sName
         glEncData.PlayerID = 0
         glEncData.FranchiseID = 0
         glEncData.PlayerLetter = 0
         glEncData.PlayerDisplay = 1
         LoadEncyclopedia()
-        mNote = 0
+        ShowNote(0)
+    End Sub
+
+    ''' <summary>
+    ''' Redraws the front page with note iNote on the right; from the main screen it enters the
+    ''' encyclopedia first.
+    ''' </summary>
+    Private Sub ShowNote(ByVal iNote As Integer)
+        mNote = iNote
         SetUpMainEncyclopediaScreenNew(Not glData.Encyclopedia)
     End Sub
 
@@ -187,8 +204,7 @@ Module Display_Enc_BookCover
     Public Sub EncShowLoad_Click(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
         e.Handled = True
         If fBlock() Then Exit Sub
-        mNote = 1
-        SetUpMainEncyclopediaScreenNew(Not glData.Encyclopedia)
+        ShowNote(1)
     End Sub
 
     ''' <summary>
@@ -209,15 +225,13 @@ Module Display_Enc_BookCover
     Public Sub EncOptions_Click(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
         e.Handled = True
         If fBlock() Then Exit Sub
-        mNote = 3
-        SetUpMainEncyclopediaScreenNew(False)
+        ShowNote(3)
     End Sub
 
     Public Sub EncRestore_Click(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
         e.Handled = True
         If fBlock() Then Exit Sub
-        mNote = 2
-        SetUpMainEncyclopediaScreenNew(False)
+        ShowNote(2)
     End Sub
 
     ''' <summary>
@@ -242,8 +256,7 @@ Module Display_Enc_BookCover
         DeleteDirectory(glUserPath & "EncHTML\" & Trim(glData.Encname) & "_playoffs")
         glData.Encname = ""
         GetEncyclopedias()
-        mNote = 1
-        SetUpMainEncyclopediaScreenNew(False)
+        ShowNote(1)
     End Sub
 
     ''' <summary>
@@ -266,8 +279,7 @@ Module Display_Enc_BookCover
         Next
         glData.Encname = sNew
         GetEncyclopedias()
-        mNote = 0
-        SetUpMainEncyclopediaScreenNew(False)
+        ShowNote(0)
     End Sub
 
     ''' <summary>
@@ -277,21 +289,10 @@ Module Display_Enc_BookCover
         e.Handled = True
         If fBlock() Then Exit Sub
         Dim sName As String = CStr(CType(sender, FrameworkElement).Tag)
-        Mouse.OverrideCursor = Cursors.Wait
         DeleteDirectory(glUserPath & "encyclopedia\" & sName)
-        Using zip As ZipFile = ZipFile.Read(glUserPath & "Backup_E\" & sName & ".zip")
-            zip.ExtractAll(glUserPath & "encyclopedia\" & sName, ExtractExistingFileAction.OverwriteSilently)
-        End Using
-        Mouse.OverrideCursor = Nothing
+        UnZipFile(glUserPath & "Backup_E\" & sName & ".zip", glUserPath & "encyclopedia\" & sName)
         GetEncyclopedias()
-        glData.Encname = sName
-        glEncData.PlayerID = 0
-        glEncData.FranchiseID = 0
-        glEncData.PlayerLetter = 0
-        glEncData.PlayerDisplay = 1
-        LoadEncyclopedia()
-        mNote = 0
-        SetUpMainEncyclopediaScreenNew(False)
+        OpenEnc(sName)
     End Sub
 
     ''' <summary>

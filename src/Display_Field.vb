@@ -503,15 +503,8 @@ Module Display_Field
         Dim iTag As Integer = Val(CType(sender, FrameworkElement).Tag)
         Select Case iTag
             Case 6
-                glGame(glData.RTSGame).ThisPBP.IBB = Not glGame(glData.RTSGame).ThisPBP.IBB
-                If glGame(glData.RTSGame).ThisPBP.IBB Then
-                    glGame(glData.RTSGame).ThisPBP.Bunt = False
-                    glGame(glData.RTSGame).pitch.BuntType = 0
-                    glGame(glData.RTSGame).pitch.BuntHold3 = False
-                    glGame(glData.RTSGame).ThisPBP.HR = False
-                End If
-                ClearFieldChildren(False, False)
-                SetStartOfPitchDice()
+                ' The batting options' toggle: IBB clears the bunt and the hit and run.
+                Display_Dice.OnBatOption_Click(sender, e)
             Case 7
                 mShowIF = Not mShowIF
             Case 10 To 12

@@ -64,20 +64,29 @@ Module Display_GameSetup
                 Exit Sub
             End If
         End If
-        mTeam = 0
-        mShowPitchers = False
+        ResetSetup(0, False)
+        ShowGameSetup()
+    End Sub
+
+    ''' <summary>Shows side t's batters or pitchers with nothing picked.</summary>
+    Private Sub ResetSetup(t As Integer, bPitchers As Boolean)
+        mTeam = t
+        mShowPitchers = bPitchers
         mBatSel = 0
         mPosSel = 0
         mPosSwitch = 0
         mLUState = 0
         mThisLU = -1
-        ShowGameSetup()
     End Sub
 
-    ''' <summary>True when glData.RTSGame holds the next scheduled game.</summary>
+    ''' <summary>
+    ''' True when glData.RTSGame holds the next scheduled game. An internet client holds the game
+    ''' the server sent, whatever its own season's next game is.
+    ''' </summary>
     Private Function fGameLoaded() As Boolean
         If glGA.Count <= glData.RTSGame Or glGame.Count <= glData.RTSGame Then Return False
         If glGame(glData.RTSGame).Starters Is Nothing Then Return False
+        If glInternet.Connected And glInternet.AmIClient Then Return True
         Return glGA(glData.RTSGame).id = glMiscDB.NextGame
     End Function
 
@@ -200,14 +209,17 @@ Module Display_GameSetup
     End Sub
 
     ''' <summary>
-    ''' Icon: play the game as set up. A game under way (or simulcast) is resumed. Otherwise both lineups must be
-    ''' complete; the game is then built from them (SetUpGameRLU), readied for its first pitch and
-    ''' saved, and goes to the pre-game screen, or, in a simulcast, on to the next game to set up.
+    ''' Icon: play the game as set up. A game under way (or simulcast) is resumed, a game being
+    ''' scored on the score screen (Game_Score). Otherwise both lineups must be complete; the game
+    ''' is then built from them (SetUpGameRLU), readied for its first pitch and saved, and goes to
+    ''' the pre-game screen, or, in a simulcast, on to the next game to set up.
     ''' </summary>
     Public Sub PlayBall()
         If fGameUnderWay() Then
             glSeasonW.dp_menu7.Visibility = Visibility.Collapsed
-            If glRTS.InProgress Then
+            If glGA(glData.RTSGame).Scored = 1 Then
+                ShowScoreGame()
+            ElseIf glRTS.InProgress Then
                 ResumeRTS()
             Else
                 PlayNext(True)
@@ -227,9 +239,10 @@ Module Display_GameSetup
         Next
 
         ' An internet game starts once both sides' lineups are in (ReceiveInternetLineup calls back).
+        ' The server then builds the game and sends it to the client (SendInternetGame, DownloadFile).
         If glInternet.Connected Then
             SendInternetLineup()
-            If glInternet.StartingLU = "" Then Exit Sub
+            If glInternet.StartingLU = "" Or glInternet.AmIClient Then Exit Sub
         End If
         Mouse.OverrideCursor = Cursors.Wait
         SetUpGameRLU()
@@ -498,13 +511,7 @@ Module Display_GameSetup
         e.Handled = True
         Dim sTag As String = CStr(CType(sender, FrameworkElement).Tag)
         If Left(sTag, 1) = "T" Then
-            mTeam = Val(Mid(sTag, 2))
-            mShowPitchers = True
-            mBatSel = 0
-            mPosSel = 0
-            mPosSwitch = 0
-            mLUState = 0
-            mThisLU = -1
+            ResetSetup(Val(Mid(sTag, 2)), True)
             ShowDataButtons()
         Else
             Dim iP As Integer = Val(Mid(sTag, 2))
@@ -531,13 +538,7 @@ Module Display_GameSetup
         e.Handled = True
         Dim sTag As String = CStr(CType(sender, FrameworkElement).Tag)
         If Left(sTag, 1) = "T" Then
-            mTeam = Val(Mid(sTag, 2))
-            mShowPitchers = False
-            mBatSel = 0
-            mPosSel = 0
-            mPosSwitch = 0
-            mLUState = 0
-            mThisLU = -1
+            ResetSetup(Val(Mid(sTag, 2)), False)
             ShowDataButtons()
         Else
             mBatSel = Val(Mid(sTag, 2))

@@ -26,13 +26,7 @@ Module Display_Lineup
         If bField Then bdr = glSeasonW.bdr_Lineup1
 
         Dim fs As Double = GetFontSize(10, False)
-        Dim g As New Grid
-        g.Background = Brushes.Transparent
-        g.Margin = New Thickness(4)
-        SetLineupColumns(g)
-        For r As Integer = 0 To 10
-            g.RowDefinitions.Add(New RowDefinition)
-        Next
+        Dim g As Grid = NewLineupGrid()
 
         Dim iStat As Integer = glUserOptions.LineupStats
         If iStat < 0 Or iStat > 5 Then iStat = 0
@@ -75,13 +69,21 @@ Module Display_Lineup
         bdr.Child = g
     End Sub
 
-    Private Sub SetLineupColumns(g As Grid)
+    ''' <summary>A lineup card: slot, name, position and stat columns; a header row, nine slots and a last row.</summary>
+    Private Function NewLineupGrid() As Grid
+        Dim g As New Grid
+        g.Background = Brushes.Transparent
+        g.Margin = New Thickness(4)
         For Each w As Double In New Double() {1, 6, 1.2, 2}
             Dim cd As New ColumnDefinition
             cd.Width = New GridLength(w, GridUnitType.Star)
             g.ColumnDefinitions.Add(cd)
         Next
-    End Sub
+        For r As Integer = 0 To 10
+            g.RowDefinitions.Add(New RowDefinition)
+        Next
+        Return g
+    End Function
 
     ''' <summary>
     ''' The lineup's stat column: 0 today's hits-at bats, then the player's actual season AVG, HR,
@@ -113,13 +115,7 @@ Module Display_Lineup
         Dim bEdit As Boolean = Not glSub.Bat
 
         Dim fs As Double = GetFontSize(10, False)
-        Dim g As New Grid
-        g.Background = Brushes.Transparent
-        g.Margin = New Thickness(4)
-        SetLineupColumns(g)
-        For r As Integer = 0 To 10
-            g.RowDefinitions.Add(New RowDefinition)
-        Next
+        Dim g As Grid = NewLineupGrid()
 
         AddTB(g, fGetNameTShort(glGA(glData.RTSGame).Team(iTeam).id) & " Substitution", fs, 0, 0, Colors.White, "LB", 1, 4)
 

@@ -21,14 +21,10 @@ Module Display_Player_Screen
     Private mPitchCard As Boolean
 
     ''' <summary>
-    ''' The batting table: headings, three-digit Data indexes of the replay lines and two-digit
-    ''' Real_S indexes of the real-life line, one per column (as the web player page).
+    ''' The two-digit Real_S indexes of the real-life lines, one per column of the web player page's
+    ''' tables (Web_Player_Splits.BAT_HEAD and PITCH_HEAD).
     ''' </summary>
-    Private Const BAT_HEAD As String = "G*PA*AB*R*H*2B*3B*HR*RBI*SB*CS*BB*IBB*SO*SH*SF*HBP*BA*OBP*SLG*OPS"
-    Private Const BAT_DATA As String = "003025004005006007008009010011012013021014019020022015016017024"
     Private Const BAT_REAL As String = "011802030405060708091011131215161419202125"
-    Private Const PITCH_HEAD As String = "W*L*S*ERA*G*GS*CG*IP*H*R*ER*HR*BB*IBB*SO*HBP*BF*WHIP"
-    Private Const PITCH_DATA As String = "003004010022005006008011012013014015016017018019021023"
     Private Const PITCH_REAL As String = "010207240304050809201011121413161825"
 
     ''' <summary>
@@ -168,14 +164,9 @@ Module Display_Player_Screen
 
         Dim sTeam As String = "Unattached"
         If iT > 0 Then sTeam = fGetNameT(iT)
-        Dim iB As Integer = fGetPlayerID(False)
-        Dim sPos As String = ""
-        If iB > 0 Then
-            For a As Integer = 1 To 9
-                If glBattersDB(iB).Fielding(a).Def > 0 Then sPos = sPos & ", " & fGetFieldPos(a)
-            Next
-        End If
-        AddGridTB(g, sTeam & sPos, ForeBrush, 1, 1, "LB", 12)
+        Dim sPos As String = fGetPositions(fGetPlayerID(False))
+        If sPos <> "" Then sTeam = sTeam & ", " & sPos
+        AddGridTB(g, sTeam, ForeBrush, 1, 1, "LB", 12)
 
         If iT > 0 Then
             Dim sLogo As String = fGetTeamLogo(iT)
@@ -233,8 +224,7 @@ Module Display_Player_Screen
         stk.Children.Clear()
         stk.Children.Add(GetBattingLines())
 
-        Dim sHead() As String = Split(BAT_HEAD, "*")
-        Dim g As Grid = GetStatsGrid("Platoon", sHead)
+        Dim g As Grid = GetStatsGrid("Platoon", Split(BAT_HEAD, "*"))
         For k As Integer = 1 To 2
             Dim v(45) As Single
             For x As Integer = 1 To 45
@@ -249,32 +239,7 @@ Module Display_Player_Screen
         stk.Children.Add(g)
 
         GetBatterSplits()
-        g = GetStatsGrid("Splits", sHead)
-        Dim sSplits() As String = Split("Mar/Apr*May*June*July*August*Sep/Oct*Starter*Sub*Win*Loss*" &
-                                        "Batting 1st*Batting 2nd*Batting 3rd*Batting 4th*Batting 5th*" &
-                                        "Batting 6th*Batting 7th*Batting 8th*Batting 9th", "*")
-        For r As Integer = 0 To glSplits.Count - 1
-            Select Case r
-                Case 0 : AddGroupLine(g, "Month")
-                Case 6 : AddGroupLine(g, "Starter or Substitute")
-                Case 8 : AddGroupLine(g, "Game Outcome for Team")
-                Case 10 : AddGroupLine(g, "Batting Order Position")
-                Case 19 : AddGroupLine(g, "Opponent")
-                Case 18 + glTeamsDB.Count : AddGroupLine(g, "Ballpark")
-            End Select
-            If glSplits(r).Data(25) > 0 Then
-                Dim sSplit As String
-                If r < 19 Then
-                    sSplit = sSplits(r)
-                ElseIf r < 18 + glTeamsDB.Count Then
-                    sSplit = fGetNameT(glTeamSort(r - 18), False)
-                Else
-                    sSplit = Trim(glParkDB(glSplits(r).Data(0)).PName(0))
-                End If
-                AddStatsLine(g, sSplit, glSplits(r).Data, BAT_DATA, 3, False, "")
-            End If
-        Next
-        stk.Children.Add(g)
+        stk.Children.Add(GetSplitsGrid(False))
     End Sub
 
     ''' <summary>
@@ -286,30 +251,7 @@ Module Display_Player_Screen
         stk.Children.Add(GetPitchingLines())
 
         GetPitcherSplits()
-        Dim g As Grid = GetStatsGrid("Splits", Split(PITCH_HEAD, "*"))
-        Dim sSplits() As String = Split("Home*Away*Mar/Apr*May*June*July*August*Sep/Oct*Starter*Reliever*Win*Loss*No Decision", "*")
-        For r As Integer = 0 To glSplits.Count - 1
-            Select Case r
-                Case 0 : AddGroupLine(g, "Home or Away")
-                Case 2 : AddGroupLine(g, "Month")
-                Case 8 : AddGroupLine(g, "Starter or Reliever")
-                Case 10 : AddGroupLine(g, "Decision")
-                Case 13 : AddGroupLine(g, "Opponent")
-                Case 12 + glTeamsDB.Count : AddGroupLine(g, "Ballpark")
-            End Select
-            If glSplits(r).Data(21) > 0 Then
-                Dim sSplit As String
-                If r < 13 Then
-                    sSplit = sSplits(r)
-                ElseIf r < 12 + glTeamsDB.Count Then
-                    sSplit = fGetNameT(glTeamSort(r - 12), False)
-                Else
-                    sSplit = Trim(glParkDB(glSplits(r).Data(0)).PName(0))
-                End If
-                AddStatsLine(g, sSplit, glSplits(r).Data, PITCH_DATA, 3, True, "")
-            End If
-        Next
-        stk.Children.Add(g)
+        stk.Children.Add(GetSplitsGrid(True))
     End Sub
 
     ''' <summary>
@@ -340,6 +282,21 @@ Module Display_Player_Screen
         Return glUIDDB(glData.PID).ReverseID_BID(0)
     End Function
 
+    ''' <summary>
+    ''' The positions batter record iB can field, for example "SS, 2B"; "" for none.
+    ''' </summary>
+    Private Function fGetPositions(ByVal iB As Integer) As String
+        Dim sPos As String = ""
+        If iB = 0 Then Return sPos
+        For a As Integer = 1 To 9
+            If glBattersDB(iB).Fielding(a).Def > 0 Then
+                If sPos <> "" Then sPos = sPos & ", "
+                sPos = sPos & fGetFieldPos(a)
+            End If
+        Next
+        Return sPos
+    End Function
+
     Private Function GetBioGrid(ByVal iB As Integer) As Grid
         Dim bio As c_Bio = GetBio(glData.PID)
         Dim g As New Grid
@@ -347,17 +304,7 @@ Module Display_Player_Screen
         g.VerticalAlignment = VerticalAlignment.Top
         Dim sLines(4) As String
 
-        sLines(0) = "Position(s): "
-        If iB > 0 Then
-            Dim sPos As String = ""
-            For a As Integer = 1 To 9
-                If glBattersDB(iB).Fielding(a).Def > 0 Then
-                    If sPos <> "" Then sPos = sPos & ", "
-                    sPos = sPos & fGetFieldPos(a)
-                End If
-            Next
-            sLines(0) = sLines(0) & sPos
-        End If
+        sLines(0) = "Position(s): " & fGetPositions(iB)
         sLines(1) = "Bats: " & Trim(bio.p_Bats) & ", Throws: " & Trim(bio.p_Throws)
         sLines(2) = "Height: "
         ' Height is stored in inches, so 74 shows as 6'2".
@@ -454,6 +401,22 @@ Module Display_Player_Screen
         AddGridRow(g, CInt(glSeasonW.ActualHeight / 40))
         For i As Integer = 0 To UBound(sHead)
             AddGridTB(g, sHead(i), Brushes.Black, 1, i + 1, "RB", 10)
+        Next
+        Return g
+    End Function
+
+    ''' <summary>
+    ''' The splits table of glSplits, its rows labelled and grouped as on the player's web page.
+    ''' </summary>
+    Private Function GetSplitsGrid(ByVal bPitch As Boolean) As Grid
+        Dim sHead As String = BAT_HEAD, sData As String = BAT_DATA
+        If bPitch Then sHead = PITCH_HEAD : sData = PITCH_DATA
+        Dim g As Grid = GetStatsGrid("Splits", Split(sHead, "*"))
+        For r As Integer = 0 To glSplits.Count - 1
+            Dim sGroup As String = ""
+            Dim sSplit As String = fSplitLabel(r, bPitch, sGroup)
+            If sGroup <> "" Then AddGroupLine(g, sGroup)
+            If sSplit <> "" Then AddStatsLine(g, sSplit, glSplits(r).Data, sData, 3, bPitch, "")
         Next
         Return g
     End Function

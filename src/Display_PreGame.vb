@@ -14,6 +14,8 @@ Module Display_PreGame
     Public Sub DisplayPreGame()
         glData.MainMenu = 101
         With glSeasonW
+            ' A simulcast whose games are all left to the computer comes here from the schedule.
+            .dp_menu1.Visibility = Visibility.Collapsed
             .dp_menu7.Visibility = Visibility.Collapsed
             .dp_mnusummary.Visibility = Visibility.Collapsed
             .dp_stadium.Visibility = Visibility.Collapsed

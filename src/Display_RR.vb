@@ -196,6 +196,9 @@ Module Display_RR
                 Call GetPrintCheckboxstk(stk, "ALL", 100)
                 Call GetPrintCheckboxstk(stk, glConfDB(1).sName, 101)
                 Call GetPrintCheckboxstk(stk, glConfDB(2).sName, 102)
+            Else
+                ' One league: its reports print as the ALL reports.
+                mPrint(100) = True
             End If
             Call GetPrintCheckboxstk(stk, "Qual", 103)
             Call GetPrintCheckboxstk(stk, "Top 50", 104)

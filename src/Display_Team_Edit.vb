@@ -40,39 +40,32 @@ Module Display_Team_Edit
     End Sub
 
     ''' <summary>
-    ''' Button type 91. The Tag is "team:part", part 1 fore, 2 back and 3 high; the picked colour is
-    ''' stored as B*65536 + G*256 + R in the home (index 0) colours and the tab is redrawn.
+    ''' Button type 91: the home (index 0) colours.
     ''' </summary>
     Public Sub TE_HomeColor_Click(sender As Object, e As RoutedEventArgs)
-        Dim x() As String = Split(CType(sender, FrameworkElement).Tag, ":")
-        Dim iT As Integer = Val(x(0))
-        Dim csd As New ColorPickerControls.Dialogs.ColorPickerStandardDialog
-        csd.InitialColor = GetTeamColor(iT, Val(x(1)))
-        csd.WindowStartupLocation = WindowStartupLocation.CenterScreen
-
-        Dim response As Boolean? = csd.ShowDialog()
-        If response = True Then
-            Dim lColour As Long = csd.SelectedColor.B * 256 * 256 + csd.SelectedColor.G * 256 + csd.SelectedColor.R
-            Select Case Val(x(1))
-                Case 1
-                    glTeamsDB(iT).ForeColour(0) = lColour
-                Case 2
-                    glTeamsDB(iT).BackColour(0) = lColour
-                Case 3
-                    glTeamsDB(iT).HighColour(0) = lColour
-            End Select
-        End If
-        ShowTeamEdit()
+        PickTeamColour(sender, 0)
     End Sub
 
     ''' <summary>
-    ''' Button type 92: the road (index 1) colours, as TE_HomeColor_Click.
+    ''' Button type 92: the road (index 1) colours.
     ''' </summary>
     Public Sub TE_RoadColor_Click(sender As Object, e As RoutedEventArgs)
+        PickTeamColour(sender, 1)
+    End Sub
+
+    ''' <summary>
+    ''' The button's Tag is "team:part", part 1 fore, 2 back and 3 high; the picked colour is stored
+    ''' as B*65536 + G*256 + R in colour index iSide (0 home, 1 road) and the tab is redrawn.
+    ''' </summary>
+    Private Sub PickTeamColour(sender As Object, iSide As Integer)
         Dim x() As String = Split(CType(sender, FrameworkElement).Tag, ":")
         Dim iT As Integer = Val(x(0))
         Dim csd As New ColorPickerControls.Dialogs.ColorPickerStandardDialog
-        csd.InitialColor = GetTeamColorR(iT, Val(x(1)))
+        If iSide = 0 Then
+            csd.InitialColor = GetTeamColor(iT, Val(x(1)))
+        Else
+            csd.InitialColor = GetTeamColorR(iT, Val(x(1)))
+        End If
         csd.WindowStartupLocation = WindowStartupLocation.CenterScreen
 
         Dim response As Boolean? = csd.ShowDialog()
@@ -80,11 +73,11 @@ Module Display_Team_Edit
             Dim lColour As Long = csd.SelectedColor.B * 256 * 256 + csd.SelectedColor.G * 256 + csd.SelectedColor.R
             Select Case Val(x(1))
                 Case 1
-                    glTeamsDB(iT).ForeColour(1) = lColour
+                    glTeamsDB(iT).ForeColour(iSide) = lColour
                 Case 2
-                    glTeamsDB(iT).BackColour(1) = lColour
+                    glTeamsDB(iT).BackColour(iSide) = lColour
                 Case 3
-                    glTeamsDB(iT).HighColour(1) = lColour
+                    glTeamsDB(iT).HighColour(iSide) = lColour
             End Select
         End If
         ShowTeamEdit()

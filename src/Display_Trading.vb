@@ -102,14 +102,7 @@ Module Display_Trading
             .HorizontalAlignment = HorizontalAlignment.Center
             .Children.Add(AddButton("Trade", "", 997, 0, 0, True, False, False, False, 1, False, CInt(glSeasonW.ActualWidth / 12), 1, False, False, False))
             AddStkTB(glSeasonW.stk_QT, "Quick Trade To: ", 0, "F$--")
-            mQTTeam = GetNewComboBox()
-            mQTTeam.Width = glSeasonW.ActualWidth / 8
-            For t As Integer = 1 To glTeamsDB.Count - 1
-                Dim CB As New ComboBoxItem
-                CB.Foreground = Brushes.Black
-                CB.Content = fGetNameT(t)
-                mQTTeam.Items.Add(CB)
-            Next
+            mQTTeam = GetTeamCombo()
             .Children.Add(mQTTeam)
             .Children.Add(AddButton("Quick Trade", "", 998, 0, 0, True, False, False, False, 1, False, CInt(glSeasonW.ActualWidth / 12), 1, False, False, False))
         End With
@@ -130,15 +123,8 @@ Module Display_Trading
         If iSide = 1 Then stk = glSeasonW.stk_tradeTo
         stk.Children.Clear()
 
-        Dim CMB As ComboBox = GetNewComboBox()
+        Dim CMB As ComboBox = GetTeamCombo()
         CMB.Margin = New Thickness(fGetMargin(10))
-        CMB.Width = glSeasonW.ActualWidth / 8
-        For t As Integer = 1 To glTeamsDB.Count - 1
-            Dim CB As New ComboBoxItem
-            CB.Foreground = Brushes.Black
-            CB.Content = fGetNameT(t)
-            CMB.Items.Add(CB)
-        Next
         CMB.SelectedIndex = mTeam(iSide) - 1
         CMB.Tag = Format(iSide, "")
         ' Attached after the selection is set, so building the panel does not raise it.
@@ -163,6 +149,21 @@ Module Display_Trading
             stk.Children.Add(BD)
         Next
     End Sub
+
+    ''' <summary>
+    ''' A combo of the season's teams, team t at index t - 1.
+    ''' </summary>
+    Private Function GetTeamCombo() As ComboBox
+        Dim CMB As ComboBox = GetNewComboBox()
+        CMB.Width = glSeasonW.ActualWidth / 8
+        For t As Integer = 1 To glTeamsDB.Count - 1
+            Dim CB As New ComboBoxItem
+            CB.Foreground = Brushes.Black
+            CB.Content = fGetNameT(t)
+            CMB.Items.Add(CB)
+        Next
+        Return CMB
+    End Function
 
     Private Sub TradeTeam_Changed(sender As Object, e As SelectionChangedEventArgs)
         If sender.SelectedIndex < 0 Then Exit Sub
@@ -237,15 +238,7 @@ Module Display_Trading
                     With glBattersDB(b)
                         If .Team = t Then
                             If fOnTeam(.Profile.INJ, t) And fRecord(.UID, t, True) = 0 Then
-                                Dim row As DataRow = DT.NewRow()
-                                row(0) = t : row(1) = .UID
-                                row(2) = fGetNameT(t)
-                                row(3) = Trim(.sName) & ", " & Trim(.cName)
-                                row(4) = Mid("RLB", Math.Max(.Bats, 1), 1)
-                                For k As Integer = 5 To UBound(sHead)
-                                    row(k) = .Stats.Real_T(iStat(k))
-                                Next
-                                DT.Rows.Add(row)
+                                AddTradeRow(DT, t, .UID, Trim(.sName) & ", " & Trim(.cName), Mid("RLB", Math.Max(.Bats, 1), 1), .Stats.Real_T, iStat)
                             End If
                         End If
                     End With
@@ -255,18 +248,10 @@ Module Display_Trading
                     With glPitchersDB(p)
                         If .Team = t Then
                             If fOnTeam(.Profile.INJ, t) Then
-                                Dim row As DataRow = DT.NewRow()
-                                row(0) = t : row(1) = .UID
-                                row(2) = fGetNameT(t)
-                                row(3) = Trim(.sName) & ", " & Trim(.cName)
-                                row(4) = "R"
-                                If .Throws = 2 Then row(4) = "L"
-                                If .Switch Then row(4) = "B"
-                                For k As Integer = 5 To UBound(sHead)
-                                    row(k) = .Stats.Real_T(iStat(k))
-                                    If iStat(k) = 8 Then row(k) = .Stats.Real_T(8) / 3
-                                Next
-                                DT.Rows.Add(row)
+                                Dim sHand As String = "R"
+                                If .Throws = 2 Then sHand = "L"
+                                If .Switch Then sHand = "B"
+                                AddTradeRow(DT, t, .UID, Trim(.sName) & ", " & Trim(.cName), sHand, .Stats.Real_T, iStat)
                             End If
                         End If
                     End With
@@ -288,7 +273,6 @@ Module Display_Trading
             .IsReadOnly = True
             .SelectionMode = DataGridSelectionMode.Single
             .SnapsToDevicePixels = True
-            .ColumnHeaderStyle = .FindResource("TradeColumnHeaderStyle")
             ReDim glData.ColSort(UBound(sHead))
             For k As Integer = 0 To UBound(sHead)
                 glData.ColSort(k) = k
@@ -320,6 +304,23 @@ Module Display_Trading
             .RowHeight = glSeasonW.ActualHeight / 40
             .Visibility = Visibility.Visible
         End With
+    End Sub
+
+    ''' <summary>
+    ''' A grid row for player iUID on team t: his name, hand and the Real_T values of the stat
+    ''' columns (the pitchers' IP, Real_T(8), in whole innings).
+    ''' </summary>
+    Private Sub AddTradeRow(DT As DataTable, t As Integer, iUID As Integer, sName As String, sHand As String, Real_T() As Single, iStat() As Integer)
+        Dim row As DataRow = DT.NewRow()
+        row(0) = t : row(1) = iUID
+        row(2) = fGetNameT(t)
+        row(3) = sName
+        row(4) = sHand
+        For k As Integer = 5 To UBound(iStat)
+            row(k) = Real_T(iStat(k))
+            If mShow = 2 And iStat(k) = 8 Then row(k) = Real_T(8) / 3
+        Next
+        DT.Rows.Add(row)
     End Sub
 
     ''' <summary>

@@ -73,18 +73,10 @@ Module Engine_Strategy_HitandRun
         Dim sKey As String
         Select Case glGame(glData.RTSGame).pitch.Result
             Case Is < 5
-                ShowChartBook("HitandRun", "0204", False, False)
-                glGame(glData.RTSGame).ThisPBP.Fielder(1) = 7
-                GetCommFielder(1)
-                Hit(2, 1)
-                CopyBaseAnim(True)
+                HRHit("0204", 7, 2, 1)
 
             Case 5 To 10
-                ShowChartBook("HitandRun", "0510", False, False)
-                glGame(glData.RTSGame).ThisPBP.Fielder(1) = 9
-                GetCommFielder(1)
-                Hit(1, 1)
-                CopyBaseAnim(True)
+                HRHit("0510", 9, 1, 1)
 
             Case 11, 12
                 ShowChartBook("HitandRun", "1112", False, False)
@@ -153,25 +145,13 @@ Module Engine_Strategy_HitandRun
                 End If
 
             Case 19 To 21
-                ShowChartBook("HitandRun", "1921", False, False)
-                glGame(glData.RTSGame).ThisPBP.Fielder(1) = 8
-                GetCommFielder(1)
-                Hit(1, 1)
-                CopyBaseAnim(True)
+                HRHit("1921", 8, 1, 1)
 
             Case 24 To 28
-                ShowChartBook("HitandRun", "2428", False, False)
-                glGame(glData.RTSGame).ThisPBP.Fielder(1) = 9
-                GetCommFielder(1)
-                Hit(2, 1)
-                CopyBaseAnim(True)
+                HRHit("2428", 9, 2, 1)
 
             Case 29
-                ShowChartBook("HitandRun", "29", False, False)
-                glGame(glData.RTSGame).ThisPBP.Fielder(1) = 8
-                GetCommFielder(1)
-                Hit(4, 0)
-                CopyBaseAnim(True)
+                HRHit("29", 8, 4, 0)
 
             Case 30 To 32
                 ' A foul: the runners go back and the batter stays up.
@@ -215,6 +195,15 @@ Module Engine_Strategy_HitandRun
                     glGame(glData.RTSGame).pitch.NeedReRoll = 802
                 End If
         End Select
+    End Sub
+
+    ''' <summary>A hit on the chart: its chart line, the fielder who plays the ball, Hit(bases, extra).</summary>
+    Private Sub HRHit(sKey As String, iFielder As Integer, iHit As Integer, iXtra As Integer)
+        ShowChartBook("HitandRun", sKey, False, False)
+        glGame(glData.RTSGame).ThisPBP.Fielder(1) = iFielder
+        GetCommFielder(1)
+        Hit(iHit, iXtra)
+        CopyBaseAnim(True)
     End Sub
 
 End Module

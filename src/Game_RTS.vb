@@ -245,7 +245,7 @@ Module Game_RTS
         ' Bring back the view that was open before, chosen by DST.
         If glData.DST = 1 Then
             glSeasonW.sv_replaydaily.Visibility = Visibility.Visible
-        ElseIf glData.DST = 2 Then
+        ElseIf glData.DST = 3 Then
             glSeasonW.sv_TeamTrack.Visibility = Visibility.Visible
         Else
             glSeasonW.sv_schedule.Visibility = Visibility.Visible

@@ -212,128 +212,84 @@ Module Game_Score
         Return Format(iOuts \ 3) & "." & Format(iOuts Mod 3)
     End Function
 
-    Private Function fBat(b As c_BatStats, sCol As String) As Integer
+    ''' <summary>
+    ''' One batting figure after n is added to it (n 0 only reads it); singles (Hits(1)) follow the
+    ''' hits.
+    ''' </summary>
+    Private Function fBat(b As c_BatStats, sCol As String, Optional n As Integer = 0) As Integer
+        Dim v As Integer
         Select Case sCol
-            Case "AB" : Return b.AB(0)
-            Case "R" : Return b.Runs(0)
-            Case "H" : Return b.Hits(0, 0)
-            Case "2B" : Return b.Hits(2, 0)
-            Case "3B" : Return b.Hits(3, 0)
-            Case "HR" : Return b.Hits(4, 0)
-            Case "RBI" : Return b.RBI(0)
-            Case "BB" : Return b.BB(0)
-            Case "IBB" : Return b.IBB(0)
-            Case "SO" : Return b.k(0)
-            Case "HBP" : Return b.HBP(0)
-            Case "SH" : Return b.sH(0)
-            Case "SF" : Return b.sF(0)
-            Case "GDP" : Return b.GDP(0)
-            Case "SB" : Return b.sB(0)
-            Case "CS" : Return b.CS(0)
+            Case "AB" : v = Bump(b.AB(0), n)
+            Case "R" : v = Bump(b.Runs(0), n)
+            Case "H" : v = Bump(b.Hits(0, 0), n)
+            Case "2B" : v = Bump(b.Hits(2, 0), n)
+            Case "3B" : v = Bump(b.Hits(3, 0), n)
+            Case "HR" : v = Bump(b.Hits(4, 0), n)
+            Case "RBI" : v = Bump(b.RBI(0), n)
+            Case "BB" : v = Bump(b.BB(0), n)
+            Case "IBB" : v = Bump(b.IBB(0), n)
+            Case "SO" : v = Bump(b.k(0), n)
+            Case "HBP" : v = Bump(b.HBP(0), n)
+            Case "SH" : v = Bump(b.sH(0), n)
+            Case "SF" : v = Bump(b.sF(0), n)
+            Case "GDP" : v = Bump(b.GDP(0), n)
+            Case "SB" : v = Bump(b.sB(0), n)
+            Case "CS" : v = Bump(b.CS(0), n)
+        End Select
+        If n <> 0 Then b.Hits(1, 0) = b.Hits(0, 0) - b.Hits(2, 0) - b.Hits(3, 0) - b.Hits(4, 0)
+        Return v
+    End Function
+
+    ''' <summary>One pitching figure after n is added to it, as fBat.</summary>
+    Private Function fPitch(p As c_PitchStats, sCol As String, Optional n As Integer = 0) As Integer
+        Dim v As Integer
+        Select Case sCol
+            Case "IP" : v = Bump(p.IP(0), n)
+            Case "H" : v = Bump(p.Hits(0, 0), n)
+            Case "2B" : v = Bump(p.Hits(2, 0), n)
+            Case "3B" : v = Bump(p.Hits(3, 0), n)
+            Case "HR" : v = Bump(p.Hits(4, 0), n)
+            Case "R" : v = Bump(p.r(0), n)
+            Case "ER" : v = Bump(p.eR(0), n)
+            Case "BB" : v = Bump(p.BB(0), n)
+            Case "IBB" : v = Bump(p.IBB(0), n)
+            Case "SO" : v = Bump(p.k(0), n)
+            Case "HBP" : v = Bump(p.HBP(0), n)
+            Case "WP" : v = Bump(p.wp(0), n)
+            Case "BK" : v = Bump(p.Balk(0), n)
+            Case "BF" : v = Bump(p.BF(0), n)
+            Case "W" : v = Bump(p.win, n)
+            Case "L" : v = Bump(p.Lose, n)
+            Case "S" : v = Bump(p.Save, n)
+            Case "HLD" : v = Bump(p.Track_Hold, n)
+            Case "BS" : v = Bump(p.Track_BS, n)
+        End Select
+        If n <> 0 Then p.Hits(1, 0) = p.Hits(0, 0) - p.Hits(2, 0) - p.Hits(3, 0) - p.Hits(4, 0)
+        Return v
+    End Function
+
+    ''' <summary>
+    ''' One fielding figure at position iPos after n is added to it there only (PB, SB and CS
+    ''' against have no position).
+    ''' </summary>
+    Private Function fField(f As c_FieldStats, iPos As Integer, sCol As String, Optional n As Integer = 0) As Integer
+        Select Case sCol
+            Case "INN" : Return Bump(f.Played(iPos), n)
+            Case "PO" : Return Bump(f.PutOut(iPos), n)
+            Case "A" : Return Bump(f.Assist(iPos), n)
+            Case "E" : Return Bump(f.FError(iPos), n)
+            Case "DP" : Return Bump(f.DP(iPos), n)
+            Case "PB" : Return Bump(f.PB, n)
+            Case "SB" : Return Bump(f.sB, n)
+            Case "CS" : Return Bump(f.CS, n)
         End Select
         Return 0
     End Function
 
-    ''' <summary>Adds n to one batting figure; singles (Hits(1)) follow the hits.</summary>
-    Private Sub AddBat(b As c_BatStats, sCol As String, n As Integer)
-        Select Case sCol
-            Case "AB" : b.AB(0) += n
-            Case "R" : b.Runs(0) += n
-            Case "H" : b.Hits(0, 0) += n
-            Case "2B" : b.Hits(2, 0) += n
-            Case "3B" : b.Hits(3, 0) += n
-            Case "HR" : b.Hits(4, 0) += n
-            Case "RBI" : b.RBI(0) += n
-            Case "BB" : b.BB(0) += n
-            Case "IBB" : b.IBB(0) += n
-            Case "SO" : b.k(0) += n
-            Case "HBP" : b.HBP(0) += n
-            Case "SH" : b.sH(0) += n
-            Case "SF" : b.sF(0) += n
-            Case "GDP" : b.GDP(0) += n
-            Case "SB" : b.sB(0) += n
-            Case "CS" : b.CS(0) += n
-        End Select
-        b.Hits(1, 0) = b.Hits(0, 0) - b.Hits(2, 0) - b.Hits(3, 0) - b.Hits(4, 0)
-    End Sub
-
-    Private Function fPitch(p As c_PitchStats, sCol As String) As Integer
-        Select Case sCol
-            Case "IP" : Return p.IP(0)
-            Case "H" : Return p.Hits(0, 0)
-            Case "2B" : Return p.Hits(2, 0)
-            Case "3B" : Return p.Hits(3, 0)
-            Case "HR" : Return p.Hits(4, 0)
-            Case "R" : Return p.r(0)
-            Case "ER" : Return p.eR(0)
-            Case "BB" : Return p.BB(0)
-            Case "IBB" : Return p.IBB(0)
-            Case "SO" : Return p.k(0)
-            Case "HBP" : Return p.HBP(0)
-            Case "WP" : Return p.wp(0)
-            Case "BK" : Return p.Balk(0)
-            Case "BF" : Return p.BF(0)
-            Case "W" : Return p.win
-            Case "L" : Return p.Lose
-            Case "S" : Return p.Save
-            Case "HLD" : Return p.Track_Hold
-            Case "BS" : Return p.Track_BS
-        End Select
-        Return 0
+    Private Function Bump(ByRef x As Integer, n As Integer) As Integer
+        x += n
+        Return x
     End Function
-
-    Private Sub AddPitch(p As c_PitchStats, sCol As String, n As Integer)
-        Select Case sCol
-            Case "IP" : p.IP(0) += n
-            Case "H" : p.Hits(0, 0) += n
-            Case "2B" : p.Hits(2, 0) += n
-            Case "3B" : p.Hits(3, 0) += n
-            Case "HR" : p.Hits(4, 0) += n
-            Case "R" : p.r(0) += n
-            Case "ER" : p.eR(0) += n
-            Case "BB" : p.BB(0) += n
-            Case "IBB" : p.IBB(0) += n
-            Case "SO" : p.k(0) += n
-            Case "HBP" : p.HBP(0) += n
-            Case "WP" : p.wp(0) += n
-            Case "BK" : p.Balk(0) += n
-            Case "BF" : p.BF(0) += n
-            Case "W" : p.win += n
-            Case "L" : p.Lose += n
-            Case "S" : p.Save += n
-            Case "HLD" : p.Track_Hold += n
-            Case "BS" : p.Track_BS += n
-        End Select
-        p.Hits(1, 0) = p.Hits(0, 0) - p.Hits(2, 0) - p.Hits(3, 0) - p.Hits(4, 0)
-    End Sub
-
-    Private Function fField(f As c_FieldStats, iPos As Integer, sCol As String) As Integer
-        Select Case sCol
-            Case "INN" : Return f.Played(iPos)
-            Case "PO" : Return f.PutOut(iPos)
-            Case "A" : Return f.Assist(iPos)
-            Case "E" : Return f.FError(iPos)
-            Case "DP" : Return f.DP(iPos)
-            Case "PB" : Return f.PB
-            Case "SB" : Return f.sB
-            Case "CS" : Return f.CS
-        End Select
-        Return 0
-    End Function
-
-    ''' <summary>Adds n at position iPos only (PB, SB and CS against have no position).</summary>
-    Private Sub AddField(f As c_FieldStats, iPos As Integer, sCol As String, n As Integer)
-        Select Case sCol
-            Case "INN" : f.Played(iPos) += n
-            Case "PO" : f.PutOut(iPos) += n
-            Case "A" : f.Assist(iPos) += n
-            Case "E" : f.FError(iPos) += n
-            Case "DP" : f.DP(iPos) += n
-            Case "PB" : f.PB += n
-            Case "SB" : f.sB += n
-            Case "CS" : f.CS += n
-        End Select
-    End Sub
 
     ''' <summary>
     ''' Cells marked "?": line score (L), team LOB and DP (T), batting figures (B), a name (N)
@@ -364,8 +320,8 @@ Module Game_Score
                 Case "B"
                     Dim b As c_BatStats = .BatStats(Val(s(2)))
                     If fBat(b, s(3)) + n < 0 Then Exit Sub
-                    AddBat(b, s(3), n)
-                    AddBat(.BatStats(0), s(3), n)
+                    fBat(b, s(3), n)
+                    fBat(.BatStats(0), s(3), n)
                 Case "N"
                     mSubTeam = t
                     mSubLine = Val(s(2))
@@ -402,12 +358,12 @@ Module Game_Score
                     Dim f As c_FieldStats = .BatStats(Val(s(2))).Field
                     Dim iPos As Integer = Val(s(3))
                     If fField(f, iPos, s(4)) + n < 0 Then Exit Sub
-                    AddField(f, iPos, s(4), n)
-                    AddField(.BatStats(0).Field, iPos, s(4), n)
+                    fField(f, iPos, s(4), n)
+                    fField(.BatStats(0).Field, iPos, s(4), n)
                     If iPos > 0 Then
-                        AddField(f, 0, s(4), n)
+                        fField(f, 0, s(4), n)
                         ' The team's DP(0) counts double plays, not fielders; the line score sets it.
-                        If s(4) <> "DP" Then AddField(.BatStats(0).Field, 0, s(4), n)
+                        If s(4) <> "DP" Then fField(.BatStats(0).Field, 0, s(4), n)
                         AddScorePos(f, iPos)
                     End If
                     ShowScoreFielding()
@@ -432,8 +388,8 @@ Module Game_Score
                 Case Else
                     If fPitch(p, s(2)) + n < 0 Then Exit Sub
             End Select
-            AddPitch(p, s(2), n)
-            AddPitch(.PitchStats(0), s(2), n)
+            fPitch(p, s(2), n)
+            fPitch(.PitchStats(0), s(2), n)
         End With
         ShowScoreLines()
     End Sub
@@ -778,10 +734,10 @@ Module Game_Score
     Private Sub AddScorePlayed(t As Integer, i As Integer, iPos As Integer, iOuts As Integer)
         If i = 0 Then Exit Sub
         With glGA(glData.RTSGame).Team(t)
-            AddField(.BatStats(i).Field, iPos, "INN", iOuts)
-            AddField(.BatStats(i).Field, 0, "INN", iOuts)
-            AddField(.BatStats(0).Field, iPos, "INN", iOuts)
-            AddField(.BatStats(0).Field, 0, "INN", iOuts)
+            fField(.BatStats(i).Field, iPos, "INN", iOuts)
+            fField(.BatStats(i).Field, 0, "INN", iOuts)
+            fField(.BatStats(0).Field, iPos, "INN", iOuts)
+            fField(.BatStats(0).Field, 0, "INN", iOuts)
         End With
     End Sub
 

@@ -178,9 +178,9 @@ Module Internet_General
     ''' <summary>
     ''' Sends the starting pitcher and lineup of the team this copy manages, once a game:
     ''' "#PITCHER:pitcher:slot" and "#LINEUP:" with the nine lineup entries and then the nine field
-    ''' entries of Starters, separated by commas. Game setup (PlayBall) calls it online and goes on
-    ''' only when glInternet.StartingLU holds the other lineup; ReceiveInternetLineup calls PlayBall
-    ''' again when that lineup comes later.
+    ''' entries of Starters, separated by commas. Game setup (PlayBall) calls it online, and on the
+    ''' server goes on only when glInternet.StartingLU holds the other lineup; ReceiveInternetLineup
+    ''' calls PlayBall again when that lineup comes later.
     ''' </summary>
     Public Sub SendInternetLineup()
         If mLineupSent Then Exit Sub

@@ -206,7 +206,7 @@ Module Print_PlayerB
                                          "Batting 1st*" & "Batting 2nd*" & "Batting 3rd*" & "Batting 4th*" &
                                          "Batting 5th*" & "Batting 6th*" & "Batting 7th*" & "Batting 8th*" & "Batting 9th", "*")
                         mSplit = iSplits(r)
-                    ElseIf r < 18 + glTeamsDB.Count - 1 Then
+                    ElseIf r < 18 + glTeamsDB.Count Then
                         ' Opponent row 19 uses glTeamSort(1), row 20 uses glTeamSort(2), and so
                         ' on.
                         mSplit = fGetNameT(glTeamSort(r - 18), False)

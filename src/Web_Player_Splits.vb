@@ -8,10 +8,11 @@ Imports System.IO
 ''' </summary>
 Module Web_Player_Splits
 
-    Private Const BAT_HEAD As String = "G*PA*AB*R*H*2B*3B*HR*RBI*SB*CS*BB*IBB*SO*SH*SF*HBP*BA*OBP*SLG*OPS"
-    Private Const BAT_DATA As String = "003025004005006007008009010011012013021014019020022015016017024"
-    Private Const PITCH_HEAD As String = "W*L*S*ERA*G*GS*CG*IP*H*R*ER*HR*BB*IBB*SO*HBP*BF*WHIP"
-    Private Const PITCH_DATA As String = "003004010022005006008011012013014015016017018019021023"
+    ' The player page's columns, shared with the player screen (Display_Player_Screen).
+    Friend Const BAT_HEAD As String = "G*PA*AB*R*H*2B*3B*HR*RBI*SB*CS*BB*IBB*SO*SH*SF*HBP*BA*OBP*SLG*OPS"
+    Friend Const BAT_DATA As String = "003025004005006007008009010011012013021014019020022015016017024"
+    Friend Const PITCH_HEAD As String = "W*L*S*ERA*G*GS*CG*IP*H*R*ER*HR*BB*IBB*SO*HBP*BF*WHIP"
+    Friend Const PITCH_DATA As String = "003004010022005006008011012013014015016017018019021023"
     Private Const FIELD_HEAD As String = "G*PO*A*E*DP*PCT*GS*INN*RF9"
     Private Const FIELD_DATA As String = "004005006007008009010011013"
     Private Const CATCH_HEAD As String = "G*PO*A*E*DP*PCT*GS*INN*RF9*PB*SB*CS"
@@ -19,76 +20,74 @@ Module Web_Player_Splits
 
     ''' <summary>
     ''' The batting splits of glData.PID's page, from GetBatterSplits (run by the caller before
-    ''' WebPlayer): month, starter or substitute, game outcome, batting order, opponent, ballpark.
+    ''' WebPlayer).
     ''' </summary>
     Public Sub Web_SplitsB(SR As StreamWriter)
-        Dim sSplits() As String = Split("Mar/Apr*May*June*July*August*Sep/Oct*Starter*Sub*Win*Loss*" &
-                                        "Batting 1st*Batting 2nd*Batting 3rd*Batting 4th*Batting 5th*" &
-                                        "Batting 6th*Batting 7th*Batting 8th*Batting 9th", "*")
+        WebSplits(SR, "BATTING SPLITS", BAT_HEAD, BAT_DATA, 1)
+    End Sub
+
+    ''' <summary>
+    ''' The pitching splits of glData.PID's page, from GetPitcherSplits (run by the caller before
+    ''' WebPlayer).
+    ''' </summary>
+    Public Sub Web_SplitsP(SR As StreamWriter)
+        WebSplits(SR, "PITCHING SPLITS", PITCH_HEAD, PITCH_DATA, 2)
+    End Sub
+
+    Private Sub WebSplits(SR As StreamWriter, sTitle As String, sHead As String, sData As String, sType As Integer)
         SR.WriteLine("&nbsp;")
-        SR.WriteLine("<p " & fClassName("header_player") & ">BATTING SPLITS</p>")
-        WebSplitHead(SR, "", BAT_HEAD)
+        SR.WriteLine("<p " & fClassName("header_player") & ">" & sTitle & "</p>")
+        WebSplitHead(SR, "", sHead)
         For r As Integer = 0 To glSplits.Count - 1
-            Select Case r
-                Case 0 : WebSplitGroup(SR, "Month", BAT_HEAD)
-                Case 6 : WebSplitGroup(SR, "Starter or Substitute", BAT_HEAD)
-                Case 8 : WebSplitGroup(SR, "Game Outcome for Team", BAT_HEAD)
-                Case 10 : WebSplitGroup(SR, "Batting Order Position", BAT_HEAD)
-                Case 19 : WebSplitGroup(SR, "Opponent", BAT_HEAD)
-                Case 18 + glTeamsDB.Count : WebSplitGroup(SR, "Ballpark", BAT_HEAD)
-            End Select
-            ' Splits without a plate appearance are left out.
-            If glSplits(r).Data(25) > 0 Then
-                Dim sSplit As String
-                If r < 19 Then
-                    sSplit = sSplits(r)
-                ElseIf r < 18 + glTeamsDB.Count Then
-                    sSplit = fGetNameT(glTeamSort(r - 18), False)
-                Else
-                    sSplit = Trim(glParkDB(glSplits(r).Data(0)).PName(0))
-                End If
-                WebSplitLine(SR, sSplit, glSplits(r).Data, BAT_DATA, 1, False)
-            End If
+            Dim sGroup As String = ""
+            Dim sSplit As String = fSplitLabel(r, sType = 2, sGroup)
+            If sGroup <> "" Then WebSplitGroup(SR, sGroup, sHead)
+            If sSplit <> "" Then WebSplitLine(SR, sSplit, glSplits(r).Data, sData, sType, False)
         Next
         SR.WriteLine("</tbody>")
         SR.WriteLine("</table>")
     End Sub
 
     ''' <summary>
-    ''' The pitching splits of glData.PID's page, from GetPitcherSplits (run by the caller before
-    ''' WebPlayer). Slot 0 holds his games for the home side, slot 1 for the visitors (a log line's
-    ''' Data(53) is the side, 0 the visitors, and the split is 1 minus it).
+    ''' Row r of glSplits (bPitch: as GetPitcherSplits fills it, else as GetBatterSplits does):
+    ''' sGroup gets the heading of the group the row opens ("" inside a group), and the row's label
+    ''' is returned, or "" for a row without a plate appearance (batting) or a game (pitching),
+    ''' which is left out. The fixed rows come first, then a row an opponent in glTeamSort order,
+    ''' then a row a ballpark (its glParkDB index in Data(0)). Pitching row 0 holds his games for
+    ''' the home side, row 1 for the visitors (a log line's Data(53) is the side, 0 the visitors,
+    ''' and the row is 1 minus it).
     ''' </summary>
-    Public Sub Web_SplitsP(SR As StreamWriter)
-        Dim sSplits() As String = Split("Home*Away*Mar/Apr*May*June*July*August*Sep/Oct*Starter*Reliever*Win*Loss*No Decision", "*")
-        SR.WriteLine("&nbsp;")
-        SR.WriteLine("<p " & fClassName("header_player") & ">PITCHING SPLITS</p>")
-        WebSplitHead(SR, "", PITCH_HEAD)
-        For r As Integer = 0 To glSplits.Count - 1
+    Friend Function fSplitLabel(ByVal r As Integer, ByVal bPitch As Boolean, ByRef sGroup As String) As String
+        Dim iOpp As Integer = 19, iUsed As Integer = 25
+        Dim sFixed As String = "Mar/Apr*May*June*July*August*Sep/Oct*Starter*Sub*Win*Loss*" &
+                               "Batting 1st*Batting 2nd*Batting 3rd*Batting 4th*Batting 5th*" &
+                               "Batting 6th*Batting 7th*Batting 8th*Batting 9th"
+        sGroup = ""
+        If bPitch Then
+            iOpp = 13 : iUsed = 5
+            sFixed = "Home*Away*Mar/Apr*May*June*July*August*Sep/Oct*Starter*Reliever*Win*Loss*No Decision"
             Select Case r
-                Case 0 : WebSplitGroup(SR, "Home or Away", PITCH_HEAD)
-                Case 2 : WebSplitGroup(SR, "Month", PITCH_HEAD)
-                Case 8 : WebSplitGroup(SR, "Starter or Reliever", PITCH_HEAD)
-                Case 10 : WebSplitGroup(SR, "Decision", PITCH_HEAD)
-                Case 13 : WebSplitGroup(SR, "Opponent", PITCH_HEAD)
-                Case 12 + glTeamsDB.Count : WebSplitGroup(SR, "Ballpark", PITCH_HEAD)
+                Case 0 : sGroup = "Home or Away"
+                Case 2 : sGroup = "Month"
+                Case 8 : sGroup = "Starter or Reliever"
+                Case 10 : sGroup = "Decision"
             End Select
-            ' Splits without a game are left out.
-            If glSplits(r).Data(5) > 0 Then
-                Dim sSplit As String
-                If r < 13 Then
-                    sSplit = sSplits(r)
-                ElseIf r < 12 + glTeamsDB.Count Then
-                    sSplit = fGetNameT(glTeamSort(r - 12), False)
-                Else
-                    sSplit = Trim(glParkDB(glSplits(r).Data(0)).PName(0))
-                End If
-                WebSplitLine(SR, sSplit, glSplits(r).Data, PITCH_DATA, 2, False)
-            End If
-        Next
-        SR.WriteLine("</tbody>")
-        SR.WriteLine("</table>")
-    End Sub
+        Else
+            Select Case r
+                Case 0 : sGroup = "Month"
+                Case 6 : sGroup = "Starter or Substitute"
+                Case 8 : sGroup = "Game Outcome for Team"
+                Case 10 : sGroup = "Batting Order Position"
+            End Select
+        End If
+        If r = iOpp Then sGroup = "Opponent"
+        If r = iOpp - 1 + glTeamsDB.Count Then sGroup = "Ballpark"
+
+        If glSplits(r).Data(iUsed) <= 0 Then Return ""
+        If r < iOpp Then Return Split(sFixed, "*")(r)
+        If r < iOpp - 1 + glTeamsDB.Count Then Return fGetNameT(glTeamSort(r - iOpp + 1), False)
+        Return Trim(glParkDB(glSplits(r).Data(0)).PName(0))
+    End Function
 
     ''' <summary>
     ''' A team page's table (sType 1 batting, 2 pitching, 3 fielding at glRep.FPos) of the players
