@@ -1,5 +1,3 @@
-Imports System.Drawing
-
 Module Print_Boxscore
 	Private mPage As Int32 = 0
 	Private mPrintWidth As Int32

@@ -1,5 +1,3 @@
-Imports System.Drawing
-
 Module Print_General
     Private mFont As String = "Arial"
 
