@@ -63,6 +63,13 @@ Public Class FilesTests
     End Sub
 
     <Fact>
+    Public Sub AMissingTableLeavesWhatWasLoaded()
+        Dim loaded As Object = Table("kept")
+        LSBinary(loaded, mDir & "GenericPC.re4", True)
+        Assert.Equal({"kept"}, CType(loaded, Collection(Of String)).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub RestoreUnzipsTheSeasonOverTheOldFiles()
         Dim sZip As String = mDir & "1953.zip"
         File.WriteAllText(mDir & "Misc.re4", "new")

@@ -56,6 +56,21 @@ Public Class InternetTests
     End Sub
 
     <Fact>
+    Public Sub ACallThatFindsNoServerFailsWithoutALink()
+        Using c As New Client(FreeEndPoint())
+            c.Connect(False, False)
+            Dim sw As Stopwatch = Stopwatch.StartNew()
+            While c.Failed = "" And sw.ElapsedMilliseconds < 5000
+                Thread.Sleep(10)
+            End While
+            Assert.NotEqual("", c.Failed)
+            Assert.False(c.Connected)
+            c.Send("#CLOSE")
+            Assert.Null(c.Receive())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ACopyThatFindsNoServerWaitsForTheOther()
         Dim ep As IPEndPoint = FreeEndPoint()
         Using first As New Client(ep), second As New Client(ep)
