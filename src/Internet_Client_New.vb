@@ -7,6 +7,7 @@ Module Internet_Client_New
 
 	Private mPort As Integer
 	Private mIPAddress As String
+	Private mChat As TextBox
 	Public Sub ClientScreen()
 		If glUserOptions.SlideShow = True Then StopSlideShow()
 		glData.Lock = True
@@ -112,6 +113,15 @@ Module Internet_Client_New
             newgrid.Background = Brushes.Transparent
             Dim lbl As String = "Connecting...."
             AddGridTB(newgrid, lbl, Brushes.Black, 0, 0, "CB", 12, 1, 2, "", "")
+            ' A chat line for the other copy (Internet_SendChat).
+            mChat = New TextBox With {.Margin = New Thickness(3),
+                .Width = glSeasonW.ActualWidth / 3,
+                .TextAlignment = TextAlignment.Left,
+                .HorizontalAlignment = HorizontalAlignment.Center,
+                .FontSize = GetFontSize(11, False)}
+            Grid.SetRow(mChat, 1)
+            newgrid.Children.Add(mChat)
+            newgrid.Children.Add(AddInternetButton("Send", 5, 2, 0, False, False))
         End With
 
         DisposeAll(_ServerOrClient)
@@ -124,6 +134,16 @@ Module Internet_Client_New
 
         _ServerOrClient = _TheClient
         Client_Connect()
+    End Sub
+    ''' <summary>
+    ''' Sends the chat line and shows it here. InternetData keeps a #CHAT message only up to its
+    ''' next '#' or ':', so the line goes without them.
+    ''' </summary>
+    Public Sub Internet_SendChat()
+        Dim sText As String = Replace(Replace(mChat.Text, "#", " "), ":", " ")
+        SendMessage("#CHAT:" & sText)
+        AddToChat(sText)
+        mChat.Text = ""
     End Sub
     Public Sub Internet_StopConnecting()
         StartSlideShow()

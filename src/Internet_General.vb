@@ -79,7 +79,7 @@ Module Internet_General
     End Sub
 
     ''' <summary>
-    ''' A button of the connect screen: type 4 connects, type 2 cancels.
+    ''' A button of the connect screen: type 4 connects, type 2 cancels, type 5 sends the chat line.
     ''' </summary>
     Public Function AddInternetButton(ByVal Text As String, ByVal Type As Integer, ByVal iRow As Integer, ByVal iCol As Integer, ByVal bRed As Boolean, ByVal bBlack As Boolean) As Border
         Dim bdr As Border = AddPrintButton(Text, 0, iRow, iCol, bRed, bBlack)
@@ -89,6 +89,8 @@ Module Internet_General
                 AddHandler bdr.Child.MouseDown, AddressOf Internet_Connect
             Case 2
                 AddHandler bdr.Child.MouseDown, AddressOf Internet_CloseClient
+            Case 5
+                AddHandler bdr.Child.MouseDown, AddressOf Internet_SendChat
         End Select
         Return bdr
     End Function
