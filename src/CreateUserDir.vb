@@ -67,6 +67,7 @@ Module CreateUserDir
         CreateDir(glUserPath & "\Pool")
         CreateDir(glUserPath & "\Teams")
         CreateDir(glUserPath & "\ParkDescriptions")
+        CreateDir(glUserPath & "\Downloads")
 
 
         Mouse.OverrideCursor = Cursors.Wait

@@ -96,6 +96,7 @@ Module m_Startup_InitialLoad
             CreateDir(glUserPath & "\Pool")
             CreateDir(glUserPath & "\Teams")
             CreateDir(glUserPath & "\ParkDescriptions")
+            CreateDir(glUserPath & "\Downloads")
             iCount = 6
             SetInternet()
 

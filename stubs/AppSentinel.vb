@@ -14,7 +14,6 @@ Public Class AppSentinel
     Public Property RegistrySubkey As String = ""
     Public ReadOnly Property EvaluationID As String = ""
     Public ReadOnly Property MachineID As String = ""
-    Public ReadOnly Property Registered As Boolean = False
 
     ''' <summary>Asks the licence service; this stand-in always refuses.</summary>
     Public Function CheckRegistration() As Boolean

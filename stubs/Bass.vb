@@ -1,6 +1,8 @@
 ' Stand-in for Bass.Net (Un4seen.Bass), the BASS audio library: sound output is a device, so this
 ' plays nothing. It keeps the state the program reads back: a stream handle for a file that exists
-' (0 and an error code for one that does not), playing / paused / stopped, and freed.
+' (0 and an error code for one that does not), playing / paused / stopped, and freed. As nothing
+' plays, a stream made without BASS_SAMPLE_LOOP has ended as soon as it is played; a looped one
+' plays until it is stopped.
 Namespace Un4seen.Bass
     Public Enum BASSFlag
         BASS_DEFAULT = 0
@@ -15,7 +17,6 @@ Namespace Un4seen.Bass
     Public Enum BASSActive
         BASS_ACTIVE_STOPPED = 0
         BASS_ACTIVE_PLAYING = 1
-        BASS_ACTIVE_STALLED = 2
         BASS_ACTIVE_PAUSED = 3
     End Enum
 
@@ -40,7 +41,7 @@ Namespace Un4seen.Bass
 
     Public NotInheritable Class Bass
         Private Shared ReadOnly Streams As New Dictionary(Of Integer, BASSActive)
-        Private Shared ReadOnly Volumes As New Dictionary(Of Integer, Single)
+        Private Shared ReadOnly Looped As New HashSet(Of Integer)
         Private Shared NextHandle As Integer = 1
         Private Shared Initialised As Boolean
         Private Shared LastError As BASSError = BASSError.BASS_OK
@@ -70,7 +71,7 @@ Namespace Un4seen.Bass
         Public Shared Function BASS_Free() As Boolean
             If Not Initialised Then Return Fail(BASSError.BASS_ERROR_INIT)
             Streams.Clear()
-            Volumes.Clear()
+            Looped.Clear()
             Initialised = False
             LastError = BASSError.BASS_OK
             Return True
@@ -82,7 +83,7 @@ Namespace Un4seen.Bass
             Dim handle As Integer = NextHandle
             NextHandle += 1
             Streams(handle) = BASSActive.BASS_ACTIVE_STOPPED
-            Volumes(handle) = 1.0F
+            If flags.HasFlag(BASSFlag.BASS_SAMPLE_LOOP) Then Looped.Add(handle)
             LastError = BASSError.BASS_OK
             Return handle
         End Function
@@ -90,13 +91,13 @@ Namespace Un4seen.Bass
         Public Shared Function BASS_StreamFree(handle As Integer) As Boolean
             If Not Known(handle) Then Return False
             Streams.Remove(handle)
-            Volumes.Remove(handle)
+            Looped.Remove(handle)
             Return True
         End Function
 
         Public Shared Function BASS_ChannelPlay(handle As Integer, restart As Boolean) As Boolean
             If Not Known(handle) Then Return False
-            Streams(handle) = BASSActive.BASS_ACTIVE_PLAYING
+            Streams(handle) = If(Looped.Contains(handle), BASSActive.BASS_ACTIVE_PLAYING, BASSActive.BASS_ACTIVE_STOPPED)
             Return True
         End Function
 
@@ -121,7 +122,6 @@ Namespace Un4seen.Bass
         Public Shared Function BASS_ChannelSetAttribute(handle As Integer, attrib As BASSAttribute, value As Single) As Boolean
             If Not Known(handle) Then Return False
             If value < 0 Then Return Fail(BASSError.BASS_ERROR_ILLPARAM)
-            Volumes(handle) = value
             Return True
         End Function
 
@@ -129,10 +129,4 @@ Namespace Un4seen.Bass
             Return LastError
         End Function
     End Class
-End Namespace
-
-Namespace Un4seen.Bass.Misc
-    ' Imported by Sounds_Commercials.vb; none of its members are used.
-    Friend Module MiscNamespace
-    End Module
 End Namespace

@@ -12,10 +12,6 @@ Public Class MTRandom
         init_genrand(If(bRandomize, CUInt(Environment.TickCount And &H7FFFFFFF), 5489UI))
     End Sub
 
-    Public Sub New(seed As UInteger)
-        init_genrand(seed)
-    End Sub
-
     Private Sub init_genrand(s As UInteger)
         mt(0) = s
         For i As Integer = 1 To N - 1
@@ -25,7 +21,7 @@ Public Class MTRandom
     End Sub
 
     ''' <summary>Next 32-bit value of the MT19937 sequence.</summary>
-    Public Function genrand_int32() As UInteger
+    Private Function genrand_int32() As UInteger
         Dim y As UInteger
         If mti >= N Then
             For kk As Integer = 0 To N - 1

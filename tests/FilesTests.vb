@@ -71,16 +71,19 @@ Public Class FilesTests
 
     <Fact>
     Public Sub RestoreUnzipsTheSeasonOverTheOldFiles()
+        ' Backed up as ZipSeason does: the season folder itself, so its files sit at the zip's root.
+        Dim sSeason As String = mDir & "Seasons" & Path.DirectorySeparatorChar & "1953"
+        Dim sFile As String = sSeason & Path.DirectorySeparatorChar & "Misc.re4"
+        Directory.CreateDirectory(sSeason)
+        File.WriteAllText(sFile, "new")
         Dim sZip As String = mDir & "1953.zip"
-        File.WriteAllText(mDir & "Misc.re4", "new")
         Using z As New ZipFile()
-            z.AddFile(mDir & "Misc.re4", "1953")
+            z.AddDirectory(sSeason)
             z.Save(sZip)
         End Using
-        Dim sSeasons As String = mDir & "Seasons" & Path.DirectorySeparatorChar
-        Directory.CreateDirectory(sSeasons & "1953")
-        File.WriteAllText(sSeasons & "1953" & Path.DirectorySeparatorChar & "Misc.re4", "old")
-        Display_MainScreen.UnZipFile(sZip, sSeasons)
-        Assert.Equal("new", File.ReadAllText(sSeasons & "1953" & Path.DirectorySeparatorChar & "Misc.re4"))
+        File.WriteAllText(sFile, "old")
+        ' Restored as b_restore does: into Seasons\<name>.
+        Display_MainScreen.UnZipFile(sZip, sSeason)
+        Assert.Equal("new", File.ReadAllText(sFile))
     End Sub
 End Class

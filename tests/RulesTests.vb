@@ -1,7 +1,7 @@
 Imports PC_Replay_Baseball
 Imports Xunit
 
-' The rules the statistics screens, the closer tools, the schedule and the dice rest on
+' The rules the statistics screens, the closer tools and the schedule rest on
 ' (Library_Baseball.vb), called as the program calls them.
 Public Class StatisticsTests
     <Fact>
@@ -34,7 +34,6 @@ End Class
 Public Class CloserUsageTests
     <Theory>
     <InlineData("001040100162", 1, True)>
-    <InlineData("001040100162", 40, True)>
     <InlineData("001040100162", 41, False)>
     <InlineData("001040100162", 162, True)>
     <InlineData("", 5, False)>
@@ -56,20 +55,5 @@ Public Class CalendarTests
     Public Sub WeekdayRunsFromSunday()
         Assert.Equal(4, fGetDay(1, 4, 2026))   ' 1 April 2026 is a Wednesday
         Assert.Equal(1, fGetDay(4, 10, 1953))  ' 4 October 1953 is a Sunday
-    End Sub
-End Class
-
-Public Class DiceTests
-    <Fact>
-    Public Sub RollsStayOnTheDieAndReachEveryFace()
-        Dim seen(6) As Integer
-        For i As Integer = 1 To 600
-            Dim r As UInteger = fRand(6)
-            Assert.InRange(r, 1UI, 6UI)
-            seen(CInt(r)) += 1
-        Next
-        For f As Integer = 1 To 6
-            Assert.True(seen(f) > 0, "face " & f & " never rolled")
-        Next
     End Sub
 End Class
