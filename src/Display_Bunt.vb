@@ -38,9 +38,11 @@ Module Display_Bunt
     ''' <summary>
     ''' The bunt chart for the bunt type chosen and the batter's bunt rating: one row for each two
     ''' dice total (2 to 12), read from glBunt the way ActualBunt reads it. Once the dice are rolled
-    ''' the other rows are faded.
+    ''' the other rows are faded. iDice puts the dice of the step under the chart, as ShowBuntUmp
+    ''' does: 1 the fielder die a bunt called at the start of a pitch rolls (Needed 1), 2 the two
+    ''' dice ActualBunt reads (Needed 39), shown as rolled once both are set; 0 none.
     ''' </summary>
-    Public Sub ShowBunt()
+    Public Sub ShowBunt(Optional ByVal iDice As Integer = 0)
         If glGame(glData.RTSGame).Auto Then Exit Sub
         ClearFieldTable()
 
@@ -57,7 +59,7 @@ Module Display_Bunt
         End If
 
         Dim sTitle() As String = {"", "Bunt for Hit", "Sacrifice", "Squeeze"}
-        Dim myGrid As Grid = NewChart(12, sTitle(iType))
+        Dim myGrid As Grid = NewChart(If(iDice > 0, 14, 12), sTitle(iType))
 
         For q As Integer = 1 To 11
             Dim iResult As Integer = glBunt(iType, q, iCol)
@@ -72,6 +74,25 @@ Module Display_Bunt
             If iRoll > 0 And iRoll <> q + 1 Then ETC = "="
             AddChartRow(myGrid, q, Format(q + 1, ""), BackColour, fBuntText(iResult), ETC)
         Next
+
+        If iDice > 0 Then
+            Dim CellHeight As Single = glSeasonW.ActualHeight / 50
+            Dim DiceStk As New StackPanel
+            DiceStk.Orientation = Orientation.Horizontal
+            DiceStk.Height = CellHeight * 2
+            DiceStk.HorizontalAlignment = HorizontalAlignment.Center
+            Grid.SetRow(DiceStk, 12)
+            Grid.SetRowSpan(DiceStk, 2)
+            Grid.SetColumnSpan(DiceStk, 2)
+            If iDice = 1 Then
+                SetABDice(DiceStk, CellHeight * 1.8, True, False)
+                If glGame(glData.RTSGame).Dice.FielderDie > 0 Then SetFinalDice(glGame(glData.RTSGame).Dice.FielderDie, 0, 0, 0, True)
+            Else
+                SetARAWDice(DiceStk, CellHeight * 1.8, True)
+                If iRoll > 0 Then SetFinalDice(glGame(glData.RTSGame).Dice.Dice_Other(1), glGame(glData.RTSGame).Dice.Dice_Other(2), 0, 0, True)
+            End If
+            myGrid.Children.Add(DiceStk)
+        End If
 
         PlaceChart(myGrid, 1.02)
     End Sub

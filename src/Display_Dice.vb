@@ -481,7 +481,7 @@ Module Display_Dice
                 ShowPitchOptions()
             ElseIf glGame(glData.RTSGame).ThisPBP.Bunt Then
                 Game_Control.ShowEmergency()
-                ShowBunt()
+                ShowBunt(1)
             Else
                 ShowStartofPitchOptions()
             End If

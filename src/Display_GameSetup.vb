@@ -42,6 +42,8 @@ Module Display_GameSetup
     Public Sub InitializeGameSetup()
         If glRTS.InProgress Then
             If glGA.Count <= glData.RTSGame Then
+                glSeasonW.stk_gamesetupmenu.Children.Clear()
+                glSeasonW.g_setup_body.Children.Clear()
                 MsgBox("A game simulcast is under way: resume it from the schedule.")
                 Exit Sub
             End If
@@ -355,7 +357,7 @@ Module Display_GameSetup
     Public Sub CancelGameSetup()
         If glRTS.InProgress Then
             For glData.RTSGame = 0 To glGA.Count - 1
-                KillGame()
+                If Not glScheduleDB(glGA(glData.RTSGame).id).inProgress Then KillGame()
             Next
             glRTS = New c_RTSDB
             AddAPButtons()

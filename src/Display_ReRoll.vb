@@ -113,7 +113,7 @@ Module Display_ReRoll
                     ' When the game is not automatic, RollNum is rebuilt from the bunt rating
                     ' alone, which drops the +1 added above.
                     RollNum = 1 + (fGetBatterBunt() - 1) * 2
-                    ShowBunt()
+                    ShowBunt(2)
                 End If
 
                 glGame(glData.RTSGame).Needed = 39

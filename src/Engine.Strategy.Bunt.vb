@@ -32,7 +32,7 @@ Module Engine_Strategy_Bunt
         End If
         If glGame(glData.RTSGame).Auto = False Then
             sSpots = 1 + (fGetBatterBunt() - 1) * 2
-            ShowBunt()
+            ShowBunt(2)
         End If
         glGame(glData.RTSGame).ThisPBP.PitchResult = glGame(glData.RTSGame).pitch.Result
         BuntIt()
