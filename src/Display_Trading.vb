@@ -125,7 +125,7 @@ Module Display_Trading
 
         Dim CMB As ComboBox = GetTeamCombo()
         CMB.Margin = New Thickness(fGetMargin(10))
-        CMB.SelectedIndex = mTeam(iSide) - 1
+        CMB.SelectedIndex = mTeam(iSide)
         CMB.Tag = Format(iSide, "")
         ' Attached after the selection is set, so building the panel does not raise it.
         AddHandler CMB.SelectionChanged, AddressOf TradeTeam_Changed
@@ -151,15 +151,17 @@ Module Display_Trading
     End Sub
 
     ''' <summary>
-    ''' A combo of the season's teams, team t at index t - 1.
+    ''' A combo of the season's teams, team t at index t; index 0 is team 0, the unattached
+    ''' players (as Display_Import adds them).
     ''' </summary>
     Private Function GetTeamCombo() As ComboBox
         Dim CMB As ComboBox = GetNewComboBox()
         CMB.Width = glSeasonW.ActualWidth / 8
-        For t As Integer = 1 To glTeamsDB.Count - 1
+        For t As Integer = 0 To glTeamsDB.Count - 1
             Dim CB As New ComboBoxItem
             CB.Foreground = Brushes.Black
             CB.Content = fGetNameT(t)
+            If t = 0 Then CB.Content = "Unattached"
             CMB.Items.Add(CB)
         Next
         Return CMB
@@ -168,7 +170,7 @@ Module Display_Trading
     Private Sub TradeTeam_Changed(sender As Object, e As SelectionChangedEventArgs)
         If sender.SelectedIndex < 0 Then Exit Sub
         Dim iSide As Integer = Val(sender.Tag)
-        mTeam(iSide) = sender.SelectedIndex + 1
+        mTeam(iSide) = sender.SelectedIndex
         mPick(iSide).Clear()
         ShowTradeSide(iSide)
         ShowTradeGrid()
@@ -314,6 +316,7 @@ Module Display_Trading
         Dim row As DataRow = DT.NewRow()
         row(0) = t : row(1) = iUID
         row(2) = fGetNameT(t)
+        If t = 0 Then row(2) = "Unattached"
         row(3) = sName
         row(4) = sHand
         For k As Integer = 5 To UBound(iStat)
@@ -324,10 +327,10 @@ Module Display_Trading
     End Sub
 
     ''' <summary>
-    ''' Button 997: each side's players go to the other team.
+    ''' Button 997: each side's players go to the other team. No player goes to team 0.
     ''' </summary>
     Public Sub TradeMe(sender As Object, e As RoutedEventArgs)
-        If mPick(0).Count = 0 Or mPick(1).Count = 0 Or mTeam(0) = mTeam(1) Then Exit Sub
+        If mPick(0).Count = 0 Or mPick(1).Count = 0 Or mTeam(0) = mTeam(1) Or mTeam(0) = 0 Or mTeam(1) = 0 Then Exit Sub
         Mouse.OverrideCursor = Cursors.Wait
         For Each iUID As Integer In mPick(0)
             MovePlayer(iUID, mTeam(0), mTeam(1))
@@ -339,14 +342,15 @@ Module Display_Trading
     End Sub
 
     ''' <summary>
-    ''' Button 998: the player selected in the grid goes to the team in the quick trade combo.
+    ''' Button 998: the player selected in the grid goes to the team in the quick trade combo
+    ''' (an unattached player joins it this way; none goes to team 0).
     ''' </summary>
     Public Sub QuickTrade(sender As Object, e As RoutedEventArgs)
         Dim R As DataRowView = TryCast(glSeasonW.dg_Trade.SelectedItem, DataRowView)
-        If R Is Nothing Or mQTTeam.SelectedIndex < 0 Then Exit Sub
+        If R Is Nothing Or mQTTeam.SelectedIndex < 1 Then Exit Sub
         Dim iUID As Integer = R("UID")
         Dim iFrom As Integer = R("TeamID")
-        Dim iTo As Integer = mQTTeam.SelectedIndex + 1
+        Dim iTo As Integer = mQTTeam.SelectedIndex
         If iTo = iFrom Then Exit Sub
         Mouse.OverrideCursor = Cursors.Wait
         MovePlayer(iUID, iFrom, iTo)
@@ -354,7 +358,7 @@ Module Display_Trading
     End Sub
 
     Private Sub FinishTrade(iTeam1 As Integer, iTeam2 As Integer)
-        SetRotations(iTeam1)
+        If iTeam1 > 0 Then SetRotations(iTeam1)
         SetRotations(iTeam2)
         LoadSaveSeason(False)
         mPick(0).Clear()
@@ -372,19 +376,9 @@ Module Display_Trading
         Dim iOld(1), iNew(1) As Integer
 
         ' Trade rows need a batter record (SetInj reads glBattersDB(Bat)). A pitcher with no
-        ' batting record on the team moves his own record instead, as MakeTrades moves players.
-        If fRecord(iUID, iFrom, False) = 0 Then
-            Dim p As Integer = fRecord(iUID, iFrom, True)
-            glPitchersDB(p).Team = iTo
-            For i As Integer = 0 To 5
-                If glUIDDB(iUID).ReverseID_PT(i) = iFrom Then
-                    glUIDDB(iUID).ReverseID_PT(i) = iTo
-                    Exit For
-                End If
-            Next
-            SetTradeInj(glPitchersDB(p).Profile.INJ, iTo, 0, True)
-            Exit Sub
-        End If
+        ' batting record on the team, and an unattached player (team 0), move their own records
+        ' instead, as MakeTrades moves players, with no trade row.
+        Dim bOwn As Boolean = fRecord(iUID, iFrom, False) = 0 Or iFrom = 0
 
         For k As Integer = 0 To 1
             ' k = 0 the batter record, k = 1 the pitcher record.
@@ -399,6 +393,20 @@ Module Display_Trading
 
             iOld(k) = fRecord(iUID, iFrom, k = 1)
             If iOld(k) = 0 Then Continue For
+            If bOwn Then
+                ' The record's team-list entry for iFrom (for team 0 it may be the first free
+                ' entry, as Display_Import gives none) now names iTo and the record.
+                DB(iOld(k)).Team = iTo
+                For i As Integer = 0 To 5
+                    If RT(i) = iFrom Then
+                        RT(i) = iTo
+                        RID(i) = iOld(k)
+                        Exit For
+                    End If
+                Next
+                SetTradeInj(DB(iOld(k)).Profile.INJ, iTo, 0, True)
+                Continue For
+            End If
             iNew(k) = fRecord(iUID, iTo, k = 1)
             Dim bNew As Boolean = (iNew(k) = 0)
             If bNew Then
@@ -420,15 +428,24 @@ Module Display_Trading
             DB(iNew(k)).Active = 1
             SetTradeInj(DB(iNew(k)).Profile.INJ, iTo, 0, bNew)
         Next
+        If bOwn Then Exit Sub
 
         AddTrade(iOld(0), iOld(1), iFrom, 0, iUID)
         AddTrade(iNew(0), iNew(1), iTo, 1, iUID)
     End Sub
 
     ''' <summary>
-    ''' The record of player iUID on team iTeam, from the UID's team lists (0 = none).
+    ''' The record of player iUID on team iTeam, from the UID's team lists (0 = none). On team 0
+    ''' (unattached) it is found by its Team field, as an imported player has no list entry.
     ''' </summary>
     Private Function fRecord(iUID As Integer, iTeam As Integer, bPitcher As Boolean) As Integer
+        If iTeam = 0 Then
+            For r As Integer = 1 To If(bPitcher, glPitchersDB.Count, glBattersDB.Count) - 1
+                If bPitcher AndAlso glPitchersDB(r).UID = iUID AndAlso glPitchersDB(r).Team = 0 Then Return r
+                If Not bPitcher AndAlso glBattersDB(r).UID = iUID AndAlso glBattersDB(r).Team = 0 Then Return r
+            Next
+            Return 0
+        End If
         For i As Integer = 0 To 5
             If bPitcher Then
                 If glUIDDB(iUID).ReverseID_PT(i) = iTeam Then Return glUIDDB(iUID).ReverseID_PID(i)
