@@ -104,13 +104,16 @@ Module Library_Screens
     ''' Appends a blank batter for a player that the commissioner's file has and this season does
     ''' not. The row gets its id, the team passed, sized profile arrays, a streak row and its own
     ''' UID entry (with the UID's log rows), as Display_Import.ImportBatter gives an imported
-    ''' batter; MakeTrades then sets its teams.
+    ''' batter; MakeTrades then sets its teams. The file does not carry Games (the games of the
+    ''' player's real team, which MakeTrades divides by), so the row takes the season's own, from
+    ''' the season's first batter.
     ''' </summary>
     Public Sub AddNewBatterToDB(iTeam As Integer)
         glBattersDB.Add(New c_BattersDB)
         With glBattersDB(glBattersDB.Count - 1)
             .id = glBattersDB.Count - 1
             .Team = iTeam
+            .Games = glBattersDB(1).Games
             .Stats = New c_BatStatsPlayerDB
             For i As Integer = 0 To 9
                 .Fielding(i) = New c_FieldPlayerDB
@@ -127,7 +130,7 @@ Module Library_Screens
     ''' <summary>
     ''' Appends a blank pitcher in the same way, with the profile arrays Display_Import.ImportPitcher
     ''' sizes. The pitcher takes the UID (and so the log rows) of the last batter appended, as an
-    ''' imported pitcher does.
+    ''' imported pitcher does, and the Games of the season's first pitcher.
     ''' </summary>
     Public Sub AddNewPitcherToDB(iTeam As Integer)
         glPitchersDB.Add(New c_PitchersDB)
@@ -138,6 +141,7 @@ Module Library_Screens
             ReDim .Profile.INJ(202, 1)
             .id = glPitchersDB.Count - 1
             .Team = iTeam
+            .Games = glPitchersDB(1).Games
             .UID = glBattersDB(glBattersDB.Count - 1).UID
         End With
     End Sub

@@ -250,15 +250,15 @@ Module Web_Boxscore
                         If glGA(glData.RTSGame).Over Then
                             strCheck = ""
                             If nID = glGA(glData.RTSGame).Team(team_no).wp Then
-                                ' When IP(1) is 1, the win is labelled BW instead of W. The record
-                                ' comes from the schedule entry, not from PS.
-                                If PS.IP(1) = 1 Then strCheck = " (BW, " Else strCheck = " (W, "
+                                ' After a blown save (Track_BS) the win is labelled BW instead of W.
+                                ' The record comes from the schedule entry, not from PS.
+                                If PS.Track_BS = 1 Then strCheck = " (BW, " Else strCheck = " (W, "
                                 strCheck = strCheck & Format(glScheduleDB(glGA(glData.RTSGame).id).WPWin) & "-" & Format(glScheduleDB(glGA(glData.RTSGame).id).WPLoss)
                                 strCheck = strCheck & ")"
                                 nP = nP & strCheck
                             End If
                             If nID = glGA(glData.RTSGame).Team(team_no).LP Then
-                                If PS.IP(1) = 1 Then strCheck = " (BL, " Else strCheck = " (L, "
+                                If PS.Track_BS = 1 Then strCheck = " (BL, " Else strCheck = " (L, "
                                 strCheck = strCheck & Format(glScheduleDB(glGA(glData.RTSGame).id).LPWin) & "-" & Format(glScheduleDB(glGA(glData.RTSGame).id).LPLoss)
                                 strCheck = strCheck & ")"
                                 nP = nP & strCheck
@@ -269,16 +269,16 @@ Module Web_Boxscore
                                 strCheck = strCheck & ")"
                                 nP = nP & strCheck
                             End If
-                            If PS.IP(1) = 1 And nID <> glGA(glData.RTSGame).Team(team_no).LP Then
-                                ' The number shown is BS(1) + 1, so the stored count is taken not
-                                ' to include this game. The losing pitcher never gets the BS tag.
-                                strCheck = " (BS, " & Format(PS.BS(1) + 1) & ")"
+                            If PS.Track_BS = 1 And nID <> glGA(glData.RTSGame).Team(team_no).LP Then
+                                ' The number shown is Track_BS_Cum + 1, so the stored count is taken
+                                ' not to include this game. The losing pitcher never gets the BS tag.
+                                strCheck = " (BS, " & Format(PS.Track_BS_Cum + 1) & ")"
                                 nP = nP & strCheck
                             End If
-                            If PS.Hold(1) = 1 And PS.IP(1) = 0 And nID <> glGA(glData.RTSGame).Team(team_no).LP And nID <> glGA(glData.RTSGame).Team(team_no).wp And nID <> glGA(glData.RTSGame).Team(team_no).sP Then
-                                ' A hold is credited only when IP(1) is 0 and the pitcher is not
-                                ' the W, L or S pitcher. The count shown is Hold(1) + 1.
-                                strCheck = strCheck & " (H, " & Format(PS.Hold(1) + 1) & ")"
+                            If PS.Track_Hold = 1 And PS.Track_BS = 0 And nID <> glGA(glData.RTSGame).Team(team_no).LP And nID <> glGA(glData.RTSGame).Team(team_no).wp And nID <> glGA(glData.RTSGame).Team(team_no).sP Then
+                                ' A hold is credited only without a blown save and when the pitcher
+                                ' is not the W, L or S pitcher. The count shown is Track_Hold_Cum + 1.
+                                strCheck = strCheck & " (H, " & Format(PS.Track_Hold_Cum + 1) & ")"
                                 nP = nP & strCheck
                             End If
 

@@ -20,8 +20,6 @@ Friend Class c_PitchStats
     Public k(2) As Integer
     Public wp(2) As Integer
     Public HBP(2) As Integer
-    Public Hold(2) As Integer
-    Public BS(2) As Integer
     ''' <summary>
     ''' win, Save and Lose are single Integers and are not split like the counters above.
     ''' </summary>
