@@ -161,6 +161,8 @@ Module Display_Draft
             Dim cbi As ComboBoxItem
             Dim season As Integer = 0
 
+            ' The handler is taken off while the list is rebuilt, so clearing it loads no season.
+            RemoveHandler .cmbDraftYear.SelectionChanged, AddressOf DraftYear_Changed
             .cmbDraftYear.Items.Clear
 
             .FontSize = GetFontSize(12, False)
@@ -181,7 +183,37 @@ Module Display_Draft
             .cmbDraftYear.IsEnabled = True
             ' Starts with no season selected, so the user has to choose one.
             .cmbDraftYear.SelectedIndex = -1
+            AddHandler .cmbDraftYear.SelectionChanged, AddressOf DraftYear_Changed
         End With
+
+    End Sub
+    ''' <summary>
+    ''' The chosen season is loaded as a draft season. A draft saved in its Draft.re4 carries on;
+    ''' otherwise a new draft is set up with one entry per team (index 0 a placeholder) and no
+    ''' order yet, and the set-up screen is shown.
+    ''' </summary>
+    Private Sub DraftYear_Changed(sender As Object, e As SelectionChangedEventArgs)
+
+        e.Handled = True
+        glYear = glSeasons(Val(CType(glSeasonW.cmbDraftYear.SelectedItem, ComboBoxItem).Tag))
+
+        ' LoadSaveSeason leaves glDraft as it was when the season holds no Draft.re4.
+        glDraft = New c_Draft
+        LoadSaveSeason(True, True)
+
+        DisplayDraftHeader()
+
+        If glDraft.Started Then
+            ShowMainDraft()
+        Else
+            ' 162 games as SingleTeamDraft sets; the AI Usage Target box changes it.
+            glDraft.AI_Games = 162
+            For Team As Integer = 0 To glTeamsDB.Count - 1
+                glDraft.Teams.Add(New c_DraftAI)
+            Next Team
+            SetDraftStart()
+            ShowDraftStart()
+        End If
 
     End Sub
     Public Sub DisplayDraftHeader()

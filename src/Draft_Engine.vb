@@ -111,7 +111,7 @@ Module Draft_Engine
                 ' into a number with Val.
                 rb.Tag = Format(usageCount)
                 rb.GroupName = "DraftUsage"
-                rb.IsChecked = (glDraft.Type = usageCount)
+                rb.IsChecked = (mUsage = usageCount)
                 AddHandler rb.Checked, AddressOf Draft_Usage_Checked
                 Grid.SetRow(rb, 3 + usageCount)
                 grd.Children.Add(rb)
