@@ -68,7 +68,7 @@ Module Display_Player_Screen
     End Sub
 
     ''' <summary>
-    ''' The players who are or were with team iT, in surname order, from index 1.
+    ''' The players who are or were with team iT (team 0: the unattached ones), in surname order, from index 1.
     ''' </summary>
     Private Function fGetTeamPlayers(ByVal iT As Integer) As Integer()
         Dim bIn(glUIDDB.Count - 1) As Boolean
@@ -80,7 +80,7 @@ Module Display_Player_Screen
         Next
         For u As Integer = 1 To glUIDDB.Count - 1
             For k As Integer = 0 To 5
-                If glUIDDB(u).TeamBT(k) = iT Or glUIDDB(u).TeamPT(k) = iT Then bIn(u) = True
+                If iT > 0 And (glUIDDB(u).TeamBT(k) = iT Or glUIDDB(u).TeamPT(k) = iT) Then bIn(u) = True
             Next
         Next
 
@@ -143,7 +143,7 @@ Module Display_Player_Screen
 
     ''' <summary>
     ''' The header bar in the team's colours: photo, name (with the nickname of the bio), team and
-    ''' positions, and the team logo.
+    ''' positions, the team logo and the print icon.
     ''' </summary>
     Public Sub ShowPlayerHeader()
         Dim g As Grid = glSeasonW.g_Player_Header
@@ -172,6 +172,23 @@ Module Display_Player_Screen
             Dim sLogo As String = fGetTeamLogo(iT)
             If sLogo <> "" Then AddGridImage(glUserPath & "pictures\logos\" & sLogo, g, 0, 2, 2, 1, False, glSeasonW.ActualHeight / 15, "R")
         End If
+
+        Dim imgPrint As New Image
+        imgPrint.Source = New System.Windows.Media.Imaging.BitmapImage(New System.Uri(glPath & "pictures\icons\print.png"))
+        imgPrint.Margin = New Thickness(2, 2, 10, 2)
+        imgPrint.MaxHeight = glSeasonW.ActualHeight / 18
+        imgPrint.HorizontalAlignment = HorizontalAlignment.Right
+        Grid.SetColumn(imgPrint, 1) : Grid.SetRowSpan(imgPrint, 2)
+        AddHandler imgPrint.MouseDown, AddressOf Player_Print
+        g.Children.Add(imgPrint)
+    End Sub
+
+    ''' <summary>
+    ''' The header's print icon: the print dialog's player branch (batting and pitching reports).
+    ''' </summary>
+    Public Sub Player_Print(sender As Object, e As MouseButtonEventArgs)
+        e.Handled = True
+        QueryPrintScorecard(False, False, True)
     End Sub
 
     ''' <summary>

@@ -137,6 +137,10 @@ Module Display_Team
             .imgTeamPrint.Opacity = 1
             .imgTeamPrint.Visibility = Windows.Visibility.Visible
             .imgTeamPrint.MaxHeight = .bdrTeam.Height
+            ' The header is redrawn on every team screen, so the handlers are removed first and
+            ' one click runs each once.
+            RemoveHandler .imgTeamHTML.MouseDown, AddressOf HTML_Team.Team_HTML
+            RemoveHandler .imgTeamPrint.MouseDown, AddressOf Team_Print
             AddHandler .imgTeamHTML.MouseDown, AddressOf HTML_Team.Team_HTML
             AddHandler .imgTeamPrint.MouseDown, AddressOf Team_Print
 
@@ -1182,6 +1186,7 @@ Module Display_Team
         Dim Ho As Int32
         Dim K As Boolean
         Dim ok As Boolean
+        Dim Str As Int32
         Select Case iWhich
             Case 1
                 S = glTStatsB(iTeam).Data(iStat, 0, 0)

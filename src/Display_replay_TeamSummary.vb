@@ -1733,9 +1733,10 @@ Module Display_replay_teamSummary
 
         iUID = sHigh.UID
         ' If the highlight has no UID, the first pitcher is used. If both are 0, the result is
-        ' Nothing, so the whole line is empty and not just the names.
+        ' Nothing, so the whole line is empty and not just the names; a triple play (type 31)
+        ' names no player and goes on.
         If iUID = 0 Then iUID = sHigh.Pitchers(1)
-        If iUID = 0 Then Exit Function
+        If iUID = 0 And sHigh.Type <> 31 Then Exit Function
 
         ' Type 31 skips the player-name placeholders.
         If sHigh.Type <> 31 Then

@@ -245,9 +245,10 @@ Module Print_Dialogs
                 Dim bOK(1) As Boolean
                 Dim i As Integer
                 ' Both scans start at index 1, so entry 0 of each list is never matched.
-                ' Data(2,0,0) is compared with glData.Team and Data(1,0,0) with glData.PID.
+                ' Data(2,0,0) is compared with the player screen's glData.PlayerTeam and Data(1,0,0)
+                ' with glData.PID.
                 For i = 1 To glPTStatsB.Count - 1
-                    If glPTStatsB(i).Data(2, 0, 0) = glData.Team Then
+                    If glPTStatsB(i).Data(2, 0, 0) = glData.PlayerTeam Then
                         If glData.PID = glPTStatsB(i).Data(1, 0, 0) Then
                             bOK(0) = True
                             Exit For
@@ -255,7 +256,7 @@ Module Print_Dialogs
                     End If
                 Next i
                 For i = 1 To glPTStatsP.Count - 1
-                    If glPTStatsP(i).Data(2, 0, 0) = glData.Team Then
+                    If glPTStatsP(i).Data(2, 0, 0) = glData.PlayerTeam Then
                         If glData.PID = glPTStatsP(i).Data(1, 0, 0) Then
                             ' This runs while the dialog is being built, once at most because of
                             ' Exit For, and only when a pitching row matches.
@@ -267,9 +268,13 @@ Module Print_Dialogs
                     End If
                 Next i
 
-                ' The report choices appear only when the player is in both lists. Otherwise the
-                ' dialog shows just the title and buttons.
+                ' The report choices appear only when the player is in both lists, both unticked.
+                ' Otherwise the dialog shows just the title and buttons and prints the one report
+                ' he has.
+                mPPrint(0) = bOK(0) And Not bOK(1)
+                mPPrint(1) = bOK(1) And Not bOK(0)
                 If bOK(0) And bOK(1) Then
+                    AddGridRow(grd, CInt(glSeasonW.ActualHeight / 30))
                     chk.SetValue(Grid.RowProperty, 3)
                     chk.SetValue(Grid.ColumnSpanProperty, 2)
                     chk.Foreground = Brushes.Black

@@ -135,9 +135,9 @@ Module Print_PlayerB
                 i = i + 1
                 Dim iRow As Integer
                 For iRow = 1 To glBattersDB.Count - 1
-                    ' The real season line comes from the record for the current team. If none
-                    ' matches, mStatsP still holds the replay numbers.
-                    If glBattersDB(iRow).UID = glData.PID And glBattersDB(iRow).Team = glData.Team Then
+                    ' The real season line comes from the record for the player screen's team. If
+                    ' none matches, mStatsP still holds the replay numbers.
+                    If glBattersDB(iRow).UID = glData.PID And glBattersDB(iRow).Team = glData.PlayerTeam Then
                         bbtDB = glBattersDB(iRow)
                         For pl = 1 To 30
                             mStatsP(pl) = bbtDB.Stats.Real_S(pl)

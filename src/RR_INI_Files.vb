@@ -52,9 +52,9 @@ Module RR_INI_Files
 
         iPID = sHigh.UID
         ' If there is no player UID, the first pitcher is used. If both are 0, the result is
-        ' Nothing.
+        ' Nothing, except for a triple play (type 31), which names no player.
         If iPID = 0 Then iPID = sHigh.Pitchers(1)
-        If iPID = 0 Then Exit Function
+        If iPID = 0 And sHigh.type <> 31 Then Exit Function
 
         If sHigh.type <> 31 Then
             sLName = Trim(glUIDDB(iPID).sName)

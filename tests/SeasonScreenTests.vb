@@ -1,0 +1,43 @@
+Imports System.IO
+Imports PC_Replay_Baseball
+Imports Xunit
+
+' The paper headlines: RR_INI_Files.fGetWeekly_INI reads a section of the shipped data\web\RR.xml
+' as the daily paper and the weekly ask for it. The team tracking reads RRT.xml the same way
+' (Display_replay_TeamSummary.fGetTeam_INI, which cannot load under Mono), so that file is read
+' through the same reader here.
+Public Class HeadlineTests
+    Implements IDisposable
+
+    Private ReadOnly mDir As String = Path.Combine(Path.GetTempPath(), "rbb_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+
+    ' Every section Display_Replay_Daily, RR_Weekly and Display_replay_TeamSummary look up.
+    Private Shared ReadOnly Sections() As String = {
+        "Perfect_H", "Hit0_H", "Hit0C_H", "TP_H", "Cycle_H", "GSWO_H", "Hit_H", "Hit1_H", "RBI_H", "HR_H", "K12_H", "D_H", "T_H",
+        "GSWO", "Perfect", "Hit0-Win", "Hit0-Lose", "Hit0Comb-Win", "Hit0Comb-Lose", "Hit1-Win", "Hit1-Lose",
+        "Cycle-Win", "Cycle-Lose", "Hit-Win", "Hit-Lose", "RBI-Win", "RBI-Lose", "HR-Win", "HR-Lose", "K-Win", "K-Lose",
+        "Double-Win", "Double-Lose", "Triple-Win", "Triple-Lose", "Hit0-Break", "Hit0Comb-Break", "Hit1-Break"}
+
+    Public Sub New()
+        Directory.CreateDirectory(mDir)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(mDir, True)
+    End Sub
+
+    <Theory>
+    <InlineData("RR.xml")>
+    <InlineData("RRT.xml")>
+    Public Sub EverySectionTheScreensAskForHasAHeadline(ByVal sFile As String)
+        ' The program joins glPath & "data\web\RR.xml"; here that is one file name in mDir.
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "web", sFile), mDir & "data\web\RR.xml")
+        glPath = mDir
+        For Each s As String In Sections
+            Dim t As String = fGetWeekly_INI(s, New c_HighlightsDB, True)
+            Assert.False(String.IsNullOrWhiteSpace(t), s)
+            Assert.False(t.StartsWith("["), s)
+        Next
+        Assert.Equal("*PLAYER FULL NAME* Pitches a Perfect Game", fGetWeekly_INI("Perfect_H", New c_HighlightsDB, True))
+    End Sub
+End Class
