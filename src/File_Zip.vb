@@ -214,8 +214,6 @@ Module File_Zip
 		sFile = glUserOptions.Admin_Import & "\" & glYear & "_Batting.dat"
 		fs = New IO.FileStream(sFile, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
 		strm = New IO.StreamReader(fs)
-		iCount = 0
-		iLastMonTeam = -1
 		iBT = Val(strm.ReadLine)
 		glSeasonOptions.CommishEMail = strm.ReadLine               ' Added 4.51.7.7
 		For iIndex = 1 To iBT
@@ -256,6 +254,8 @@ Module File_Zip
 				End If
 			Next
 
+			iCount = 0
+			iLastMonTeam = -1
 			For iTemp = 1 To glScheduleDB.Count - 1
 				If glScheduleDB(iTemp).Team(0) = iTC Or glScheduleDB(iTemp).Team(1) = iTC Then
 					iCount = iCount + 1

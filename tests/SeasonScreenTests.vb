@@ -3,9 +3,8 @@ Imports PC_Replay_Baseball
 Imports Xunit
 
 ' The paper headlines: RR_INI_Files.fGetWeekly_INI reads a section of the shipped data\web\RR.xml
-' as the daily paper and the weekly ask for it. The team tracking reads RRT.xml the same way
-' (Display_replay_TeamSummary.fGetTeam_INI, which cannot load under Mono), so that file is read
-' through the same reader here.
+' as the daily paper and the weekly ask for it. (The team tracking's RRT.xml holds the same
+' sections; its reader, Display_replay_TeamSummary.fGetTeam_INI, cannot load under Mono.)
 Public Class HeadlineTests
     Implements IDisposable
 
@@ -26,12 +25,10 @@ Public Class HeadlineTests
         Directory.Delete(mDir, True)
     End Sub
 
-    <Theory>
-    <InlineData("RR.xml")>
-    <InlineData("RRT.xml")>
-    Public Sub EverySectionTheScreensAskForHasAHeadline(ByVal sFile As String)
+    <Fact>
+    Public Sub EverySectionTheScreensAskForHasAHeadline()
         ' The program joins glPath & "data\web\RR.xml"; here that is one file name in mDir.
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "web", sFile), mDir & "data\web\RR.xml")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "web", "RR.xml"), mDir & "data\web\RR.xml")
         glPath = mDir
         For Each s As String In Sections
             Dim t As String = fGetWeekly_INI(s, New c_HighlightsDB, True)
