@@ -6,9 +6,9 @@ Module m_Def_Globals
     Public glYear As String = ""
     Public glSeasons As New Collection(Of String)
     Public glSeasonStatus As New Collection(Of Boolean)
-    Public glBattersDB As New Collection(Of c_BattersDB)
-    Public glPitchersDB As New Collection(Of c_PitchersDB)
-    Public glTeamsDB As New Collection(Of c_TeamsDB)
+    Public glBattersDB As New ObservableCollection(Of c_BattersDB)
+    Public glPitchersDB As New ObservableCollection(Of c_PitchersDB)
+    Public glTeamsDB As New ObservableCollection(Of c_TeamsDB)
     Public glScheduleDB As New Collection(Of c_ScheduleDB)
     Public glUIDDB As New Collection(Of c_UIDDB)
     Public glParkDB As New Collection(Of c_BallParkDB)
@@ -70,7 +70,7 @@ Module m_Def_Globals
     Public glPlayoff As New c_PlayoffsDB
     Public glDraft As New c_Draft
     Public glST As New c_SingleTeam
-    Public glTradesDB As New Collection(Of c_TransactionsDB)
+    Public glTradesDB As New ObservableCollection(Of c_TransactionsDB)
     Public glAI As New c_AI
     Public glAIPHSituations As New Collection(Of c_AIPHSituation)
     Public glAIOptions As New c_AIOptions
