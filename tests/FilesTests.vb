@@ -7,17 +7,7 @@ Imports Xunit
 ' How the program stores its tables (Library_AllProjects.LSxml / LSBinary) and restores a season
 ' backup (Display_MainScreen.UnZipFile).
 Public Class FilesTests
-    Implements IDisposable
-
-    Private ReadOnly mDir As String = Path.Combine(Path.GetTempPath(), "rbb_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
-
-    Public Sub New()
-        Directory.CreateDirectory(mDir)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Directory.Delete(mDir, True)
-    End Sub
+    Inherits TempFolderTest
 
     Private Shared Function Table(ParamArray rows() As String) As Collection(Of String)
         Return New Collection(Of String)(rows.ToList())

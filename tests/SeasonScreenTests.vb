@@ -6,9 +6,7 @@ Imports Xunit
 ' as the daily paper and the weekly ask for it. (The team tracking's RRT.xml holds the same
 ' sections; its reader, Display_replay_TeamSummary.fGetTeam_INI, cannot load under Mono.)
 Public Class HeadlineTests
-    Implements IDisposable
-
-    Private ReadOnly mDir As String = Path.Combine(Path.GetTempPath(), "rbb_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+    Inherits TempFolderTest
 
     ' Every section Display_Replay_Daily, RR_Weekly and Display_replay_TeamSummary look up.
     Private Shared ReadOnly Sections() As String = {
@@ -16,14 +14,6 @@ Public Class HeadlineTests
         "GSWO", "Perfect", "Hit0-Win", "Hit0-Lose", "Hit0Comb-Win", "Hit0Comb-Lose", "Hit1-Win", "Hit1-Lose",
         "Cycle-Win", "Cycle-Lose", "Hit-Win", "Hit-Lose", "RBI-Win", "RBI-Lose", "HR-Win", "HR-Lose", "K-Win", "K-Lose",
         "Double-Win", "Double-Lose", "Triple-Win", "Triple-Lose", "Hit0-Break", "Hit0Comb-Break", "Hit1-Break"}
-
-    Public Sub New()
-        Directory.CreateDirectory(mDir)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Directory.Delete(mDir, True)
-    End Sub
 
     <Fact>
     Public Sub EverySectionTheScreensAskForHasAHeadline()

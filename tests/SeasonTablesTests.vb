@@ -4,25 +4,12 @@ Imports System.IO
 Imports PC_Replay_Baseball
 Imports Xunit
 
-' glUserPath is one global that this file and FilesTests set: the test classes run one at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ' A season the program saved (file_LoadSaveSeason.LoadSaveSeason writes glBattersDB, glPitchersDB,
 ' glTeamsDB and glTradesDB) is read by Create_AddTeam.AddTeamtoSeason, which Create Season,
 ' Create Post-season and Exhibition call. m_Def_Globals cannot load under Mono (its WPF-typed
 ' fields), so each table is made of the type its global is declared with, read by reflection.
 Public Class SeasonTablesTests
-    Implements IDisposable
-
-    Private ReadOnly mDir As String = Path.Combine(Path.GetTempPath(), "rbb_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
-
-    Public Sub New()
-        Directory.CreateDirectory(mDir)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Directory.Delete(mDir, True)
-    End Sub
+    Inherits TempFolderTest
 
     Private Shared Function SavedTable(sGlobal As String, row As Object) As Object
         Dim t As Type = GetType(c_TeamsDB).Assembly.GetType("PC_Replay_Baseball.m_Def_Globals").GetField(sGlobal).FieldType
