@@ -77,13 +77,7 @@ Module Display_Bunt
 
         If iDice > 0 Then
             Dim CellHeight As Single = glSeasonW.ActualHeight / 50
-            Dim DiceStk As New StackPanel
-            DiceStk.Orientation = Orientation.Horizontal
-            DiceStk.Height = CellHeight * 2
-            DiceStk.HorizontalAlignment = HorizontalAlignment.Center
-            Grid.SetRow(DiceStk, 12)
-            Grid.SetRowSpan(DiceStk, 2)
-            Grid.SetColumnSpan(DiceStk, 2)
+            Dim DiceStk As StackPanel = NewDiceRow(myGrid, 12, CellHeight)
             If iDice = 1 Then
                 SetABDice(DiceStk, CellHeight * 1.8, True, False)
                 If glGame(glData.RTSGame).Dice.FielderDie > 0 Then SetFinalDice(glGame(glData.RTSGame).Dice.FielderDie, 0, 0, 0, True)
@@ -91,7 +85,6 @@ Module Display_Bunt
                 SetARAWDice(DiceStk, CellHeight * 1.8, True)
                 If iRoll > 0 Then SetFinalDice(glGame(glData.RTSGame).Dice.Dice_Other(1), glGame(glData.RTSGame).Dice.Dice_Other(2), 0, 0, True)
             End If
-            myGrid.Children.Add(DiceStk)
         End If
 
         PlaceChart(myGrid, 1.02)
@@ -130,15 +123,7 @@ Module Display_Bunt
         Next
 
         If bReRoll Then
-            Dim DiceStk As New StackPanel
-            DiceStk.Orientation = Orientation.Horizontal
-            DiceStk.Height = CellHeight * 2
-            DiceStk.HorizontalAlignment = HorizontalAlignment.Center
-            Grid.SetRow(DiceStk, 7)
-            Grid.SetRowSpan(DiceStk, 2)
-            Grid.SetColumnSpan(DiceStk, 2)
-            SetABDice(DiceStk, CellHeight * 1.8, True, False)
-            myGrid.Children.Add(DiceStk)
+            SetABDice(NewDiceRow(myGrid, 7, CellHeight), CellHeight * 1.8, True, False)
             If RollNum > 0 Then SetFinalDice(RollNum, 0, 0, 0, True)
         End If
 
@@ -146,6 +131,21 @@ Module Display_Bunt
         PlaceChart(myGrid, 2.1)
         mUmp = myGrid
     End Sub
+
+    ''' <summary>
+    ''' The row of dice to roll under a chart: two rows high from iRow, across both columns.
+    ''' </summary>
+    Private Function NewDiceRow(myGrid As Grid, iRow As Integer, CellHeight As Single) As StackPanel
+        Dim DiceStk As New StackPanel
+        DiceStk.Orientation = Orientation.Horizontal
+        DiceStk.Height = CellHeight * 2
+        DiceStk.HorizontalAlignment = HorizontalAlignment.Center
+        Grid.SetRow(DiceStk, iRow)
+        Grid.SetRowSpan(DiceStk, 2)
+        Grid.SetColumnSpan(DiceStk, 2)
+        myGrid.Children.Add(DiceStk)
+        Return DiceStk
+    End Function
 
     ''' <summary>A white chart of nRows rows, its title over the roll and result columns.</summary>
     Private Function NewChart(nRows As Integer, sTitle As String) As Grid
