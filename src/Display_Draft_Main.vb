@@ -36,6 +36,10 @@ Module Display_Draft_Main
         glSeasonW.g_Draft_Setup.Visibility = Visibility.Collapsed
         glSeasonW.dp_mnumain.Visibility = Visibility.Collapsed
 
+        ' A double click on a row of the player grid chooses that player.
+        RemoveHandler glSeasonW.dg_Draft.MouseDoubleClick, AddressOf DraftGrid_DoubleClick
+        AddHandler glSeasonW.dg_Draft.MouseDoubleClick, AddressOf DraftGrid_DoubleClick
+
         ShowLeftPanel() 'Show teams in order of draft and AI status
         GetDraftFilterB() 'Get batter list
         ShowTopPanel() 'Show buttons and players on screen
@@ -761,6 +765,22 @@ Module Display_Draft_Main
 
         e.handled = True
         glDraft.LastPicked = 0
+        UpdateBorder(False)
+
+    End Sub
+    ''' <summary>
+    ''' Chooses the player on the double-clicked row for a human team on the clock. Table row k was
+    ''' built from glSplitStatsSort(k + 1), so the row's place in the table, not on screen, gives
+    ''' the player. Filters 0 to 13 (C to CL) give the roles 2 to 15 that Draft_AI uses; L/R, FB
+    ''' and GB are no role.
+    ''' </summary>
+    Private Sub DraftGrid_DoubleClick(sender As Object, e As MouseButtonEventArgs)
+
+        If glDraft.Over Or glDraft.Teams(glDraft.Order(glDraft.Pick)).AI Then Return
+        Dim R As DataRowView = TryCast(glSeasonW.dg_Draft.SelectedItem, DataRowView)
+        If R Is Nothing Then Return
+        glDraft.LastPicked = glSplitStatsSort(R.Row.Table.Rows.IndexOf(R.Row) + 1)
+        glDraft.DraftRole = If(mFilter < 14, mFilter + 2, 0)
         UpdateBorder(False)
 
     End Sub
