@@ -84,6 +84,37 @@ Partial Public Class w_Season
         ShowTeamMenu()
     End Sub
 
+    ''' <summary>
+    ''' AddTeamCombo raises NoNo while it rebuilds the list, so only the user's choice changes
+    ''' team. Each item's Tag is a team ID; the team is shown again on the tab it is on.
+    ''' </summary>
+    Private Sub TeamCombo_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles cmbTTeam.SelectionChanged
+        If glData.NoNo Or cmbTTeam.SelectedItem Is Nothing Then Exit Sub
+        glData.Team = Val(CType(cmbTTeam.SelectedItem, ComboBoxItem).Tag)
+        DisplayTeam(glData.TeamMenu)
+    End Sub
+
+    ''' <summary>
+    ''' The availability cells lead: the names take their vertical offset and the dates their
+    ''' horizontal one. The cells lose room to their own bars and the names and dates do not, so
+    ''' these get as much room again past their end: all three then reach the end together.
+    ''' </summary>
+    Private Sub AvCells_ScrollChanged(sender As Object, e As ScrollChangedEventArgs) Handles sv_av_body2.ScrollChanged
+        g_av_body1.Margin = New Thickness(0, 0, 0, sv_av_body2.ActualHeight - sv_av_body2.ViewportHeight)
+        g_av_header2.Margin = New Thickness(0, 0, sv_av_body2.ActualWidth - sv_av_body2.ViewportWidth, 0)
+        sv_av_body1.ScrollToVerticalOffset(sv_av_body2.VerticalOffset)
+        sv_av_header2.ScrollToHorizontalOffset(sv_av_body2.HorizontalOffset)
+    End Sub
+
+    ''' <summary>
+    ''' The names have no bar of their own: the wheel over them scrolls the cells instead, and
+    ''' the names follow the cells.
+    ''' </summary>
+    Private Sub AvNames_PreviewMouseWheel(sender As Object, e As MouseWheelEventArgs) Handles sv_av_body1.PreviewMouseWheel
+        e.Handled = True
+        sv_av_body2.RaiseEvent(New MouseWheelEventArgs(e.MouseDevice, e.Timestamp, e.Delta) With {.RoutedEvent = UIElement.MouseWheelEvent})
+    End Sub
+
     Private Sub PlayerMenu_MouseDown(sender As Object, e As MouseButtonEventArgs) Handles bdrmenuplayer1.MouseDown,
             bdrmenuplayer2.MouseDown, bdrmenuplayer3.MouseDown, bdrmenuplayer4.MouseDown,
             bdrmenuplayer5.MouseDown, bdrmenuplayer6.MouseDown, bdrmenuplayer7.MouseDown,
