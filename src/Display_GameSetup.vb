@@ -41,9 +41,11 @@ Module Display_GameSetup
     ''' </summary>
     Public Sub InitializeGameSetup()
         If glRTS.InProgress Then
-            If glGA.Count <= glData.RTSGame Then
+            ' Slot i of a simulcast holds glRTS.Games(i + 1). None is loaded after Save/Exit, and the
+            ' team lineup and box score screens leave a placeholder or a finished game in slot 0.
+            If glGA.Count <= glData.RTSGame OrElse glGA(glData.RTSGame).id <> glRTS.Games(glData.RTSGame + 1) OrElse glScheduleDB(glGA(glData.RTSGame).id).Archived Then
                 glSeasonW.stk_gamesetupmenu.Children.Clear()
-                glSeasonW.g_setup_body.Children.Clear()
+                ClearSetupPanels()
                 MsgBox("A game simulcast is under way: resume it from the schedule.")
                 Exit Sub
             End If
@@ -147,24 +149,29 @@ Module Display_GameSetup
         DisplayBallpark(0, 1)
 
         If fGameUnderWay() Then
-            glSeasonW.stk_data_buttons.Children.Clear()
-            glSeasonW.g_setup_Header.Children.Clear()
-            With glSeasonW.g_setup_body
-                .Children.Clear()
-                .RowDefinitions.Clear()
-                .ColumnDefinitions.Clear()
-                AddGridTB(glSeasonW.g_setup_body, "This game is in progress (" & Trim(glScheduleDB(glGA(glData.RTSGame).id).HRString) & "). Play Ball to resume it.", Brushes.Black, 0, 0, "L6", 12)
-            End With
-            glSeasonW.g_lineup_Header.Children.Clear()
-            glSeasonW.g_SetupLineup.Children.Clear()
-            glSeasonW.g_SetupPitcher.Children.Clear()
-            glSeasonW.cnv_FieldSetup.Children.Clear()
+            ClearSetupPanels()
+            AddGridTB(glSeasonW.g_setup_body, "This game is in progress (" & Trim(glScheduleDB(glGA(glData.RTSGame).id).HRString) & "). Play Ball to resume it.", Brushes.Black, 0, 0, "L6", 12)
         Else
             ShowDataButtons()
             ShowSetupList()
             ShowSetupLineup()
         End If
         glSeasonW.dp_menu7.Visibility = Visibility.Visible
+    End Sub
+
+    ''' <summary>Empties the side tabs, the list, the lineup, the pitcher and the field.</summary>
+    Private Sub ClearSetupPanels()
+        glSeasonW.stk_data_buttons.Children.Clear()
+        glSeasonW.g_setup_Header.Children.Clear()
+        With glSeasonW.g_setup_body
+            .Children.Clear()
+            .RowDefinitions.Clear()
+            .ColumnDefinitions.Clear()
+        End With
+        glSeasonW.g_lineup_Header.Children.Clear()
+        glSeasonW.g_SetupLineup.Children.Clear()
+        glSeasonW.g_SetupPitcher.Children.Clear()
+        glSeasonW.cnv_FieldSetup.Children.Clear()
     End Sub
 
     ''' <summary>The two teams, their records, the park and the date.</summary>
@@ -352,14 +359,19 @@ Module Display_GameSetup
 
     ''' <summary>
     ''' Icon: leaves the setup for the schedule without playing. In a simulcast the games already
-    ''' set up are dropped with it; a game in progress keeps its save.
+    ''' set up are dropped with it; a game in progress keeps its save, and the simulcast is kept
+    ''' (Resume Game Simulcast) while any of its games is in progress.
     ''' </summary>
     Public Sub CancelGameSetup()
         If glRTS.InProgress Then
             For glData.RTSGame = 0 To glGA.Count - 1
                 If Not glScheduleDB(glGA(glData.RTSGame).id).inProgress Then KillGame()
             Next
-            glRTS = New c_RTSDB
+            Dim bKeep As Boolean = False
+            For x As Integer = 1 To glRTS.NoGames
+                If glScheduleDB(glRTS.Games(x)).inProgress Then bKeep = True
+            Next
+            If Not bKeep Then glRTS = New c_RTSDB
             AddAPButtons()
         End If
         glGA.Clear()
