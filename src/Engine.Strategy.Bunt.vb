@@ -691,14 +691,15 @@ Module Engine_Strategy_Bunt
             Else
                 ShowChartBook("Bunt", "MissNH", False, False)
                 glGame(glData.RTSGame).Balls2 = False
-                ' Resets the reroll state so the 802 roll that follows starts fresh, with fielder
-                ' 2 and the batting team rolling.
+                ' Resets the reroll state and the bunt's dice so the 802 roll that follows starts
+                ' fresh, with fielder 2 and the batting team rolling.
                 glGame(glData.RTSGame).pitch.HaveReRolled = False
                 glGame(glData.RTSGame).Steal.StealBase = 3
                 glGame(glData.RTSGame).Needed = 17
                 glGame(glData.RTSGame).pitch.ReRollTeam = glGame(glData.RTSGame).Bat
                 glGame(glData.RTSGame).ThisPBP.Fielder(1) = 2
                 ClearFieldTable()
+                ClearDice()
                 glGame(glData.RTSGame).pitch.NeedReRoll = 802
                 glGame(glData.RTSGame).ThisPBP.Bunt = False
             End If
