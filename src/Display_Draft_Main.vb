@@ -27,6 +27,7 @@ Module Display_Draft_Main
 
         mFilter = 0 'Always select catchers when display main draft screen
         mBatting = True
+        glDraft.LastPicked = 0 'A pending choice may index the pitchers; the screen opens on batters
         glRep = New c_Rep
         glRep.Sort = 888
 
@@ -810,6 +811,9 @@ Module Display_Draft_Main
 
         If mBatting = bOldBat Then
         Else
+            ' A pending choice indexes the table just left, so it is dropped as Cancel does.
+            glDraft.LastPicked = 0
+            UpdateBorder(False)
             If mBatting Then
                 glRep.Sort = 888
             Else
