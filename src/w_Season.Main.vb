@@ -86,10 +86,12 @@ Partial Public Class w_Season
 
     ''' <summary>
     ''' AddTeamCombo raises NoNo while it rebuilds the list, so only the user's choice changes
-    ''' team. Each item's Tag is a team ID; the team is shown again on the tab it is on.
+    ''' team. Each item's Tag is a team ID; the team is shown again on the tab it is on. The team
+    ''' being left gets UpdateTeamData first, as ShowMainMenu gives it.
     ''' </summary>
     Private Sub TeamCombo_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles cmbTTeam.SelectionChanged
         If glData.NoNo Or cmbTTeam.SelectedItem Is Nothing Then Exit Sub
+        If glData.TeamMenu > 0 Then UpdateTeamData()
         glData.Team = Val(CType(cmbTTeam.SelectedItem, ComboBoxItem).Tag)
         DisplayTeam(glData.TeamMenu)
     End Sub
