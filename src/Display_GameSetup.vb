@@ -44,15 +44,15 @@ Module Display_GameSetup
             ' Slot i of a simulcast holds glRTS.Games(i + 1). None is loaded after Save/Exit, and the
             ' team lineup and box score screens leave a placeholder or a finished game in slot 0.
             If glGA.Count <= glData.RTSGame OrElse glGA(glData.RTSGame).id <> glRTS.Games(glData.RTSGame + 1) OrElse glScheduleDB(glGA(glData.RTSGame).id).Archived Then
-                glSeasonW.stk_gamesetupmenu.Children.Clear()
+                ShowSetupIcons(False)
                 ClearSetupPanels()
                 MsgBox("A game simulcast is under way: resume it from the schedule.")
                 Exit Sub
             End If
         ElseIf Not fGameLoaded() Then
             If glMiscDB.NextGame > glScheduleDB.Count - 1 Then
-                glSeasonW.stk_gamesetupmenu.Children.Clear()
-                glSeasonW.g_setup_body.Children.Clear()
+                ShowSetupIcons(False)
+                ClearSetupPanels()
                 MsgBox("All the scheduled games have been played.")
                 Exit Sub
             End If
@@ -106,21 +106,7 @@ Module Display_GameSetup
             Next
         End If
         ShowSetupTitle()
-        Dim h As Integer = glSeasonW.ActualHeight / 20
-        With glSeasonW.stk_gamesetupmenu
-            .Children.Clear()
-            AddIcon("playball", glSeasonW.stk_gamesetupmenu, h, True, 4)
-            If Not fGameUnderWay() Then AddIcon("pitchers", glSeasonW.stk_gamesetupmenu, h, True, 11)
-            AddIcon("Exit", glSeasonW.stk_gamesetupmenu, h, True, 3)
-            Try
-                If glUserOptions.ToolTips Then
-                    CType(.Children(0), FrameworkElement).ToolTip = GetToolTip("Play Ball!", "Start the game.")
-                    CType(.Children(.Children.Count - 1), FrameworkElement).ToolTip = GetToolTip("Cancel", "Leave the game setup.")
-                    If .Children.Count = 3 Then CType(.Children(1), FrameworkElement).ToolTip = GetToolTip("Starting Pitchers", "Let the computer choose the starting pitchers and lineups.")
-                End If
-            Catch
-            End Try
-        End With
+        ShowSetupIcons(True)
 
         ' Card sizes follow the window, as on the team lineup screen.
         With glSeasonW
@@ -157,6 +143,29 @@ Module Display_GameSetup
             ShowSetupLineup()
         End If
         glSeasonW.dp_menu7.Visibility = Visibility.Visible
+    End Sub
+
+    ''' <summary>
+    ''' The icons over the setup: with a game loaded (bGame) Play Ball, and Starting Pitchers for a
+    ''' game not yet under way; always Exit (CancelGameSetup), the way back to the schedule, since
+    ''' the season's tabs are hidden here.
+    ''' </summary>
+    Private Sub ShowSetupIcons(bGame As Boolean)
+        Dim h As Integer = glSeasonW.ActualHeight / 20
+        With glSeasonW.stk_gamesetupmenu
+            .Children.Clear()
+            If bGame Then AddIcon("playball", glSeasonW.stk_gamesetupmenu, h, True, 4)
+            If bGame AndAlso Not fGameUnderWay() Then AddIcon("pitchers", glSeasonW.stk_gamesetupmenu, h, True, 11)
+            AddIcon("Exit", glSeasonW.stk_gamesetupmenu, h, True, 3)
+            Try
+                If glUserOptions.ToolTips Then
+                    If bGame Then CType(.Children(0), FrameworkElement).ToolTip = GetToolTip("Play Ball!", "Start the game.")
+                    CType(.Children(.Children.Count - 1), FrameworkElement).ToolTip = GetToolTip("Cancel", "Leave the game setup.")
+                    If .Children.Count = 3 Then CType(.Children(1), FrameworkElement).ToolTip = GetToolTip("Starting Pitchers", "Let the computer choose the starting pitchers and lineups.")
+                End If
+            Catch
+            End Try
+        End With
     End Sub
 
     ''' <summary>Empties the side tabs, the list, the lineup, the pitcher and the field.</summary>

@@ -804,7 +804,9 @@ Module Game_Score
         KillGame()
         If b = True Then glData.NeedRestRedo = True
         CloseScoreGame()
-        Save_Game()
+        ' Not Save_Game: in a simulcast its options would be drawn in the stadium, which this screen
+        ' never shows. The other games are kept to resume from the schedule, as RTSReturn does.
+        ActuallySaveGame()
     End Sub
 
 End Module
