@@ -172,6 +172,7 @@ Module Display_Enc_BookCover
     ''' </summary>
     Public Sub EncSelect(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
         e.Handled = True
+        If glData.Lock Then Exit Sub
         If fBlock() Then Exit Sub
         OpenEnc(CStr(CType(sender, FrameworkElement).Tag))
     End Sub
@@ -203,6 +204,7 @@ Module Display_Enc_BookCover
     ''' </summary>
     Public Sub EncShowLoad_Click(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
         e.Handled = True
+        If glData.Lock Then Exit Sub
         If fBlock() Then Exit Sub
         ShowNote(1)
     End Sub
