@@ -342,7 +342,7 @@ Module AI_PH_Selection
             iPAV = CInt(iBatDB.Profile.ScalePA)
             iPA = CInt(iBatDB.Stats.Real_T(1))
             ' Scales PA to the profile total. Example: 300 of 600 with ScalePA 500 gives 250.
-            If iBatDB.Profile.ScalePA > 0 Then If iPAV > 0 Then iPA = CInt(iPA / iBatDB.Stats.Real_T(18) * iBatDB.Profile.ScalePA)
+            If iBatDB.Profile.ScalePA > 0 Then If iBatDB.Stats.Real_T(18) > 0 Then iPA = CInt(iPA / iBatDB.Stats.Real_T(18) * iBatDB.Profile.ScalePA)
 
             If bForce = False Then
                 ' The nested If means these limits apply only when iPA > 0, so with no PA the
@@ -397,15 +397,14 @@ Module AI_PH_Selection
                                         ' Converts the starts estimate to a percentage of the
                                         ' available games.
                                         iX = CInt(Math.Round(iX / sAVG * 100, 0))
-                                        ' CInt rounds half to even, so usage factors 0.1, 0.5 and
-                                        ' 0.01 become 0, while 0.75 and 1.25 become 1. A 0 here
-                                        ' zeroes this candidate's weight, and only bForce can lift
-                                        ' it back to 1.
-                                        iScale = CInt(fGetUsageFactor(iBat, sForce))
-                                        If iScale = 0.01 Then
+                                        ' A usage factor of 0.01 zeroes this candidate's weight,
+                                        ' and other factors scale it. Only bForce can lift a 0
+                                        ' back to 1.
+                                        Dim rScale As Single = fGetUsageFactor(iBat, sForce)
+                                        If rScale = 0.01F Then
                                             iX = 0
                                         Else
-                                            iX = Convert.ToInt32(Math.Round(iX * iScale, 0))
+                                            iX = Convert.ToInt32(Math.Round(iX * rScale, 0))
                                         End If
                                         If bForce = True Then If iX = 0 Then iX = 1
                                         If iX > 999 Then iX = 999
