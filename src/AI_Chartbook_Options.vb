@@ -146,7 +146,7 @@ Module AI_Chartbook_Options
         sErr = fGetFielderError(glGame(glData.RTSGame).ThisPBP.Fielder(1))
         sCritical = fCriticalRun(3)
         s2ToWin = f2ToWin()
-        glGame(glData.RTSGame).pitch.AIOption = 2
+        glGame(glData.RTSGame).pitch.AIOption = 1
         If sCritical And sErr > 63 Then glGame(glData.RTSGame).pitch.AIOption = 2
         If Not sCritical And sErr > 53 Then glGame(glData.RTSGame).pitch.AIOption = 2
         If Not sCritical And s2ToWin And sErr > 36 Then glGame(glData.RTSGame).pitch.AIOption = 2
