@@ -496,6 +496,7 @@ Module AI_DefSub
             Game_Subs.MakeActualSubs(sTeam)
         Else
             sP = fGetBestDH(sTeam)
+            If sP = 0 Then Exit Sub
 
             With glGame(glData.RTSGame).Team(sTeam)
                 .Subs &= "40"
@@ -698,8 +699,8 @@ Module AI_DefSub
 
         sTeam = 1 - glGame(glData.RTSGame).Bat
 
-        ' Exit For below leaves only the lineup scan; this position loop keeps going, and the last
-        ' position vacated is the one returned.
+        ' Exit For below leaves the lineup scan, and the check after it ends this position loop,
+        ' so the first position vacated is the one returned.
         For sP = 2 To 9
             If glGame(glData.RTSGame).glTeam(sTeam).BatRoster(sID).Fielding(sP).Def > 0 Then
                 For sL = 1 To 9
@@ -737,6 +738,7 @@ Module AI_DefSub
                     End If
                 Next sL
             End If
+            If fChangePos > 0 Then Exit For
         Next sP
 
     End Function
