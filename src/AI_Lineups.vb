@@ -187,7 +187,7 @@ Module AI_Lineups
         Next
 
         For t1 = 1 To 5
-            If t1 <> SPS And glBattersDB(glGame(glData.RTSGame).glTeam(sT).BatRoster(t).MainID).SeasonCode <> "RAFT" Then
+            If t1 <> SPS Then
                 For q = 2 To 9 + glGA(glData.RTSGame).Team(sT).DH
                     If UsedPos(q) = 0 Then
                         t = mField(q)
@@ -212,7 +212,7 @@ Module AI_Lineups
                             ' team's games played, and then only when the roll is not above his
                             ' starts. Example: 54 starts with 80 games played qualifies (54 > 40)
                             ' and then needs fRand(162) to return 54 or less.
-                            If AVG > GP / 2 Then
+                            If AVG > GP / 2 And .SeasonCode <> "RAFT" Then
                                 ' VB evaluates these comparisons left to right, so this reads
                                 ' (roll > AVG) = False, that is roll <= AVG.
                                 If fRand(Tot) > AVG = False Then
@@ -1805,7 +1805,7 @@ Module AI_Lineups
                                     End If
                                 End If
 
-                                t9 = 0 : t8 = 0
+                                t9 = 0 : t8 = 0 : t6 = 0
                                 Do
                                     If glUIDDB(.UID).TeamFT(t8, t1) = glGA(glData.RTSGame).Team(sT).ID Then t9 = glUIDDB(.UID).TeamFS(t8, t1) : Exit Do
                                     t8 = t8 + 1
@@ -1850,7 +1850,8 @@ Module AI_Lineups
             t6 = CInt(fRand(8) + 1) : t7 = CInt(fRand(8) + 1)
             t1 = Chk(t6) : Chk(t6) = Chk(t7) : Chk(t7) = t1
         Next
-        For t1 = 2 To 9
+        For t8 = 2 To 9
+            t1 = Chk(t8)
             t4 = 0
             If mField(t1) = 0 Then
                 For t = 1 To t2
@@ -1929,7 +1930,7 @@ Module AI_Lineups
                                     If glUIDDB(.UID).TeamFT(t5, t1) = glGA(glData.RTSGame).Team(sT).ID Then t4 = glUIDDB(.UID).TeamFS(t5, t1) : Exit Do
                                     t5 = t5 + 1
                                 Loop Until t5 > 5
-                                If t4 > 0 Then t3 = CInt(glPTStatsF(t4).Data(10, 0))
+                                If t4 > 0 Then t3 = CInt(glPTStatsF(t4).Data(10, 0)) Else t3 = 0
                                 If .Stats.LineupG(t1, 0) > 0 Then
                                     t3 = CInt(t3 / .Stats.LineupG(t1, 0) * .Stats.LineupG(t1, CL))
                                 End If
@@ -1983,7 +1984,7 @@ Module AI_Lineups
                                     If glUIDDB(.UID).TeamFT(t5, t1) = glGA(glData.RTSGame).Team(sT).ID Then t4 = glUIDDB(.UID).TeamFS(t5, t1) : Exit Do
                                     t5 = t5 + 1
                                 Loop Until t5 > 5
-                                If t4 > 0 Then t3 = CInt(glPTStatsF(t4).Data(10, 0))
+                                If t4 > 0 Then t3 = CInt(glPTStatsF(t4).Data(10, 0)) Else t3 = 0
                                 If .Stats.LineupG(t1, 0) > 0 Then
                                     t3 = CInt(t3 / .Stats.LineupG(t1, 0) * .Stats.LineupG(t1, CL))
                                 End If
@@ -2197,6 +2198,7 @@ Module AI_Lineups
                 Next
                 glGame(glData.RTSGame).Starters.PitcherSlot(sT) = t
             Else
+                glGame(glData.RTSGame).Starters.Lineup(t, sT) = 0
                 For t1 = 1 To glGame(glData.RTSGame).glTeam(sT).BatRoster.Count - 1
                     If LU.POS(t) = glGame(glData.RTSGame).glTeam(sT).BatRoster(t1).ID Then glGame(glData.RTSGame).Starters.Lineup(t, sT) = t1 : Exit For
                 Next
