@@ -83,14 +83,14 @@ Module AI_Pitcher_Selection
 
                 mSortComplete = True
 
-                ' Sorts ascending by the first slot from the current game id where FAT_Starter is
-                ' 0, so mArr(1) is the soonest available.
+                ' Sorts ascending by the first slot from team game D where FAT_Starter is 0, so
+                ' mArr(1) is the soonest available. A pitcher with no such slot sorts last.
                 For B = 1 To C - 1
 
                     mTempS1 = 0
                     mTempS2 = 0
 
-                    For A = glGA(glData.RTSGame).id To 200
+                    For A = D To 200
                         If glPitchersDB(mArr(B)).Profile.FAT_Starter(A) = 0 Then
                             If mTempS1 = 0 Then
                                 mTempS1 = A
@@ -107,8 +107,8 @@ Module AI_Pitcher_Selection
                         End If
                     Next
 
-                    mTempStart1 = mTempS1
-                    mTempStart2 = mTempS2
+                    If mTempS1 = 0 Then mTempStart1 = 201 Else mTempStart1 = mTempS1
+                    If mTempS2 = 0 Then mTempStart2 = 201 Else mTempStart2 = mTempS2
 
                     If mTempStart1 > mTempStart2 Then
                         mTemp = mArr(B)
@@ -244,6 +244,7 @@ Module AI_Pitcher_Selection
         Next
 
         Dim mFinished As Boolean
+        Dim mTempGFP As Single
 
         ' Bubble sort, highest score first. mArr moves with its score so the two arrays stay
         ' aligned.
@@ -251,9 +252,9 @@ Module AI_Pitcher_Selection
             mFinished = True
             For A = 1 To mTot - 1
                 If mTotGFP(A) < mTotGFP(A + 1) Then
-                    C = mTotGFP(A)
+                    mTempGFP = mTotGFP(A)
                     mTotGFP(A) = mTotGFP(A + 1)
-                    mTotGFP(A + 1) = C
+                    mTotGFP(A + 1) = mTempGFP
 
                     C = mArr(A)
                     mArr(A) = mArr(A + 1)
