@@ -96,11 +96,11 @@ Module AI_SubPitcher
                 If glGame(glData.RTSGame).Team(mPT).NextGameToday = True Then iInn /= 2 'Is bullpend going to play again today?
 
                 ' This is the projected bullpen need, at 4 per remaining inning and counted from
-                ' the literal 9. At inn_2020 = 6 it is (9 - 6) * 4 = 12. At or past NoInns it is
+                ' NoInns. At inn_2020 = 6 of 9 it is (9 - 6) * 4 = 12. At or past NoInns it is
                 ' 4, or 8 when the score is tied.
                 Dim [iN] As Integer = 1 * 4
                 If glGA(glData.RTSGame).inn_2020 < glGA(glData.RTSGame).NoInns Then
-                    [iN] = (9 - glGA(glData.RTSGame).inn_2020) * 4
+                    [iN] = (glGA(glData.RTSGame).NoInns - glGA(glData.RTSGame).inn_2020) * 4
                 Else
                     If glGA(glData.RTSGame).Team(0).Score = glGA(glData.RTSGame).Team(1).Score Then
                         [iN] = 2 * 4
@@ -179,6 +179,7 @@ Module AI_SubPitcher
 
         mPT = 1 - glGame(glData.RTSGame).Bat
         mLead = fGetLead()
+        mUsage = False
         mForceHand = 0
         mSetup = ""
         mPitcherIN = 0
@@ -324,7 +325,7 @@ Module AI_SubPitcher
     Public Function fLoogy(ByVal sP As Integer) As Boolean
         Dim bR As Boolean = False
         Dim i As Integer
-        For i = 1 To 5
+        For i = 0 To 5
             If glTeamsDB(glGA(glData.RTSGame).Team(mPT).id).Loogy(i) = sP Then
                 bR = True
                 Exit For
@@ -438,15 +439,15 @@ Module AI_SubPitcher
                     Else
                         Select Case mP
                             Case 1   '    LAST RESORT (l)--On B (No P), P with B Hitter Started < Setup 10 or CG, not closer, not in game
-                                If fLoogy(i) = False Then
+                                If fLoogy(.id) = False Then
                                     If glPitchersDB(.MainID).Stats.Real_T(3) - glPitchersDB(.MainID).Stats.Real_T(4) > 0 And glPitchersDB(.MainID).Profile.ScaleIP > 0 Then
                                         AddPitcherNP(i, False, False, True)
                                     End If
                                 End If
                             Case 2  '       EMERGENCY ALWAYS (m)--On B (No P), P with B Hitter Started < Closer, not closer, not in game
-                                If fLoogy(i) = False Then AddPitcherNP(i, IStop = cLong, False, True)
+                                If fLoogy(.id) = False Then AddPitcherNP(i, IStop = cLong, False, True)
                             Case 3  '    EMERGENCY (n)--On B (No P), P << not closer, not in game, unless forced
-                                If fLoogy(i) = False Then AddPitcherNP(i, True, sForced, False)
+                                If fLoogy(.id) = False Then AddPitcherNP(i, True, sForced, False)
                         End Select
                     End If
                 End With
@@ -1098,6 +1099,7 @@ Module AI_SubPitcher
         Dim NoDice As Boolean
         Dim i, temp As Integer
         Dim Replace As Boolean
+        Dim tempJ As Single
         Do
             NoDice = True
             For i = 1 To mFound - 1
@@ -1113,7 +1115,7 @@ Module AI_SubPitcher
                     temp = mFoundID(i) : mFoundID(i) = mFoundID(i + 1) : mFoundID(i + 1) = temp
                     temp = mFoundIP(i) : mFoundIP(i) = mFoundIP(i + 1) : mFoundIP(i + 1) = temp
                     temp = mFoundGA(i) : mFoundGA(i) = mFoundGA(i + 1) : mFoundGA(i + 1) = temp
-                    temp = mFoundJPct(i) : mFoundJPct(i) = mFoundJPct(i + 1) : mFoundJPct(i + 1) = temp
+                    tempJ = mFoundJPct(i) : mFoundJPct(i) = mFoundJPct(i + 1) : mFoundJPct(i + 1) = tempJ
                     NoDice = False
                 End If
             Next i
