@@ -228,13 +228,13 @@ Module AI_V4_PinchHit
                             If glGA(glData.RTSGame).inn_2020 > glGA(glData.RTSGame).NoInns - 1 And glGame(glData.RTSGame).Bat = 1 And fGetLead() < 0 Then
                                 fReplacementPos = True
                             End If
-                            ' With the lead within one run, positions 3 to 6 accept a Def under 5
+                            ' With the lead within one run, positions 3 to 6 accept a Def of 1 to 4
                             ' and the others need a Def above 1. With a larger margin, any Def
                             ' above 0 is accepted.
                             If Math.Abs(fGetLead()) <= 1 Then
                                 Select Case Pos
                                     Case Is = 3, 4, 5, 6
-                                        If .Fielding(Pos).Def < 5 Then
+                                        If .Fielding(Pos).Def > 0 And .Fielding(Pos).Def < 5 Then
                                             fReplacementPos = True
                                         End If
                                     Case Else
