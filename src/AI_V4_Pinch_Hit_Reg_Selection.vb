@@ -413,11 +413,11 @@ L1:
         End If
 
         tPA = Math.Round(tPA * pUse * tgUsage, 0)
-        pUse = fGetUsageFactor(pID, False)
-        If pUse = 0.01 Then
+        Dim pFactor As Single = fGetUsageFactor(pID, False)
+        If pFactor = 0.01F Then
             tPA = 0
         Else
-            tPA = tPA * pUse
+            tPA = tPA * pFactor
 
             ' The floor of 2 keeps every weighted player in the draw.
             If tPA < 2 Then tPA = 2
@@ -720,7 +720,7 @@ L1:
                 Case 4
                     If mNew > tPH Then mNew = tPH
                     Dim tTot As Integer = 0
-                    For i = mNew - 1 To tPH
+                    For i = mNew To tPH
                         If mPH_Stat(i) > LU_Stat Then
                             tTot = tTot + mPH_Usage(i)
                         End If
@@ -1061,7 +1061,7 @@ L1:
             Dim pLoop As Integer = 3 - glGame(glData.RTSGame).Outs
             Dim pOK As Boolean = False
             For i As Integer = 1 To pLoop
-                If pPitcherSlot = glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).BatterUp + i - 1 Then
+                If pPitcherSlot = ((glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).BatterUp + i - 2) Mod 9) + 1 Then
                     pOK = True
                 End If
             Next
@@ -1185,9 +1185,9 @@ L1:
             Dim pBatterUp As Integer = glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).BatterUp + i - 1
             Dim pSDP As Boolean = False
 
-            If pBatterUp = glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitcherSlot Then pSDP = True
             ' Slots past 9 wrap to the top of the order.
             If pBatterUp > 9 Then pBatterUp = pBatterUp - 9
+            If pBatterUp = glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitcherSlot Then pSDP = True
 
             pBatterUp = glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).Lineup(pBatterUp)
 
