@@ -446,10 +446,10 @@ Done:
                 NoOuts = 4
 
                 If glGA(glData.RTSGame).inn_2020 < glGA(glData.RTSGame).NoInns Then
-                    ' This uses 9 innings, not NoInns: in the 6th, NoOuts is (9 - 6) * 4 = 12. In
+                    ' This uses the scheduled NoInns: in the 6th of 9, NoOuts is (9 - 6) * 4 = 12. In
                     ' the last inning or later it is 4, or 8 with the score tied. When NoOuts
                     ' exceeds InnsLeft, the hook is forced to 1.
-                    NoOuts = (9 - glGA(glData.RTSGame).inn_2020) * 4
+                    NoOuts = (glGA(glData.RTSGame).NoInns - glGA(glData.RTSGame).inn_2020) * 4
                 Else
                     If glGA(glData.RTSGame).Team(0).Score = glGA(glData.RTSGame).Team(1).Score Then NoOuts = 8
                 End If
