@@ -42,13 +42,13 @@ ExitPath:
         If glTeamsDB(glGA(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).ID).Closer(0) > 0 Then
             ' The team's closer list has six slots, 0 to 5; any match marks a closer.
             For i As Integer = 0 To 5
-                If glTeamsDB(glGA(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).ID).Closer(i) = glGA(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitchRosterID(glGame(glData.RTSGame).Team(1 - glGame(glData.RTSGame).Bat).PitcherUp) Then
+                If glTeamsDB(glGA(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).ID).Closer(i) = glGA(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitchRosterID(glGA(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitchStats(glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitcherUp).ID) Then
                     Closer = True
                 End If
             Next
         Else
             ' When the team lists no closer, the pitcher's own Closer flag decides.
-            If glPitchersDB(glGame(glData.RTSGame).glTeam(glGame(glData.RTSGame).Bat).PitchRoster(glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitcherUp).MainID).Closer = True Then
+            If glPitchersDB(glGame(glData.RTSGame).glTeam(glGame(glData.RTSGame).Bat).PitchRoster(glGA(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitchStats(glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitcherUp).ID).MainID).Closer = True Then
                 Closer = True
             End If
         End If
@@ -170,12 +170,14 @@ SkipSDB:
                 If AI_Loogy.fLoogyTimeV3(ms, True) <> 0 Then
                     fAI_PinchHit_Pitcher_V4 = True
                     If glAI.Use = False Then AI_Get_Pinch_Hitter(True, True, 3)
+                    GoTo ExitPath
                 End If
                 ''''''2.104.01 added closer when tight
                 If fGetSaveBat() = True Then
                     If fCloserAvailable(True) = True Then
                         fAI_PinchHit_Pitcher_V4 = True
                         If glAI.Use = False Then AI_Get_Pinch_Hitter(True, True, 3)
+                        GoTo ExitPath
                     End If
                 End If
                 'BFboost?
@@ -213,6 +215,7 @@ SkipSDB:
                         If glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitcherUp > 1 And glGA(glData.RTSGame).inn_2020 > glGA(glData.RTSGame).NoInns - 4 Then
                             fAI_PinchHit_Pitcher_V4 = True
                             If glAI.Use = False Then AI_Get_Pinch_Hitter(True, True, 3)
+                            GoTo ExitPath
                         End If
                     End If
                 End If
