@@ -310,14 +310,14 @@ Module AI_V4_Pitcher_Stuff
         ' A PitcherSlot of 0 means no pitcher in the batting order, so never True.
         If pu = 0 Then
         ElseIf pu > 3 Then
-            If pu - bu < 3 Then ReturnVal = True
+            If (pu - bu + 9) Mod 9 < 3 Then ReturnVal = True
         Else
             ' For slots 1 to 3 the distance wraps around the order. Example: slot 2 with batter 8
-            ' up gives 2+8-8 = 2, so True.
+            ' up gives 2+9-8 = 3, so not True.
             If bu <= pu Then
                 ReturnVal = True
             Else
-                If pu + 8 - bu < 3 Then ReturnVal = True
+                If pu + 9 - bu < 3 Then ReturnVal = True
             End If
         End If
         Return ReturnVal
