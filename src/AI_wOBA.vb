@@ -59,6 +59,11 @@ Module AI_wOBA
         If pitcher.Switch = True And sHand > 0 Then p4 = sHand
         ' A positive sHand overrides the pitcher's own throwing hand.
         If sHand > 0 Then p4 = sHand
+        ' With no hand known there is no shift to apply.
+        If p4 = 0 Then
+            Array.Clear(mAdjust, 0, mAdjust.Length)
+            Exit Sub
+        End If
         ' Each shift is the count for hand p4 minus the count for the other hand (3-p4). Example:
         ' 5 singles against 3 gives +2.
         mAdjust(0) = n(0, p4) - n(0, 3 - p4)
@@ -92,7 +97,8 @@ Module AI_wOBA
         triples = p.Stats.Real_T(6)
         homeRuns = p.Stats.Real_T(7) + mAdjust(3) 'Home Runs
         If homeRuns < 0 Then homeRuns = 0
-        walks = p.Stats.Real_T(11) - p.Stats.Real_T(13)
+        walks = p.Stats.Real_T(11) - p.Stats.Real_T(13) + mAdjust(0) 'Walks
+        If walks < 0 Then walks = 0
         otherOnBase = p.Stats.Real_T(14)
         ' Example: 100 singles, 20 doubles, 2 triples, 15 HR, 40 walks and 5 others over 600 gives
         ' 179.72/600 = 0.300.
