@@ -61,7 +61,15 @@ Module Anim_Display
             For i = 0 To 3
                 Dim iRunner As Boolean = False
                 If glGame(glData.RTSGame).ThisPBP.BaseResult(i) > 0 And glGame(glData.RTSGame).ThisPBP.BaseResult(i) < 5 Then iRunner = True
-                If glGame(glData.RTSGame).ThisPBP.ThrowBaseResult(i) > 0 And glGame(glData.RTSGame).ThisPBP.ThrowBaseResult(i) < 5 Then iRunner = True
+                For k As Int32 = 1 To 3
+                    If glGame(glData.RTSGame).ThisPBP.ThrowBase(k) > 0 And glGame(glData.RTSGame).ThisPBP.ThrowBaseResult(k) > 0 And glGame(glData.RTSGame).ThisPBP.ThrowBaseResult(k) < 5 Then
+                        Dim jr As Int32 = 0
+                        For ii As Int32 = 0 To 3
+                            If glGame(glData.RTSGame).ThisPBP.Base(ii) = glGame(glData.RTSGame).ThisPBP.ThrowBase(k) Then jr = ii : Exit For
+                        Next
+                        If jr = i Then iRunner = True
+                    End If
+                Next
                 If iRunner Then
                     ' Only fully opaque runners are faded, so one already fading or gone is not
                     ' queued again.
@@ -156,7 +164,7 @@ Module Anim_Display
                     End With
                     If glUserOptions.AnimateRunners Then glAnim.Roo_Anim.Add(myYear)
                 Next
-                If glAnim.AdvanceTo(i) < 0 Or glAnim.AdvanceTo(i) = 4 Then
+                If (glAnim.AdvanceTo(i) < 0 Or glAnim.AdvanceTo(i) = 4) And glUserOptions.AnimateRunners Then
                     Dim myYear As New Roo_Animation
                     With myYear
                         .Target = "BRS_" & Format(i, "")
