@@ -53,7 +53,7 @@ Module Anim_Setup
             xIF.Width = glSeasonW.cnvField.ActualHeight / 20 * 1.1
             xIF.tag = Format(iToken, "0")
             glAnim.BorderWidth = xIF.Width
-            xT = glSeasonW.FindName("tFS_" & Format(iToken, "0"))
+            xT = glSeasonW.FindName("tIF_" & Format(iToken, "0"))
             xT.text = ""
             xT.TextAlignment = TextAlignment.Center
             xT.HorizontalAlignment = HorizontalAlignment.Center
