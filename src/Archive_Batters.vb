@@ -254,9 +254,9 @@ Module Archive_Batters
         ' Slots run to 199. From game 200 on, no date is stored and the filled-slot check is not
         ' made, but the count still rises.
         If G < 200 Then
-            ' A filled slot means this game was already archived for the player. Leaving here also
-            ' skips the season totals and highlights.
-            If glGameLog_B(sUID).Games(G) > 0 Then Exit Sub
+            ' A prior slot holding this game means it was already archived for the player. Leaving
+            ' here also skips the season totals and highlights.
+            If G > 1 AndAlso glGameLog_B(sUID).Games(G - 1) = dDate Then Exit Sub
             glGameLog_B(sUID).Games(G) = dDate
         End If
         '####
@@ -470,7 +470,7 @@ Module Archive_Batters
         Dim BOP As Integer = 0
         ' The first play with this batter gives his order spot, or 0 if he never batted.
         For PBP As Integer = 1 To glGA(glData.RTSGame).PBP.Count - 1
-            If glGA(glData.RTSGame).PBP(PBP).Batter = sP Then
+            If glGA(glData.RTSGame).PBP(PBP).Batter = sP AndAlso glGA(glData.RTSGame).PBP(PBP).BatTeam = sT Then
                 BOP = glGA(glData.RTSGame).PBP(PBP).BatterUp
                 Exit For
             End If
