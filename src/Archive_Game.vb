@@ -345,7 +345,7 @@ Module Archive_Game
                                 End If
 
                                 'If winning team
-                                If .Hits(1, 0) > .Hits(2, 0) + .Hits(3, 0) + .Hits(4, 0) Then
+                                If .Hits(1, 0) > 0 Then
                                     'Only singles
                                     If glGA(glData.RTSGame).Team(t).BatStats(i).Hits(2, 0) > 0 Then
                                         ' Single, double, triple and home run all above 0 set
@@ -421,7 +421,7 @@ Module Archive_Game
                                     End If
 
                                     'If winning team
-                                    If .Hits(1, 0) > .Hits(2, 0) + .Hits(3, 0) + .Hits(4, 0) Then
+                                    If .Hits(1, 0) > 0 Then
                                         'Only singles
                                         If glGA(glData.RTSGame).Team(t).BatStats(i).Hits(2, 0) > 0 Then
                                             If glGA(glData.RTSGame).Team(t).BatStats(i).Hits(3, 0) > 0 Then
