@@ -195,7 +195,7 @@ Module Archive_Standings
                     If T_ids(t) <> T_ids(p) Then
                         If glStandingsDB(T_ids(t)).DivPos < .DivPos Then
                             If glStandingsDB(T_ids(t)).PCT = .PCT Then
-                                glStandingsDB(T_ids(t)).DivTie = .DivTie + 1
+                                .DivTie = .DivTie + 1
                             End If
                         End If
                     End If
@@ -232,8 +232,8 @@ Module Archive_Standings
                 If i + 1 = wTeam Then
                     .W += 1
                     If Not glScheduleDB(glGA(glData.RTSGame).id).Neutral Then
-                        ' Team(0) counts as home here.
-                        If i = 0 Then
+                        ' Team(1) counts as home here.
+                        If i = 1 Then
                             .HW += 1
                         Else
                             .RW += 1
@@ -245,7 +245,7 @@ Module Archive_Standings
                 ElseIf wTeam <> 0 Then
                     .l += 1
                     If Not glScheduleDB(glGA(glData.RTSGame).id).Neutral Then
-                        If i = 0 Then
+                        If i = 1 Then
                             .HL += 1
                         Else
                             .RL += 1
@@ -257,7 +257,7 @@ Module Archive_Standings
                 Else
                     .t += 1
                     If Not glScheduleDB(glGA(glData.RTSGame).id).Neutral Then
-                        If i = 0 Then
+                        If i = 1 Then
                             .HT += 1
                         Else
                             .RT += 1
