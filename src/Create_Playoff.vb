@@ -55,6 +55,8 @@ Module Create_Playoff
         For j = 1 To 62
             mES(j) = inStream500.ReadLine
         Next
+        inStream500.Close()
+        fs500.Close()
         mST.Clear()
         ' Index 0 is a placeholder, so single teams are numbered from 1 and mST.Count - 1 is how
         ' many were loaded.
@@ -843,6 +845,7 @@ Module Create_Playoff
         ' season's Teams.re4, index n meaning glSeasons(n - 1).
         If glData.Selected = 0 Then
             glTeamsDB.Clear()
+            glTeamsDB.Add(New c_TeamsDB)
             ' Add the single teams
             For i = 1 To mST.Count - 1
                 glTeamsDB.Add(mST(i).Team)
@@ -863,7 +866,7 @@ Module Create_Playoff
         Box.Foreground = Brushes.Black
         Box.Content = "Single Team"
         cmb_Season.SelectedIndex = 0
-        If mST.Count - 1 < 0 Then
+        If mST.Count - 1 < 1 Then
             Box.Visibility = Visibility.Collapsed
             cmb_Season.SelectedIndex = 1
         End If
@@ -962,7 +965,7 @@ Module Create_Playoff
         System_Threading.DoEvents()
 
         For t = 1 To 62
-            If mTeam(t) > 0 Then
+            If mTeam(t) > 0 And mEnabled(t) Then
                 ' StartRound comes from the lowest-numbered filled slot: slots are visited in
                 ' ascending order and it is set once.
                 If glPlayoff.StartRound = 0 Then
