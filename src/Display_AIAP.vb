@@ -92,6 +92,8 @@ Module Display_AIAP
                         If glGame(glData.RTSGame).AutoOptions.AutoSub(iCol) And glGame(glData.RTSGame).AutoOptions.AutoDecide(iCol) And glGame(glData.RTSGame).AutoOptions.AutoAtBat(iCol) And glGame(glData.RTSGame).AutoOptions.AutoAtBat(iCol) Then
                             word = "Yes"
                             mOptALL(iCol) = True
+                        Else
+                            mOptALL(iCol) = False
                         End If
 
                     Case 1
