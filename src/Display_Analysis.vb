@@ -83,10 +83,10 @@ Module Display_Analysis
                     et = glTStatsB(0).Data(Val(Mid(tc1, 1 + (i * 2), 2)), 0, 0)
                     ets = fGetStatB(Val(Mid(tc2, 1 + (i * 2), 2)))
                     ev = (1 - (ets / et)) * 100
-                    ' A replay value below 1 is taken as a rate and shown times 100 with one
-                    ' decimal, so an SB% of 0.725 displays as 72.5. A zero total also lands here
-                    ' and shows 0.0.
-                    If et < 1 Then
+                    ' Replay and real values both below 1 are taken as a rate and shown times 100
+                    ' with one decimal, so an SB% of 0.725 displays as 72.5. Zero totals on both
+                    ' sides also land here and show 0.0.
+                    If et < 1 And ets < 1 Then
                         AddGridTB(ig, Format(et * 100, "##0.0"), Brushes.Black, r, 1, "R", TrgFS, 1, 1, "", "")
                         AddGridTB(ig, Format(ets * 100, "##0.0"), Brushes.Black, r, 2, "R", TrgFS, 1, 1, "", "")
                     Else
@@ -151,7 +151,7 @@ Module Display_Analysis
                     et = glTStatsP(0).Data(Val(Mid(tc4, 1 + (i * 2), 2)), 0, 0)
                     ets = fGetStatP(Val(Mid(tc5, 1 + (i * 2), 2)))
                     ev = (1 - (ets / et)) * 100
-                    If et < 1 Then
+                    If et < 1 And ets < 1 Then
                         AddGridTB(ig, Format(et * 100, "##0.0"), Brushes.Black, r, 1, "R", TrgFS, 1, 1, "", "")
                         AddGridTB(ig, Format(ets * 100, "##0.0"), Brushes.Black, r, 2, "R", TrgFS, 1, 1, "", "")
                     Else
@@ -210,7 +210,7 @@ Module Display_Analysis
                     et = glTStatsF(0).Data(Val(Mid(tc9, 1 + (i * 2), 2)), 0, 0)
                     ets = fGetStatF(Val(Mid(tc10, 1 + (i * 2), 2)), 0)
                     ev = (1 - (ets / et)) * 100
-                    If et < 1 Then
+                    If et < 1 And ets < 1 Then
                         AddGridTB(ig, Format(et * 100, "##0.0"), Brushes.Black, r, 1, "R", TrgFS, 1, 1, "", "")
                         AddGridTB(ig, Format(ets * 100, "##0.0"), Brushes.Black, r, 2, "R", TrgFS, 1, 1, "", "")
                     Else
