@@ -404,6 +404,7 @@ Module Display_BoxScore
         Dim iBaseMan As Integer
         Dim sPos As String = ""
         Dim iPOCount As Integer
+        Dim dPOTotal As New System.Collections.Generic.Dictionary(Of String, Integer)
         If glGA(glData.RTSGame).Scored = 1 Then
             Return fGetAltPO_P(sTeam)
         Else
@@ -420,16 +421,21 @@ Module Display_BoxScore
                             sName2 = sName2 & "("
                             bRef = glGA(glData.RTSGame).Team(1 - .BatTeam).PitchStats(.Pitcher).id
                             sName1 = glPitchersDB(glGA(glData.RTSGame).Team(1 - .BatTeam).PitchRosterID(bRef)).UIDS
-                            ' The count comes from the fielding team's BatStats entry whose UIDS
-                            ' matches the pitcher's, taken as Track_PO plus one.
+                            ' The count is seeded once per pitcher from the fielding team's BatStats
+                            ' entry whose UIDS matches the pitcher's (Track_PO, or 0 if none), and
+                            ' each pickoff adds one.
+                            iPOCount = 0
                             For Y = 1 To glGA(glData.RTSGame).Team(1 - .BatTeam).BatStats.Count - 1
                                 iRef = glGA(glData.RTSGame).Team(1 - .BatTeam).BatStats(Y).id
                                 bFName = glBattersDB(glGA(glData.RTSGame).Team(1 - .BatTeam).BatRosterID(iRef)).UIDS
                                 If Trim(sName1) = Trim(bFName) Then
-                                    iPOCount = glGA(glData.RTSGame).Team(1 - .BatTeam).BatStats(Y).Track_PO + 1
+                                    iPOCount = glGA(glData.RTSGame).Team(1 - .BatTeam).BatStats(Y).Track_PO
                                     Exit For
                                 End If
                             Next
+                            If Not dPOTotal.ContainsKey(Trim(sName1)) Then dPOTotal(Trim(sName1)) = iPOCount
+                            dPOTotal(Trim(sName1)) = dPOTotal(Trim(sName1)) + 1
+                            iPOCount = dPOTotal(Trim(sName1))
                             sName2 = sName2 & Format(iPOCount, "") & "; "
                             ' Fielder(2) picks the base: 5 gives third, 4 or 6 second, 3 first.
                             ' The runner is read from Base() for that base.
@@ -2313,7 +2319,7 @@ Module Display_BoxScore
     Public Sub ShowBoxSubs(g As Grid, iT As Integer)
         'Subbed * batter out* pitcher out* batter In
         Dim sCheck As String = ""
-        For iPBP = 1 To glGA(glData.RTSGame).PBP.Count - 1
+        For iPBP = 1 To glGA(glData.RTSGame).PBP.Count
             Dim sSub1 As String = ""
             If glGA(glData.RTSGame).PBP.Count = iPBP Then
                 If glGA(glData.RTSGame).Over Then Exit Sub
@@ -2534,10 +2540,11 @@ Module Display_BoxScore
         fGetSeriesName += Right("0000" & Format(glScheduleDB(A).Day, ""), 2)
     End Function
     Public Sub OutPutCSV()
-        ' Lock and the wait cursor stay on for the whole export and are cleared only after both
-        ' files are written.
+        ' Lock and the wait cursor stay on for the whole export and are cleared when it ends,
+        ' whether or not both files are written.
         glData.Lock = True
         Mouse.OverrideCursor = Cursors.Wait
+        Try
         CreateDir("CSV")
         CreateDir("CSV\" & Trim(glYear))
         ' FileMode.Create overwrites an earlier export with the same series name. Batting goes to
@@ -2634,8 +2641,12 @@ Module Display_BoxScore
         glWebFS.Close()
         glWebSR.Dispose()
         glWebFS.Dispose()
-        Mouse.OverrideCursor = Nothing
-        glData.Lock = False
+        Finally
+            Mouse.OverrideCursor = Nothing
+            glData.Lock = False
+            If glWebSR IsNot Nothing Then glWebSR.Dispose()
+            If glWebFS IsNot Nothing Then glWebFS.Dispose()
+        End Try
 
         RooMessage("CSV Output", "Output saved to:" & vbCr & glUserPath & "CSV\" & glYear, False)
     End Sub
