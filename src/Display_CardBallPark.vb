@@ -1817,7 +1817,11 @@ Module Display_CardBallPark
                 Grid.SetRow(bdr, 11)
                 Grid.SetColumn(bdr, glGame(glData.RTSGame).Dice.Dice(4))
             Case 6
-                Grid.SetRow(bdr, 7)
+                If fGetBatterHand() = 2 Then
+                    Grid.SetRow(bdr, 2)
+                Else
+                    Grid.SetRow(bdr, 3)
+                End If
                 Grid.SetColumn(bdr, glGame(glData.RTSGame).Dice.Dice(4))
             Case 7
                 Grid.SetRow(bdr, 12)
