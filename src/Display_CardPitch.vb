@@ -439,7 +439,7 @@ Module Display_CardPitch
                 AddTB(MainG, Points, fSize, 8, Val(Mid("234568", i, 1)) + 1, fClr, "L", 1, 1, 4, 0, "", False)
             Else
                 S = Trim(TempCL) & Trim(Points)
-                AddTB(MainG, TempCL, fSize, 8, i + 1, fClr, "C", 1, 1, 4, 0, "", False)
+                AddTB(MainG, S, fSize, 8, i + 1, fClr, "C", 1, 1, 4, 0, "", False)
             End If
         Next
         AddBorder(MainG, 8, 2, fClr, Colors.Transparent, 1, 8, 1, "")         'box draw
