@@ -1597,6 +1597,7 @@ Module Display_Dice
         End With
 
         b.Child = TB
+        glSeasonW.stk_dice.Children.Add(b)
     End Sub
 
     Sub Dice_Animation_Start()
