@@ -699,7 +699,7 @@ Module Display_Draft_Roster
                             ' A DraftRole 10 batter adds Real_S(18) scaled by LineupG(10, 0) /
                             ' LineupG(0, 0). Example: 500 × 60 / 150 = 200.
                             intTP(10) += .Stats.Real_S(18) * (.Stats.LineupG(10, 0) / .Stats.LineupG(0, 0))
-                            If .Stats.Real_S(18) > intTG Then
+                            If .Stats.Real_S(18) * (.Stats.LineupG(10, 0) / .Stats.LineupG(0, 0)) > intTG Then
                                 intTG = .Stats.Real_S(18) * (.Stats.LineupG(10, 0) / .Stats.LineupG(0, 0))
                                 intPlayer = k
                             End If
