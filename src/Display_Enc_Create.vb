@@ -283,6 +283,7 @@ Module Display_Enc_Create
                     img.Height = iHeight
                     img.Width = iWidth
 
+                    bd.Tag = mSeasonsEnc(i)
                     AddHandler bd.MouseDown, AddressOf OnEncSeason_Click
 
                 Else
