@@ -244,7 +244,7 @@ Module Display_Enc_Franchise
                         Case 2 : AddGridTB(nG, Format(oE.ReplayStats(7), ""), Brushes.Black, 4 + x, 4, "RB", 12, 1, 99)
                         Case 3 : AddGridTB(nG, Format(oE.ReplayStats(8), ""), Brushes.Black, 4 + x, 4, "RB", 12, 1, 99)
                     End Select
-                    AddFranchiseSummaryPlayerBorder(nG, oE.UID, 4 + x, 0, 4, 99)
+                    AddFranchiseSummaryPlayerBorder(nG, oE.UID, 4 + x, 0, 1, 99)
                     oE = Nothing
                 End If
             Next
@@ -338,7 +338,7 @@ Module Display_Enc_Franchise
                         Case 2 : AddGridTB(nG, Format(oE.ReplayStats(7), ""), Brushes.Black, 4 + x, 4, "RB", 12, 1, 99)
                         Case 3 : AddGridTB(nG, Format(oE.ReplayStats(8), ""), Brushes.Black, 4 + x, 4, "RB", 12, 1, 99)
                     End Select
-                    AddFranchiseSummaryPlayerBorder(nG, oE.UID, 4 + x, 0, 4, 99)
+                    AddFranchiseSummaryPlayerBorder(nG, oE.UID, 4 + x, 0, 1, 99)
                     oE = Nothing
                 End If
             Next
@@ -453,7 +453,7 @@ Module Display_Enc_Franchise
                         Case 2 : AddGridTB(nG, Format(oE.ReplayStats(17), ""), Brushes.Black, 4 + x, 4, "RB", 12, 1, 99)
                         Case 3 : AddGridTB(nG, Format(oE.ReplayStats(3), "##0.00"), Brushes.Black, 4 + x, 4, "RB", 12, 1, 99)
                     End Select
-                    AddFranchiseSummaryPlayerBorder(nG, oE.UID, 4 + x, 0, 4, 99)
+                    AddFranchiseSummaryPlayerBorder(nG, oE.UID, 4 + x, 0, 1, 99)
                     oE = Nothing
                 End If
             Next
@@ -560,7 +560,7 @@ Module Display_Enc_Franchise
                         Case 2 : AddGridTB(nG, Format(oE.ReplayStats(17), ""), Brushes.Black, 4 + x, 4, "RB", 12, 1, 99)
                         Case 3 : AddGridTB(nG, Format(oE.ReplayStats(3), "##0.00"), Brushes.Black, 4 + x, 4, "RB", 12, 1, 99)
                     End Select
-                    AddFranchiseSummaryPlayerBorder(nG, oE.UID, 4 + x, 0, 4, 99)
+                    AddFranchiseSummaryPlayerBorder(nG, oE.UID, 4 + x, 0, 1, 99)
                     oE = Nothing
                 End If
             Next
