@@ -301,6 +301,7 @@ Module Display_Enc_Highlights
                 ' two-pitcher entry fits in rows 39 and 40. A three-pitcher entry would need row
                 ' 41, so its index is recorded as the start of the next page.
                 If Row + .StatsNew.Count > 40 Then
+                    If mThisPage + 1 > UBound(mStartPages) Then ReDim Preserve mStartPages(mThisPage + 1)
                     mStartPages(mThisPage + 1) = i : Exit For
                 Else
                     ' This is set only when the last sorted entry fits on this page. A page that
