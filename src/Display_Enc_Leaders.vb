@@ -52,9 +52,9 @@ Module Display_Enc_Leaders
                     Dim Limit As Integer = glEncyclopedia.PAQualR
                     If glEncyclopedia.Playoff = True Then Limit = glEncyclopedia.PAQualP
                     Select Case iStat
-                        ' The minimum applies only to stats 1, 4 to 6 and 15 (BATTING AVG, OBP,
-                        ' SLG, OPS, STRIKEOUTS in the label list). Counting stats have no minimum.
-                        Case 1, 4 To 6, 15
+                        ' The minimum applies only to stats 1 and 4 to 6 (BATTING AVG, OBP, SLG,
+                        ' OPS in the label list). Counting stats have no minimum.
+                        Case 1, 4 To 6
                             If ES.ReplayStats(1) < Limit Then Q1 = False
                     End Select
                     If Q1 = True Then
@@ -453,7 +453,7 @@ Module Display_Enc_Leaders
                     Dim Limit As Integer = glEncyclopedia.PAQualSR
                     If glEncyclopedia.Playoff = True Then Limit = glEncyclopedia.PAQualSP
                     Select Case iStat
-                        Case 1, 4 To 6, 15
+                        Case 1, 4 To 6
                             If ES.ReplayStats(1) < Limit Then Q1 = False
                     End Select
                     If Q1 = True Then
