@@ -382,7 +382,7 @@ Module Display_Enc_ManagerDetail
             For ty = 0 To .YearStat.Count - 1
                 With glEncStatsM(CInt(.YearStat(ty)))
                     If .Year > 0 Then
-                        If .Team = Val(sTemp(0)) Then
+                        If glEncTeams(.Team).Franchise = Val(sTemp(0)) Then
                             sText = glEncTeams(.Team).sName
                             sImage = fGetManagerPicture(glEncManager(glEncData.PlayerID).UID, sText)
                             Exit For
@@ -394,17 +394,17 @@ Module Display_Enc_ManagerDetail
             If sImage <> "" Then
                 Dim imgW As Object
                 Dim imgH As Object
-                Using fs As IO.FileStream = New IO.FileStream(glUserPath & "Pictures\managers\" & sImage, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
-                    ' DelayCreation reads the pixel size without decoding the full image, only to
-                    ' get the aspect ratio.
-                    Dim frame = BitmapFrame.Create(fs, BitmapCreateOptions.DelayCreation, BitmapCacheOption.None)
-                    imgW = frame.PixelWidth  ' actual pixel width
-                    imgH = frame.PixelHeight
-                End Using
-                Dim imgC As New Image
+                Try
+                    Using fs As IO.FileStream = New IO.FileStream(glUserPath & "Pictures\managers\" & sImage, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+                        ' DelayCreation reads the pixel size without decoding the full image, only to
+                        ' get the aspect ratio.
+                        Dim frame = BitmapFrame.Create(fs, BitmapCreateOptions.DelayCreation, BitmapCacheOption.None)
+                        imgW = frame.PixelWidth  ' actual pixel width
+                        imgH = frame.PixelHeight
+                    End Using
+                    Dim imgC As New Image
 
-                With imgC
-                    Try
+                    With imgC
                         .Source = New BitmapImage(New Uri(glUserPath & "Pictures\managers\" & sImage))
                         .Height = glSeasonW.ActualHeight / 10
                         ' Keeps the aspect ratio. A 300x400 picture at height 80 gets width
@@ -420,11 +420,10 @@ Module Display_Enc_ManagerDetail
                         .HorizontalAlignment = HorizontalAlignment.Center
                         .VerticalAlignment = VerticalAlignment.Center
                         pan.Children.Add(imgC)
-                    Catch
-                        MsgBox("Picture file error: " & glUserPath & "Pictures\managers\" & sImage)
-                    End Try
-
-                End With
+                    End With
+                Catch
+                    MsgBox("Picture file error: " & glUserPath & "Pictures\managers\" & sImage)
+                End Try
             End If
 
             Dim pan2 As New StackPanel
