@@ -299,12 +299,16 @@ Module Display_Enc_Managers
     End Sub
 
     ''' <summary>
-    ''' Always resets to rank 1 with a 40-rank page, clipped to the last rank. With an empty list
-    ''' StatStop becomes -1 and the table loop draws nothing.
+    ''' Always resets to rank 1 with a 40-rank page, or 20 with real stats, clipped to the last
+    ''' rank. With an empty list StatStop becomes -1 and the table loop draws nothing.
     ''' </summary>
     Public Sub SetStartStopM()
         glEncData.StatStart = 1
-        glEncData.StatStop = 40
+        If glEncyclopedia.RealStats = True Then
+            glEncData.StatStop = 20
+        Else
+            glEncData.StatStop = 40
+        End If
         If glEncData.StatStop > glEncStatsSort.Count - 1 Then
             glEncData.StatStop = glEncStatsSort.Count - 1
         End If
