@@ -264,7 +264,7 @@ Module Display_Enc_Menu
         If glEncUserOptions.Sounds = False Then
             Exit Sub
         End If
-        Dim stream As Integer = Bass.BASS_StreamCreateFile(glPath & "pictures\encyclopedia\pageflip.mp3", 0, 0, BASSFlag.BASS_DEFAULT)
+        Dim stream As Integer = Bass.BASS_StreamCreateFile(glPath & "pictures\encyclopedia\pageflip.mp3", 0, 0, BASSFlag.BASS_STREAM_AUTOFREE)
         Bass.BASS_ChannelSetAttribute(stream, BASSAttribute.BASS_ATTRIB_VOL, glUserOptions.Volume)
         ' A zero handle means the file could not be opened or decoded. The error code goes only to
         ' the debug output.
@@ -283,7 +283,7 @@ Module Display_Enc_Menu
         If glEncUserOptions.Sounds = False Then
             Exit Sub
         End If
-        Dim stream As Integer = Bass.BASS_StreamCreateFile(glPath & "pictures\encyclopedia\bookclose.mp3", 0, 0, BASSFlag.BASS_DEFAULT)
+        Dim stream As Integer = Bass.BASS_StreamCreateFile(glPath & "pictures\encyclopedia\bookclose.mp3", 0, 0, BASSFlag.BASS_STREAM_AUTOFREE)
         Bass.BASS_ChannelSetAttribute(stream, BASSAttribute.BASS_ATTRIB_VOL, glUserOptions.Volume)
         If (stream <> 0) Then
 
