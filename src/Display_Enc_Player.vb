@@ -1129,7 +1129,7 @@ Module Display_Enc_Player
                     End If
                 End If
 
-                If glEncyclopedia.NoRealStats = False Then
+                If glEncyclopedia.Playoff = False And glEncyclopedia.NoRealStats = False Then
                     AddGridRow(glSeasonW.g_EncPlayerDetail, 0)
                     AddEncPlayerBorder("", glSeasonW.g_EncPlayerDetail.RowDefinitions.Count - 1, 17)
                     ' The real fielding line passes bReal, so innings print without the outs
