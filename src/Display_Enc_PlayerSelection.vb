@@ -183,8 +183,8 @@ Module Display_Enc_PlayerSelection
 
     Public Sub AddSelectFooter(ByVal g As System.Windows.Controls.Grid)
         If Not mStart = 1 Then g.Children.Add(AddMenuLink(3, "<PREV PAGE", "", 1, 1))
-        ' A next link appears only when mStart is 1 or 175.
-        If mStart = 1 Or mStart = 175 Then g.Children.Add(AddMenuLink(4, "NEXT PAGE>", "", 2, 1))
+        ' A next link appears only when matches remain past this page.
+        If mCount >= mStart + 174 Then g.Children.Add(AddMenuLink(4, "NEXT PAGE>", "", 2, 1))
     End Sub
 
 
