@@ -235,6 +235,7 @@ Module Display_Enc_Update
                         ' The click handler reads Tag from e.Source, so the season name must be on
                         ' the element that receives the click.
                         myImage.Tag = mSeasonsEnc(z)
+                        myBorder.Tag = mSeasonsEnc(z)
                         myImage.Height = H
                         myImage.Width = W
 
