@@ -115,7 +115,7 @@ Module Display_Enc_WPF
 
         ' Link holds a number from 1 to 30 as text. Each number attaches one MouseDown handler and
         ' a hand cursor. Any other number leaves the label not clickable.
-        Select Case Link
+        Select Case Val(Link)
             Case 1
                 AddHandler tb.MouseDown, AddressOf EncSelect
                 tb.Cursor = Cursors.Hand
