@@ -237,6 +237,7 @@ Module Display_Import
             mTeamCombo.Items.Add(mItem)
         Next
 
+        RemoveHandler mTeamCombo.SelectionChanged, AddressOf ImportTeam_Changed
         AddHandler mTeamCombo.SelectionChanged, AddressOf ImportTeam_Changed
         ' Selecting the placeholder item leaves no team active until the user picks one.
         mTeamCombo.SelectedIndex = 0
@@ -308,6 +309,7 @@ Module Display_Import
             mPlayerCombo.Items.Add(mItem)
         Next
 
+        RemoveHandler mPlayerCombo.SelectionChanged, AddressOf ImportPlayer_Changed
         AddHandler mPlayerCombo.SelectionChanged, AddressOf ImportPlayer_Changed
         mPlayerCombo.SelectedIndex = 0
     End Sub
@@ -376,12 +378,14 @@ Module Display_Import
         Dim sDupe As Boolean
 
         Dim madeit As Boolean = False
+        Dim iBatRow As Integer = 0
         '--------------------------------------------------------------------
         sDupe = False
         For n = 1 To glBattersDB.Count - 1
             If (glBattersDB(n).UIDS = mBattersDB(mThisPlayer).UIDS = True) Then
                 If glBattersDB(n).Year = mBattersDB(mThisPlayer).Year = True Then
                     sDupe = True
+                    iBatRow = n
                     Exit For
                 End If
             End If
@@ -409,6 +413,7 @@ Module Display_Import
 
             If sDupe = False Then
                 Call ImportPitcher()
+                If iBatRow > 0 Then glPitchersDB(glPitchersDB.Count - 1).UID = glBattersDB(iBatRow).UID
                 madeit = True
             End If
         End If
@@ -434,9 +439,6 @@ Module Display_Import
             '-----------------------------------------------------------------
             glBatStreaksDB.Add(New c_Stats1_COL(4))
             '----------------------------------------------------------------------
-            glGameLog_B.Add(New c_TGames_COL)
-            glLogB_Index.Add(New c_Stats1_COL(200))
-            '----------------------------------------------------------------------
         End With
 
         ' AddUID reads the last entry of glBattersDB, so it must follow the Add above.
@@ -445,9 +447,6 @@ Module Display_Import
 
     Public Sub ImportPitcher()
         glPitchersDB.Add(mPitchersDB(mThisPlayer))
-        '----------------------------------------------------------------------
-        glLogP_Index.Add(New c_Stats1_COL(200))
-        glGameLog_P.Add(New c_TGames_COL)
         '----------------------------------------------------------------------
         With glPitchersDB(glPitchersDB.Count - 1)
             ' The profile arrays are sized 0 to 200, and INJ is 203 by 2.
