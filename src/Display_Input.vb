@@ -333,60 +333,60 @@ Module Display_Input
                 AddInputButton(bc, "2u", 2, 23, 1, 1, Base3, "G402")
                 AddInputButton(bc, "3-2", 2, 23, 2, 1, Base3, "G403")
                 AddInputButton(bc, "4-2", 2, 23, 3, 1, Base3, "G404")
-                AddInputButton(bc, "5-2", 2, 23, 0, 1, Base3, "G405")
-                AddInputButton(bc, "6-2", 2, 23, 1, 1, Base3, "G406")
+                AddInputButton(bc, "5-2", 2, 24, 0, 1, Base3, "G405")
+                AddInputButton(bc, "6-2", 2, 24, 1, 1, Base3, "G406")
 
-                AddGridTB(bc, "Double Play [D] (advance)", Brushes.Black, 24, 0, "BLI", 11, 1, 4)
-                AddInputButton(bc, "1-2-3", 2, 25, 0, 1, Base3 And (Not DoublePlay), "DP01")
-                AddInputButton(bc, "1-4-3", 2, 25, 1, 1, Base1 And (Not DoublePlay), "DP02")
-                AddInputButton(bc, "1-6-3", 2, 25, 2, 1, Base1 And (Not DoublePlay), "DP03")
+                AddGridTB(bc, "Double Play [D] (advance)", Brushes.Black, 25, 0, "BLI", 11, 1, 4)
+                AddInputButton(bc, "1-2-3", 2, 26, 0, 1, Base3 And (Not DoublePlay), "DP01")
+                AddInputButton(bc, "1-4-3", 2, 26, 1, 1, Base1 And (Not DoublePlay), "DP02")
+                AddInputButton(bc, "1-6-3", 2, 26, 2, 1, Base1 And (Not DoublePlay), "DP03")
 
-                AddInputButton(bc, "3-2-3", 2, 26, 0, 1, Base3 And (Not DoublePlay), "DP04")
-                AddInputButton(bc, "3-4-3", 2, 26, 1, 1, Base1 And (Not DoublePlay), "DP05")
-                AddInputButton(bc, "3-6-3", 2, 26, 2, 1, Base1 And (Not DoublePlay), "DP06")
+                AddInputButton(bc, "3-2-3", 2, 27, 0, 1, Base3 And (Not DoublePlay), "DP04")
+                AddInputButton(bc, "3-4-3", 2, 27, 1, 1, Base1 And (Not DoublePlay), "DP05")
+                AddInputButton(bc, "3-6-3", 2, 27, 2, 1, Base1 And (Not DoublePlay), "DP06")
 
-                AddInputButton(bc, "4-2-3", 2, 27, 0, 1, Base3 And (Not DoublePlay), "DP07")
-                AddInputButton(bc, "4u-3", 2, 27, 1, 1, Base1 And (Not DoublePlay), "DP08")
-                AddInputButton(bc, "4-6-3", 2, 27, 2, 1, Base1 And (Not DoublePlay), "DP09")
-                AddInputButton(bc, "L46", 2, 27, 3, 1, Base2 And (Not DoublePlay), "DP10")
+                AddInputButton(bc, "4-2-3", 2, 28, 0, 1, Base3 And (Not DoublePlay), "DP07")
+                AddInputButton(bc, "4u-3", 2, 28, 1, 1, Base1 And (Not DoublePlay), "DP08")
+                AddInputButton(bc, "4-6-3", 2, 28, 2, 1, Base1 And (Not DoublePlay), "DP09")
+                AddInputButton(bc, "L46", 2, 28, 3, 1, Base2 And (Not DoublePlay), "DP10")
 
-                AddInputButton(bc, "5-2-3", 2, 28, 0, 1, Base3 And (Not DoublePlay), "DP11")
-                AddInputButton(bc, "5-4-3", 2, 28, 1, 1, Base1 And (Not DoublePlay), "DP12")
+                AddInputButton(bc, "5-2-3", 2, 29, 0, 1, Base3 And (Not DoublePlay), "DP11")
+                AddInputButton(bc, "5-4-3", 2, 29, 1, 1, Base1 And (Not DoublePlay), "DP12")
 
-                AddInputButton(bc, "6-2-3", 2, 29, 0, 1, Base3 And (Not DoublePlay), "DP13")
-                AddInputButton(bc, "6-4-3", 2, 29, 1, 1, Base1 And (Not DoublePlay), "DP14")
-                AddInputButton(bc, "6u-3", 2, 29, 2, 1, Base1 And (Not DoublePlay), "DP15")
-                AddInputButton(bc, "L64", 2, 29, 3, 1, Base2 And (Not DoublePlay), "DP16")
+                AddInputButton(bc, "6-2-3", 2, 30, 0, 1, Base3 And (Not DoublePlay), "DP13")
+                AddInputButton(bc, "6-4-3", 2, 30, 1, 1, Base1 And (Not DoublePlay), "DP14")
+                AddInputButton(bc, "6u-3", 2, 30, 2, 1, Base1 And (Not DoublePlay), "DP15")
+                AddInputButton(bc, "L64", 2, 30, 3, 1, Base2 And (Not DoublePlay), "DP16")
 
-                AddInputButton(bc, "7-4-3", 2, 30, 0, 1, Base1 And (Not DoublePlay), "DP17")
-                AddInputButton(bc, "8-4-3", 2, 30, 1, 1, Base1 And (Not DoublePlay), "DP18")
-                AddInputButton(bc, "9-4-3", 2, 30, 2, 1, Base1 And (Not DoublePlay), "DP19")
+                AddInputButton(bc, "7-4-3", 2, 31, 0, 1, Base1 And (Not DoublePlay), "DP17")
+                AddInputButton(bc, "8-4-3", 2, 31, 1, 1, Base1 And (Not DoublePlay), "DP18")
+                AddInputButton(bc, "9-4-3", 2, 31, 2, 1, Base1 And (Not DoublePlay), "DP19")
 
-                AddGridTB(bc, "Steal / Pickoff", Brushes.Black, 31, 0, "BLI", 11, 1, 4)
-                AddInputButton(bc, "SB2", 1, 32, 0, 1, Base1 And (Not Base2), "SB01")
-                AddInputButton(bc, "SB3", 1, 32, 1, 1, Base2 And (Not Base3), "SB02")
-                AddInputButton(bc, "SBH", 1, 32, 2, 1, Base3, "SB03")
+                AddGridTB(bc, "Steal / Pickoff", Brushes.Black, 32, 0, "BLI", 11, 1, 4)
+                AddInputButton(bc, "SB2", 1, 33, 0, 1, Base1 And (Not Base2), "SB01")
+                AddInputButton(bc, "SB3", 1, 33, 1, 1, Base2 And (Not Base3), "SB02")
+                AddInputButton(bc, "SBH", 1, 33, 2, 1, Base3, "SB03")
 
-                AddInputButton(bc, "CS24", 2, 34, 0, 1, Base1 And (Not Base2), "CS01")
-                AddInputButton(bc, "CS26", 2, 34, 1, 1, Base1 And (Not Base2), "CS02")
-                AddInputButton(bc, "CS3", 2, 34, 2, 1, Base2 And (Not Base3), "CS03")
-                AddInputButton(bc, "CSH", 2, 34, 3, 1, Base3, "CS04")
+                AddInputButton(bc, "CS24", 2, 35, 0, 1, Base1 And (Not Base2), "CS01")
+                AddInputButton(bc, "CS26", 2, 35, 1, 1, Base1 And (Not Base2), "CS02")
+                AddInputButton(bc, "CS3", 2, 35, 2, 1, Base2 And (Not Base3), "CS03")
+                AddInputButton(bc, "CSH", 2, 35, 3, 1, Base3, "CS04")
 
-                ' Placed in row 33, between the single steals (32) and the caught-stealing row
-                ' (34). Grid position comes from the row number, not from call order.
-                AddInputButton(bc, "SB3+", 1, 33, 0, 1, Base2 And (Not Base3) And Base1, "SB04")
-                AddInputButton(bc, "SBH+", 1, 33, 1, 1, Base3 And (Base2 Or Base1), "SB05")
-                AddInputButton(bc, "PO1", 2, 35, 0, 1, Base1, "PO01")
-                AddInputButton(bc, "PO2", 2, 35, 1, 1, Base2, "PO02")
-                AddInputButton(bc, "PO3", 2, 35, 2, 1, Base3, "PO03")
+                ' Placed in row 34, between the single steals (33) and the caught-stealing row
+                ' (35). Grid position comes from the row number, not from call order.
+                AddInputButton(bc, "SB3+", 1, 34, 0, 1, Base2 And (Not Base3) And Base1, "SB04")
+                AddInputButton(bc, "SBH+", 1, 34, 1, 1, Base3 And (Base2 Or Base1), "SB05")
+                AddInputButton(bc, "PO1", 2, 36, 0, 1, Base1, "PO01")
+                AddInputButton(bc, "PO2", 2, 36, 1, 1, Base2, "PO02")
+                AddInputButton(bc, "PO3", 2, 36, 2, 1, Base3, "PO03")
 
 
-                AddInputButton(bc, "POC", 2, 36, 0, 1, Base1, "PO04")
-                AddInputButton(bc, "POE", 2, 36, 1, 1, Not bEmpty, "PE")
+                AddInputButton(bc, "POC", 2, 37, 0, 1, Base1, "PO04")
+                AddInputButton(bc, "POE", 2, 37, 1, 1, Not bEmpty, "PE")
                 ' With an empty tag, AddInputButton uses the trimmed label, so these buttons are
                 ' tagged "PK1" and "PK3".
-                AddInputButton(bc, "PK1", 2, 36, 2, 1, Base1, "")
-                AddInputButton(bc, "PK3", 2, 36, 3, 1, Base3, "")
+                AddInputButton(bc, "PK1", 2, 37, 2, 1, Base1, "")
+                AddInputButton(bc, "PK3", 2, 37, 3, 1, Base3, "")
             Case 2
                 ' InputScoring 0 shows the play-type choices. Any other value, including the -1
                 ' set by the ERROR button, shows the fielder and runner entry.
