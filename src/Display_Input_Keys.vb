@@ -238,12 +238,12 @@ Module Display_Input_Keys
                     .BaseResult(3) = 3
                 End With
                 FinishInput(False)
-            ' The DL codes need a runner on second and have no check on outs.
+            ' The DL codes need a runner on second and are refused when there are two outs.
             Case "DL64"
-                If glGame(glData.RTSGame).Bases(2) = 0 Then UpdateInputKey(Colors.Red) : Exit Function
+                If glGame(glData.RTSGame).Bases(2) = 0 Or glGame(glData.RTSGame).Outs = 2 Then UpdateInputKey(Colors.Red) : Exit Function
                 CapGreen() : GDPNew(16, True)
             Case "DL46"
-                If glGame(glData.RTSGame).Bases(2) = 0 Then UpdateInputKey(Colors.Red) : Exit Function
+                If glGame(glData.RTSGame).Bases(2) = 0 Or glGame(glData.RTSGame).Outs = 2 Then UpdateInputKey(Colors.Red) : Exit Function
                 CapGreen() : GDPNew(10, True)
             ' A double play adds two outs, so every D code is refused when there are two outs.
             ' Codes ending in 23 need a runner on third; the others need a runner on first.
