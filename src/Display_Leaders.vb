@@ -145,9 +145,9 @@ Module Display_Leaders
 		' Maps the view to a group index: 1 and 2 give 0, 3 and 4 give 1, 5 and 6 give 2.
 		glRep.TeamF = Math.Floor((mShowWhat - 1) / 2)
 
-		' Only 2, 4 and 6 are pitching views; any other value is treated as batting.
-		Select Case mShowWhat
-			Case 2, 4, 6
+		' Even views are pitching views; any other value is treated as batting.
+		Select Case mShowWhat Mod 2
+			Case 0
 				lOps = 2
 				GetPitchStats()
 				lStart = 3
@@ -190,8 +190,8 @@ Module Display_Leaders
 				glRep.Sort = Val(Mid(sSort, 1 + i * 2, 2))
 				If glRep.Sort = 32 Then glRep.Sort = 32
 
-				Select Case mShowWhat
-					Case 2, 4, 6
+				Select Case mShowWhat Mod 2
+					Case 0
 						SortPitchStats(0, False)
 					Case Else
 						SortBatStats(0, False)
