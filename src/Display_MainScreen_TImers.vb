@@ -101,8 +101,8 @@ Module Display_MainScreen_TImers
     Public Sub StartSlideShow()
         Const sFolderName As String = "pictures\splash"
         Dim dirinfo As IO.DirectoryInfo = New IO.DirectoryInfo(glUserPath & sFolderName)
-		' Skipped while connected; StopSlideShow returns early in the same state, so the two stay
-		' paired.
+		' Skipped while connected; StopSlideShow returns early in the same state unless a
+		' slideshow is still running, so the two stay paired.
 		If glInternet.Connected = True Then Exit Sub
 		If dirinfo.Exists = True And glUserOptions.SlideShow = True Then
 			Dim lCount As Integer = dirinfo.GetFiles.Length
@@ -115,7 +115,7 @@ Module Display_MainScreen_TImers
     End Sub
     Public Sub StopSlideShow()
 
-		If glInternet.Connected = True Then Exit Sub
+		If glInternet.Connected = True And Not gltmr_SlideShow.IsEnabled Then Exit Sub
 
 		gltmr_SlideShow.Stop()
 		' Restores the usual picture once the slideshow ends.
@@ -147,7 +147,12 @@ Module Display_MainScreen_TImers
 			.VerticalAlignment = Windows.VerticalAlignment.Stretch
 
 			Dim oPic As New Image
-			oPic.Source = New BitmapImage(New Uri(fFile))
+			Try
+				oPic.Source = New BitmapImage(New Uri(fFile))
+			Catch ex As Exception
+				Debug.Print("Splash load failed: {0}", ex.Message)
+				Exit Sub
+			End Try
 			oPic.Margin = New Thickness(3)
 
 			.Child = oPic
