@@ -135,8 +135,9 @@ Module Display_MainSeasonOptions
                 Using zip1 As ZipFile = ZipFile.Read(sFile)
                     Dim blnDone As Boolean = True
                     Dim intCount As Integer = 0
+                    zip1.ExtractExistingFile = ExtractExistingFileAction.OverwriteSilently
                     ' ExtractAll is attempted up to 50 times, with no pause between tries. If
-                    ' every try fails, only a message is shown and the steps below still run.
+                    ' every try fails, a message is shown and the recovery stops.
                     Do
                         blnDone = True
                         Try
@@ -148,6 +149,8 @@ Module Display_MainSeasonOptions
                     Loop Until intCount = 50 Or blnDone
                     If Not blnDone Then
                         MsgBox("Cannot Unzip File" & vbCr & sFile)
+                        main_cancel()
+                        Exit Sub
                     End If
                 End Using
                 ' Loading with True reads the just-extracted season into memory. LoadBoxScores
@@ -803,8 +806,8 @@ Module Display_MainSeasonOptions
                 End If
             Next
             AddHandler cb.SelectionChanged, AddressOf player_pool_sel
-            cb.SelectedIndex = 0
             glData.Selected = 0
+            cb.SelectedIndex = 0
             STR = vbCr & "This option will put the players from the ""roll from"" season onto the same teams in the ""roll to"" season." & vbCr
             STR += "Players in the ""roll to"" season which are not in the ""roll from"" season will be left unattached." & vbCr
 
@@ -957,6 +960,7 @@ Module Display_MainSeasonOptions
 
         ' sets the between-season data
         For x As Integer = 1 To glBattersDB.Count - 1
+            glBattersDB(x).Team = 0
             For y As Integer = 1 To aryB.Count - 1
                 If aryB(y).UIDS = glBattersDB(x).UIDS Then
                     ' now update
