@@ -343,10 +343,10 @@ Module Display_Main_Images
                 End If
                 bOK = True
                 k = 0
+                AddHandler zip.ExtractProgress, AddressOf zip_InstallProgress
                 Do
                     bOK = True
                     Try
-                        AddHandler zip.ExtractProgress, AddressOf zip_InstallProgress
                         zip.ExtractAll(glUserPath & "\Pictures\", Ionic.Zip.ExtractExistingFileAction.DoNotOverwrite)
                     Catch ex As Exception
                         bOK = False
@@ -439,11 +439,12 @@ Module Display_Main_Images
 
     End Function
 
-    ' This function does not close the response stream, therefore may cause memory leaks
+    ' This function closes the response once the file is found
     Public Function fDoesInternetFileExist(location As Uri) As Boolean
         Dim request = WebRequest.Create(location)
         Try
             Dim response = request.GetResponse()
+            response.Close()
 
             Return True
 
