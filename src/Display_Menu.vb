@@ -457,8 +457,8 @@ Module Display_Menu
                 End If
             End If
         Next iLoop
-        ' The season menu panels 1 to 11 are hidden on every main screen choice.
-        For iLoop As Integer = 1 To 11
+        ' The season menu panels 1 to 12 are hidden on every main screen choice.
+        For iLoop As Integer = 1 To 12
             glSeasonW.FindName("dp_menu" & Format(iLoop, "")).visibility = Visibility.Collapsed
         Next iLoop
         glSeasonW.dp_boxscore.Visibility = Visibility.Hidden
@@ -791,7 +791,7 @@ Module Display_Menu
                     'we don't want to exit this from here
                     'dont want to do anything in score then jump out of this sub
                     bReturn = True
-                Case 1 To 11
+                Case 1 To 12
                     SetGraphicalBackground()
                     glSeasonW.dp_main.Background.Opacity = 1
                     glData.TeamFrom = 0
