@@ -42,7 +42,7 @@ Module Display_Option
             Case 14
                 Engine_Chartbook_Options.BuntLead()
             Case 6
-
+                Exit Do
             Case 20
                 Engine_Chartbook_Options.FoulOrSF()
             Case 17
