@@ -627,7 +627,7 @@ Module Display_Options_New
                         cbi.Tag = Format(file.Name)
                         mName.Add(file.FullName)
                         .Items.Add(cbi)
-                        If j = glSeasonOptions.AdminProfileEMail Then myopt = j
+                        If file.FullName = glSeasonOptions.AdminImportFile Then myopt = j
                     Next
                 End If
             End If
@@ -1277,8 +1277,8 @@ Module Display_Options_New
         ' Check Game _Date Entries
         ' ------------------------
         If Val(mTB(2).Text) < glScheduleDB(glScheduleDB.Count - 1).Year Then b = False
-        If Val(mTB(1).Text) < glScheduleDB(glScheduleDB.Count - 1).Month Then b = False
-        If Val(mTB(1).Text) = glScheduleDB(glScheduleDB.Count - 1).Month Then
+        If Val(mTB(2).Text) = glScheduleDB(glScheduleDB.Count - 1).Year And Val(mTB(1).Text) < glScheduleDB(glScheduleDB.Count - 1).Month Then b = False
+        If Val(mTB(2).Text) = glScheduleDB(glScheduleDB.Count - 1).Year And Val(mTB(1).Text) = glScheduleDB(glScheduleDB.Count - 1).Month Then
             If Val(mTB(0).Text) < glScheduleDB(glScheduleDB.Count - 1).Day Then b = False
         End If
         If b Then
@@ -1754,6 +1754,7 @@ Module Display_Options_New
                 End If
         End Select
         glSeasonW.dp_Options.Visibility = Visibility.Collapsed
+        If glData.ToOptions = 3 Then glSeasonW.dp_StadiumOptions.Visibility = Visibility.Collapsed
         ' ToOptions is cleared last because the branches above depend on it.
         glData.ToOptions = 0
         glData.OptionNames = False
