@@ -118,9 +118,13 @@ Module Display_Options_Reset
             glSeasonOptions.Roster25 = False
         End If
 
-        ' Only the Generate toggle rebuilds the schedule panel and takes a new snapshot of the
-        ' schedule choice.
+        ' Only the Generate toggle rebuilds the schedule panel. The snapshot of the schedule
+        ' choice taken at first display is kept.
+        Dim bOldAS As Boolean = mOldAS
+        Dim bOldAP As Boolean = mOldAP
         ShowSeasonReset(S = "Generate")
+        mOldAS = bOldAS
+        mOldAP = bOldAP
     End Sub
 
     ''' <summary>
@@ -476,13 +480,13 @@ Module Display_Options_Reset
                 End If
             Next x
 
-            ' Unlike the other years, this block does not write the schedule back, so the change
-            ' lives only in glScheduleDB.
+            ' Like the other years, this block writes the schedule back.
             For x = 1 To glScheduleDB.Count - 1
                 If glScheduleDB(x).GamePark > 0 Then
                     glScheduleDB(x).GamePark = iSeason1
                 End If
             Next x
+            LSBinary(glScheduleDB, glUserPath & "Seasons\" & glYear & "\Schedule.re4", False)
         End If
 
         'Re-map Busch Stadium (I) games
@@ -854,7 +858,7 @@ Module Display_Options_Reset
     ''' </summary>
     Public Sub GenerateSchedule()
 
-        Dim F1 As New FileStream(glPath & "Data\Series.txt", FileMode.Open)
+        Dim F1 As New FileStream(glPath & "Data\Series.txt", FileMode.Open, FileAccess.Read)
 
         ReDim mSeries(54)
         ReDim mBaseSchedule(2000, 4, 16, 3)
@@ -874,7 +878,7 @@ Module Display_Options_Reset
         R1.Close()
 
 
-        F1 = New FileStream(glPath & "Data\Schedule.txt", FileMode.Open)
+        F1 = New FileStream(glPath & "Data\Schedule.txt", FileMode.Open, FileAccess.Read)
         R1 = New StreamReader(F1)
         Dim y As Integer
         ' Column 3 is the division size a row belongs to, column 0 its round, and columns 1 and 2
@@ -986,12 +990,12 @@ Module Display_Options_Reset
         Next x
         ' Between-division pairings map as 5 = 1-2, 6 = 1-3, 7 = 1-4, 8 = 2-3, 9 = 2-4 and 10 =
         ' 3-4, matching RecalculateGames. SetDiv handles both conferences itself.
-        If mSchedGames(5, 1) > 0 Then SetDiv(1, 2, 5)
-        If mSchedGames(6, 1) > 0 Then SetDiv(1, 3, 6)
-        If mSchedGames(7, 1) > 0 Then SetDiv(1, 4, 7)
-        If mSchedGames(8, 1) Then SetDiv(2, 3, 8)
-        If mSchedGames(9, 1) > 0 Then SetDiv(2, 4, 9)
-        If mSchedGames(10, 1) > 0 Then SetDiv(3, 4, 10)
+        If mSchedGames(5, 1) > 0 Or mSchedGames(5, 2) > 0 Then SetDiv(1, 2, 5)
+        If mSchedGames(6, 1) > 0 Or mSchedGames(6, 2) > 0 Then SetDiv(1, 3, 6)
+        If mSchedGames(7, 1) > 0 Or mSchedGames(7, 2) > 0 Then SetDiv(1, 4, 7)
+        If mSchedGames(8, 1) > 0 Or mSchedGames(8, 2) > 0 Then SetDiv(2, 3, 8)
+        If mSchedGames(9, 1) > 0 Or mSchedGames(9, 2) > 0 Then SetDiv(2, 4, 9)
+        If mSchedGames(10, 1) > 0 Or mSchedGames(10, 2) > 0 Then SetDiv(3, 4, 10)
         SetInter()
 
     End Sub
@@ -1048,6 +1052,17 @@ Module Display_Options_Reset
                 Divl(1) = mSchedTeams(sD2, 1)
                 Divt(0) = mSchedTeams(sD1, 0)
                 Divt(1) = mSchedTeams(sD2, 0)
+            End If
+
+            ' The smaller division goes on the outside of the rotation.
+            If Divt(0) > Divt(1) Then
+                xGames = Divt(0)
+                Divt(0) = Divt(1)
+                Divt(1) = xGames
+
+                xGames = Divl(0)
+                Divl(0) = Divl(1)
+                Divl(1) = xGames
             End If
 
             xGames = Len(Trim(mSeries(ThisSeries)))
@@ -1624,11 +1639,11 @@ Module Display_Options_Reset
                 Dim s1 As String = R1.ReadLine
                 Dim sArray() As String = Split(s1, ",")
                 Dim g1 As Integer = CInt(Val(sArray(0)))
-                Dim Tr1 As Integer = CInt(Val(sArray(1)))
-                Dim Tr2 As Integer = CInt(Val(sArray(2)))
 
                 ' Same skip rule as fScheduleOK, so both read the same lines.
                 If g1 = 0 And sArray(0) <> "0" Then Continue Do
+                Dim Tr1 As Integer = CInt(Val(sArray(1)))
+                Dim Tr2 As Integer = CInt(Val(sArray(2)))
 
                 glScheduleDB.Add(New c_ScheduleDB)
                 ' The date is worked out from the season start for each line by advancing g1 days.
@@ -1898,6 +1913,7 @@ Module Display_Options_Reset
 
         Dim F1 As New FileStream(sDTFile, FileMode.Open)
         Dim R1 As New StreamReader(F1)
+        Try
         Do Until R1.EndOfStream
             Dim s1 As String = R1.ReadLine
             Dim sArray() As String = Split(s1, ",")
@@ -1919,8 +1935,10 @@ Module Display_Options_Reset
             End If
 
         Loop
-        R1.Close()
-        F1.Close()
+        Finally
+            R1.Close()
+            F1.Close()
+        End Try
         R1 = Nothing
         F1 = Nothing
         For x As Integer = 1 To 32
