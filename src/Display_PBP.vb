@@ -321,7 +321,7 @@ Module Display_PBP
         s = ""
 
         ' Closing summary for the half-inning still open, using the LOB of the last entry.
-        If glGA(glData.RTSGame).PBP.Count > 0 Then
+        If glGA(glData.RTSGame).PBP.Count > 1 Then
 
             If mRuns = 1 Then s = Format(mRuns, "") & " run, " Else s = Format(mRuns, "") & " runs, "
             If mHits = 1 Then s = s & Format(mHits, "") & " hit, " Else s = s & Format(mHits, "") & " hits, "
@@ -473,8 +473,7 @@ Module Display_PBP
                     WithBat = Val(Mid(sp, 9, 2))
 
                     ' Types 1 and 2 name the player in BatFor along with who was replaced. Type 3
-                    ' adds nothing, type 5 is skipped when BatType is 1, and type 9 replaces any
-                    ' text built so far for that team instead of appending.
+                    ' adds nothing, and type 5 is skipped when BatType is 1.
                     Select Case SubType
                         Case 1
                             If S <> "" Then S = S & ", "
@@ -496,7 +495,8 @@ Module Display_PBP
 
                             End If
                         Case 9
-                            S = glUIDDB(glBattersDB(glGA(glData.RTSGame).Team(sb).BatRosterID(WithBat)).UID).sNameF
+                            If S <> "" Then S = S & ", "
+                            S = S & glUIDDB(glBattersDB(glGA(glData.RTSGame).Team(sb).BatRosterID(WithBat)).UID).sNameF
                             S = S & " batting in DH spot"
                     End Select
 
