@@ -11,7 +11,7 @@ Module Display_PitchStuff
             ' = 3: Left keeps "[IHome Run", then " (#n)", then " to left".
             S = Left(S, (i - 1) + 8) & fGetHRNO() & Right(S, Len(S) - i + 1 - 8)
         End If
-        If S = "" And glGame(glData.RTSGame).pitch.Hold = True Then
+        If (S = "[XScoring: [I" Or S = "[I") And glGame(glData.RTSGame).pitch.Hold = True Then
             If glGame(glData.RTSGame).ThisPBP.Foul = 1 Then
                 S = "Foul Ball - Runners Hold"
             Else
