@@ -132,7 +132,7 @@ Module Display_Player_Gamelog
                     AddGridTB(gMain, itemlist1(ic), Brushes.Black, iL, ic, sAlign, 11, 1, 1, "", "")
                 Next
                 iL += 1
-                iLast = 0
+                iLast = 1
             Else
                 iLast += 1
 
