@@ -412,13 +412,14 @@ Module Display_Pool
     End Sub
 
     ''' <summary>
-    ''' Writes the selection summary. The "all players" text shows only when seasons, teams and
-    ''' years are all empty. A league-only selection takes the other branch and lists the leagues.
+    ''' Writes the selection summary. The "all players" text shows only when seasons, leagues,
+    ''' teams and years are all empty. A league-only selection takes the other branch and lists
+    ''' the leagues.
     ''' Chr(13) separates the groups.
     ''' </summary>
     Public Sub ShowSelection()
         Dim r As String = ""
-        If UBound(mYear) = 0 And UBound(mSeason) = 0 And UBound(mTeam) = 0 Then
+        If UBound(mYear) = 0 And UBound(mSeason) = 0 And UBound(mTeam) = 0 And UBound(mLeague) = 0 Then
             r = "Selecting all players from all available seasons"
         Else
             r = "Selecting players from" & Chr(13)
@@ -491,8 +492,8 @@ Module Display_Pool
             Dim r() As String = Split(sender.selecteditems(i - 1).ToString, ":")
             mSeason(i) = Trim(r(1))
         Next
-        ' Changing seasons changes which teams and years are offered. Selected teams and years no
-        ' longer on offer are dropped below.
+        ' Changing seasons changes which teams and years are offered. Selected leagues, teams and
+        ' years no longer on offer are dropped below.
         GetSeasonFranchise()
 
         Dim RedoTeam As Boolean = False
@@ -520,6 +521,32 @@ Module Display_Pool
             ReDim mTeam(UBound(tTeam))
             For i = 1 To UBound(tTeam)
                 mTeam(i) = tTeam(i)
+            Next
+        End If
+
+        RedoTeam = False
+        For i = 1 To UBound(mLeague)
+            Dim Found As Boolean = False
+            For j = 1 To UBound(mFranchiseL)
+                If mFranchiseL(j) = mLeague(i) Then Found = True : Exit For
+            Next
+            If Found = False Then
+                mLeague(i) = ""
+                RedoTeam = True
+            End If
+        Next
+
+        If RedoTeam = True Then
+            Dim tLeague(0) As String
+            For i = 1 To UBound(mLeague)
+                If mLeague(i) <> "" Then
+                    ReDim Preserve tLeague(UBound(tLeague) + 1)
+                    tLeague(UBound(tLeague)) = mLeague(i)
+                End If
+            Next
+            ReDim mLeague(UBound(tLeague))
+            For i = 1 To UBound(tLeague)
+                mLeague(i) = tLeague(i)
             Next
         End If
 
