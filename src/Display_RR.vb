@@ -10,6 +10,7 @@ Module Display_RR
     Dim mTB As New TextBlock
     Dim mTB1 As New TextBlock
     Dim mHome As String
+    Dim mNavHooked As Object
     Dim mConf(2) As Boolean
     Public Sub ShowRR()
 
@@ -40,7 +41,10 @@ Module Display_RR
         With glSeasonW.webControl
             ' ShowWebNav has no parameters. Relaxed delegate conversion lets it handle Navigated,
             ' so the back and forward icons are redrawn after each page load.
-            AddHandler .Navigated, AddressOf ShowWebNav
+            If mNavHooked IsNot glSeasonW.webControl Then
+                AddHandler .Navigated, AddressOf ShowWebNav
+                mNavHooked = glSeasonW.webControl
+            End If
             .Navigate(mHome)
             .Margin = New Thickness(0)
             ' Leaves room for two icon-height rows and one more band. With ActualHeight 900 that
