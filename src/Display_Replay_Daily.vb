@@ -620,7 +620,6 @@ Module Display_Replay_Daily
                                         'scores
                                         If .ForFeitTeam > 0 Then
                                             'forfeit
-                                            .ForFeitTeam = 1
                                             If .Archived = True Then
                                                 AddGridTB(g, "By Forfeit", Windows.Media.Brushes.Black, (.ForFeitTeam - 1), 1, "RB", 10, 1, 99, "", "")
                                             Else
@@ -660,7 +659,7 @@ Module Display_Replay_Daily
                                         If .Archived = True Then
                                             'boxscore link
                                             g.RowDefinitions.Add(New RowDefinition)
-                                            AddGridTB(g, "Boxscore", glData.LinkBrush, 0, 0, "CX", 10, 2, 3, Format(iD1, "") & ":0", "")
+                                            AddGridTB(g, "Boxscore", glData.LinkBrush, 2, 0, "CX", 10, 1, 3, Format(iD1, "") & ":0", "")
                                         End If
                                     End If
                                 End If
@@ -1718,6 +1717,7 @@ Module Display_Replay_Daily
                         End If
                     Case 4
                         'wildcard
+                        sConf = ""
                         For iT = 1 To (glWC.Count - 1)
                             ' Division leaders are not in glWC, so no row matches for them.
                             If glWC(iT).Data(0) = iTeams2(iRows) Then
