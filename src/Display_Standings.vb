@@ -765,9 +765,9 @@ Module Display_Standings
                     glWC(T).Data(2) = 0
                 Else
                     glWC(T).Data(1) = (HighWL - (.W - .l)) / 2
-                    ' This is measured against the first team's losses: NoSchedule 162, 60 losses
-                    ' and HighL 55 give 163 - 115 = 48. ShowWildCard does not display this value.
-                    glWC(T).Data(2) = (NoSchedule + 1) - (.l + HighL)
+                    ' This is measured against the first team's wins: NoSchedule 162, 60 losses
+                    ' and HighW 90 give 163 - 150 = 13. ShowWildCard does not display this value.
+                    glWC(T).Data(2) = (NoSchedule + 1) - (.l + HighW)
                 End If
             End With
         Next
