@@ -376,6 +376,8 @@ Module Display_Stats_Calculate
             Next b
         End If
 
+        If glRep.Team Then GetTeamReportGames()
+
         'BATTERS
         For b As Integer = 0 To glSplitStats.Count - 1
             With glSplitStats(b)
@@ -509,7 +511,11 @@ Module Display_Stats_Calculate
                 End If
 
                 'GAMES
-                .Data(76) = glBattersDB(tie).Games
+                If glRep.Team And b > 0 Then
+                    .Data(76) = mTeamGames(pUID)
+                Else
+                    .Data(76) = glBattersDB(tie).Games
+                End If
 
             End With
         Next b
@@ -811,6 +817,8 @@ Module Display_Stats_Calculate
         'THE 2-WAY split
         glSplitStats(0).Data(0) /= 2
 
+        If glRep.Team Then GetTeamReportGames()
+
         'G CALCULATIONS
         For p As Integer = 0 To glSplitStats.Count - 1
             With glSplitStats(p)
@@ -929,7 +937,11 @@ Module Display_Stats_Calculate
                 If tot2 > 0 Then .Data(80) = tot1 / tot2
 
                 'GAMES
-                .Data(83) = glPitchersDB(tie).Games
+                If glRep.Team And p > 0 Then
+                    .Data(83) = mTeamGames(pUID)
+                Else
+                    .Data(83) = glPitchersDB(tie).Games
+                End If
 
             End With
         Next p
@@ -1401,6 +1413,7 @@ Module Display_Stats_Calculate
             Next t1
         End If
 
+        If glRep.Team Then GetTeamReportGames()
 
         'CALCULATED STATS
         For b As Integer = 0 To glSplitStats.Count - 1
@@ -1540,7 +1553,11 @@ Module Display_Stats_Calculate
                 If tot2 > 0 Then .Data(66) = tot1 / tot2
 
                 'GAMES
-                .Data(67) = glBattersDB(tie).Games
+                If glRep.Team And b > 0 Then
+                    .Data(67) = mTeamGames(pUID)
+                Else
+                    .Data(67) = glBattersDB(tie).Games
+                End If
 
                 'CHANCES
                 .Data(65) = .Data(53) + .Data(54) + .Data(55)
