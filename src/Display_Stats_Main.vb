@@ -34,6 +34,7 @@ Module Display_Stats_Main
                 ' order must stay.
                 If glData.ForcePitchStats = True Then
                     glRep.Report = 2
+                    glRep.Sort = 22
                 End If
                 glRep.Team = False
             End If
@@ -170,7 +171,7 @@ Module Display_Stats_Main
                         Case 1, 2 : CB.SelectedIndex = glRep.LR
                         Case 3 : CB.SelectedIndex = glRep.Month
                         Case 4 : CB.SelectedIndex = glRep.FPos
-                        Case 5 : CB.SelectedIndex = glRep.TeamF
+                        Case 5 : CB.SelectedIndex = fTeamComboIndex(glRep.TeamF)
                         Case 6 : CB.SelectedIndex = glRep.TeamA
                         Case 7 : CB.SelectedIndex = glRep.BatPos
                         Case 8 : CB.SelectedIndex = glRep.PRole
@@ -183,6 +184,18 @@ Module Display_Stats_Main
         mNoUpdate = False
 
     End Sub
+
+    Private Function fTeamComboIndex(ByVal Code As Integer) As Integer
+
+        'Map a TeamF code to its position in the team combo
+        If Code <= glConfDB.Count - 1 Then Return Code
+        For J As Integer = 1 To glTeamsDB.Count - 1
+            If glTeamSort(J) = Code - (glConfDB.Count - 1) Then Return J + glConfDB.Count - 1
+        Next
+        Return 0
+
+    End Function
+
     Sub AddComboItem(ByRef cb As ComboBox, Title As String, Optional Note As String = "", Optional Hidden As Boolean = False)
 
         'Sub to add item to combo box
