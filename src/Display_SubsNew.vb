@@ -238,11 +238,11 @@ Module Display_SubsNew
             Case enumSubs.Bullpen, enumSubs.SubBullpen 'Bullpen
                 Dim NewPID As Integer = glGA(glData.RTSGame).Team(1 - glGame(glData.RTSGame).Bat).PitchStats(glGame(glData.RTSGame).Team(1 - glGame(glData.RTSGame).Bat).PitcherUp).id
                 Dim ID As Integer = glGame(glData.RTSGame).glTeam(1 - glGame(glData.RTSGame).Bat).PitchRoster(NewPID).UID
-                ' NeedSub is cleared here even when the result is False.
-                glGame(glData.RTSGame).Team(bat).NeedSub = False
                 ' A bullpen change is accepted only when the pitcher now up differs from the one
                 ' on the mound.
                 If glSub.OldPitcher = NewPID Then OK = False
+                ' NeedSub is cleared only when the result is True.
+                If OK Then glGame(glData.RTSGame).Team(bat).NeedSub = False
             Case Else
                 Dim SubHasChanged As Boolean = False
                 For i = 1 To 9
