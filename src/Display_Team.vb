@@ -1596,7 +1596,8 @@ Module Display_Team
             Next
             S = Format(Ww, "") & "-" & Format(Ll, "")
             AddGridTB(G1, S, Brushes.Black, 7, 0, "CB", mFont + 2)
-            ' A zero streak sets nothing here, so S keeps its previous text.
+            ' A zero streak leaves the cell blank.
+            S = ""
             If .Streak > 0 Then
                 S = "W" & Format(.Streak, "")
             ElseIf .Streak < 0 Then
