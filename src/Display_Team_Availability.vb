@@ -836,7 +836,7 @@ Module Display_Team_Availability
                                         MaxPA = Math.Round(MaxPA, 0)
                                     End If
                                 End If
-                                Name = Format(Math.Round((glPTStatsB(S).Data((1 + 24), 0, 0) / MaxPA) * 100), "") & "%"
+                                If MaxPA > 0 Then Name = Format(Math.Round((glPTStatsB(S).Data((1 + 24), 0, 0) / MaxPA) * 100), "") & "%"
                             End If
                         End If
                     End If
@@ -1218,7 +1218,7 @@ Module Display_Team_Availability
                                         MaxIP = MaxIP / glPitchersDB(PSort(p)).Games * glSeasonOptions.Usage_Games
                                     End If
                                 End If
-                                Name = Format(Math.Round((glPTStatsP(S).Data((1 + 10), 0, 0) / 3) / MaxIP * 100, 0), "") & "%"
+                                If MaxIP > 0 Then Name = Format(Math.Round((glPTStatsP(S).Data((1 + 10), 0, 0) / 3) / MaxIP * 100, 0), "") & "%"
                             End If
                         End If
                     End If
@@ -1517,6 +1517,7 @@ Module Display_Team_Availability
                 Select Case glData.AvPitching
                     Case 1 'Starter/Injury
                         If S = True And R = False Then iHalf = 1
+                        If R = True And S = False Then iHalf = 2
                         If S = True Then Color = "O"
                         If glPitchersDB(PID).Profile.FAT_Starter(ItemID) = 2 Then Color = "Y"
                     Case 2 ' Starter/Resting
