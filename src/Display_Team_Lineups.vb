@@ -34,6 +34,10 @@ Module Display_Team_Lineups
     ''' -1 means the working lineup is not tied to a saved entry. Otherwise it indexes mLoadedLU.
     ''' </summary>
     Dim mThisLU As Integer = 0
+    ''' <summary>
+    ''' mThisLU as it was when the Load panel opened, restored by Cancel.
+    ''' </summary>
+    Dim mPrevLU As Integer = -1
     '#1=Bat
     '#2=Pos
     Dim mLU(9, 2) As Integer
@@ -275,7 +279,9 @@ Module Display_Team_Lineups
                         mLU(i, 1) = 0
                     Else
                         ' A stored value below 1 empties the slot. Otherwise it is matched against
-                        ' glBattersDB(x).id from index 1, and the slot takes the matching index.
+                        ' glBattersDB(x).id from index 1, and the slot takes the matching index or
+                        ' is emptied when none matches.
+                        mLU(i, 1) = 0
                         For x = 1 To glBattersDB.Count - 1
                             If .POS(i) = glBattersDB(x).id Then
                                 mLU(i, 1) = x
@@ -291,8 +297,8 @@ Module Display_Team_Lineups
             ShowLU()
         ElseIf iX = 2 Then
 
-            ' Cancel points mThisLU at the first saved entry and rebuilds the button row.
-            mThisLU = 0
+            ' Cancel restores mThisLU to its value before the Load panel opened and rebuilds the button row.
+            mThisLU = mPrevLU
             ShowLineupHeaderT()
         End If
     End Sub
@@ -311,6 +317,7 @@ Module Display_Team_Lineups
             AddComboItem(cb, Trim(mLoadedLU(i).Name))
         Next
 
+        mPrevLU = mThisLU
         AddHandler cb.SelectionChanged, AddressOf LU_ChangeT
 
         sp.Children.Add(cb)
@@ -633,6 +640,7 @@ Module Display_Team_Lineups
 
                     If mPosSel > 0 Then
                         mLU(x, 2) = mPosSel
+                        mPosSel = 0
                     End If
                 Else
                     mLU(x, 1) = 0
@@ -1032,7 +1040,7 @@ Module Display_Team_Lineups
         If mBatSel > 0 Then
             ShowBatCardT(mBatSel)
         Else
-            glSeasonW.bdr_BatCardS.Visibility = Visibility.Collapsed
+            glSeasonW.bdr_BatCardT.Visibility = Visibility.Collapsed
         End If
 
 
@@ -1061,10 +1069,10 @@ Module Display_Team_Lineups
                 Dim i2 As Integer = mBatters(mBatSort(c + 1))        'Guy 2
 
                 ' mSort is the clicked header column. The stats views have no SPD and BUNT
-                ' columns, so their columns are shifted by two to line up with the ratings layout.
+                ' columns, so their columns after BATS are shifted by two to line up with the ratings layout.
                 Select Case mType
                     Case 1, 2
-                        pSort += 2
+                        If pSort > 1 Then pSort += 2
                 End Select
 
                 Select Case pSort
@@ -1254,7 +1262,7 @@ Module Display_Team_Lineups
     ''' Adds a batter without duplicating him. He takes the first empty slot, and whichever other
     ''' slot already held Pos then loses its position. Example: if slot 3 plays SS (6) and a new
     ''' batter is added at 6 into slot 8, slot 3 is reset to 0. With all nine slots filled, nobody
-    ''' is added, but a slot holding Pos is still cleared.
+    ''' is added and no slot changes.
     ''' </summary>
     Public Sub AddToLineup(ID As Integer, Pos As Integer)
 
@@ -1270,7 +1278,7 @@ Module Display_Team_Lineups
             End If
         Next
 
-        If Pos > 0 Then
+        If Pos > 0 And fInTeamLU(ID) Then
             For i = 1 To 9
                 ' The new batter's own slot already holds Pos, so the ID check keeps it and clears
                 ' only the other holder.
