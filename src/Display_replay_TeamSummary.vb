@@ -1821,6 +1821,8 @@ Module Display_replay_teamSummary
                         glTempStandings(.Team(1 - iWhich), 3).l += 1
                         glTempStandings(.Team(0), 3).RW += .Score(0, 0)
                         glTempStandings(.Team(1), 3).RW += .Score(0, 1)
+                        glTempStandings(.Team(0), 3).RL += .Score(0, 1)
+                        glTempStandings(.Team(1), 3).RL += .Score(0, 0)
 
                         ' Each team has just gained a W or an L, so W + L is at least 1 here.
                         glTempStandings(.Team(0), i1).PCT = glTempStandings(.Team(0), i1).W / (glTempStandings(.Team(0), i1).W + glTempStandings(.Team(0), i1).l)
@@ -2181,6 +2183,7 @@ Module Display_replay_teamSummary
                                 idslug = Format(Int(.GB), "") & ".5"
                             End If
                         Case 4
+                            idslug = ""
                             For x = 1 To glWC.Count - 1
                                 If glWC(x).Data(0) = iTeam(ii) Then
                                     If glWC(x).Data(1) = 0 Then
