@@ -73,7 +73,7 @@ Module Draft_AI
                                 iTotalPABs = 0
 
                                 For j = 2 To 9
-                                    iTempStarts = glDraft.AI_Games - glDraft.Teams(glDraft.Order(glDraft.Pick)).OffPos(iPos, 1)
+                                    iTempStarts = glDraft.AI_Games - glDraft.Teams(glDraft.Order(glDraft.Pick)).OffPos(j, 1)
 
                                     iABs = CInt(.Stats.RealF_S(11, j))
                                     If iABs > iTempStarts Then iABs = iTempStarts
@@ -230,7 +230,7 @@ Module Draft_AI
                                     iTotalPABs = 0
 
                                     For j = 2 To 9
-                                        iTempStarts = glDraft.AI_Games - glDraft.Teams(glDraft.Order(glDraft.Pick)).OffPos(iPos, 1)
+                                        iTempStarts = glDraft.AI_Games - glDraft.Teams(glDraft.Order(glDraft.Pick)).OffPos(j, 1)
 
                                         iABs = CInt(.Stats.RealF_S(11, j))
                                         If iABs > iTempStarts Then iABs = iTempStarts
@@ -305,7 +305,7 @@ Module Draft_AI
                     End If
                 Next
 
-                If glDraft.Teams(glDraft.Order(glDraft.Pick)).PitchPos(1, 1) < glDraft.AI_Games * 0.75 Then
+                If glDraft.Teams(glDraft.Order(glDraft.Pick)).PitchPos(1, 1) < glDraft.AI_Games * 0.75 And iMinPitchStarts > 0 Then
                     iMinPitchStarts -= 2
                     OK = False
                 End If
@@ -544,7 +544,7 @@ Module Draft_AI
 
         'min 6 starters
         Diff = glDraft.Teams(glDraft.Order(glDraft.Pick)).PitchPos(1, 0)
-        If Diff < 6 Then
+        If Diff < 6 And glDraft.LastPicked = 0 Then
             FillStarterBodies()
         End If
 
