@@ -7,7 +7,7 @@ Module E_Mail
 	''' every team with an address gets the admin attachment.
 	''' </summary>
 	Public Sub SendEMail(SingleTeam As Boolean)
-		Dim msg As New MailMessage()
+		Using msg As New MailMessage()
 		msg.From = New MailAddress("league.results@mail.example", "PCReplayBaseball")
 
 		Dim EMailAddress As String = ""
@@ -53,7 +53,13 @@ Module E_Mail
 				Exit Sub
 			End Try
 
-			msg.Attachments.Add(New Attachment(glSeasonOptions.EMailAttach_Admin))
+			Try
+				msg.Attachments.Add(New Attachment(glSeasonOptions.EMailAttach_Admin))
+			Catch
+				Mouse.OverrideCursor = Nothing
+				RooMessage("E-Mail Error", "Unable to attach file", False)
+				Exit Sub
+			End Try
 		Else
 			Try
 				msg.[To].Add(EMailAddress)
@@ -63,7 +69,13 @@ Module E_Mail
 				Exit Sub
 			End Try
 
-			msg.Attachments.Add(New Attachment(glSeasonOptions.EMailAttach_Team))
+			Try
+				msg.Attachments.Add(New Attachment(glSeasonOptions.EMailAttach_Team))
+			Catch
+				Mouse.OverrideCursor = Nothing
+				RooMessage("E-Mail Error", "Unable to attach file", False)
+				Exit Sub
+			End Try
 		End If
 
 		msg.Priority = MailPriority.High
@@ -76,7 +88,7 @@ Module E_Mail
 
 		msg.Body = ""
 		msg.IsBodyHtml = True
-		Dim smtp As New SmtpClient()
+		Using smtp As New SmtpClient()
 		smtp.Host = "pop.mail.yahoo.com"
 		smtp.Port = 465
 		smtp.EnableSsl = True
@@ -91,8 +103,10 @@ Module E_Mail
 			RooMessage("E-Mail Error", "Unable to send message", False)
 			Exit Sub
 		End Try
+		End Using
 
 		Mouse.OverrideCursor = Nothing
 		RooMessage("E-Mail", "Message Sent", False)
+		End Using
 	End Sub
 End Module
