@@ -238,10 +238,9 @@ Module Edit_Fielding
         For C = 0 To 9
             Dim iTotal As Integer = 0
             For L = 1 To 11
-                iTotal += mTopLevel(L, 1, C)
+                If mTopLevel(L, 1, C) <> 0 Then iTotal += 1
             Next
-            ' A position is skipped when its inputs net to zero, for example +1 in one column and
-            ' -1 in another.
+            ' A position is skipped when every one of its inputs is zero.
             If iTotal = 0 Then Continue For
 
             pVarL = 0
@@ -301,7 +300,7 @@ Module Edit_Fielding
 
                     glPTStatsF(pVarL).Data(15, TVarL) = glPTStatsF(pVarL).Data(5, TVarL) + glPTStatsF(pVarL).Data(6, TVarL) + glPTStatsF(pVarL).Data(7, TVarL) 'total chances
                     f1 = glPTStatsF(pVarL).Data(15, TVarL) 'total chances
-                    F2 = glPTStatsF(pVarL).Data(1, TVarL)
+                    F2 = glPTStatsF(pVarL).Data(4, TVarL)
                     If F2 > 0 Then glPTStatsF(pVarL).Data(20, TVarL) = f1 / F2
                 Next
             Next
@@ -329,7 +328,7 @@ Module Edit_Fielding
         For C = 0 To 9
             Dim iTotal As Integer = 0
             For L = 1 To 11
-                iTotal += mTopLevel(L, 1, C)
+                If mTopLevel(L, 1, C) <> 0 Then iTotal += 1
             Next
             If iTotal = 0 Then Continue For
 
@@ -375,7 +374,7 @@ Module Edit_Fielding
 
                     glPStatsF(pVarL).Data(15, TVarL) = glPStatsF(pVarL).Data(5, TVarL) + glPStatsF(pVarL).Data(6, TVarL) + glPStatsF(pVarL).Data(7, TVarL) 'total chances
                     f1 = glPStatsF(pVarL).Data(15, TVarL) 'total chances
-                    F2 = glPStatsF(pVarL).Data(1, TVarL)
+                    F2 = glPStatsF(pVarL).Data(4, TVarL)
                     If F2 > 0 Then glPStatsF(pVarL).Data(20, TVarL) = f1 / F2
                 Next
             Next
@@ -438,7 +437,7 @@ Module Edit_Fielding
 
                     glTStatsF(pC).Data(15, PCT, L) = glTStatsF(pC).Data(5, PCT, L) + glTStatsF(pC).Data(6, PCT, L) + glTStatsF(pC).Data(7, PCT, L) 'total chances
                     f1 = glTStatsF(pC).Data(15, PCT, L) 'total chances
-                    F2 = glTStatsF(pC).Data(1, PCT, L)
+                    F2 = glTStatsF(pC).Data(4, PCT, L)
                     If F2 > 0 Then glTStatsF(pC).Data(20, PCT, L) = f1 / F2
 
                 Next 'Next of ILoop
