@@ -105,12 +105,14 @@ Module Edit_Pitching
             ' For example, vT = 3 reads characters 5-6. The posting routines repeat this string,
             ' and every copy must stay identical to keep rows and Data slots aligned.
             Dim vstr As String = "0506080903041011121314151617181920252421"
-            For vT = 1 To 20
-                ' Season mode fills only the overall current and new-total columns, from split 0
-                ' and conference 0 of the record.
-                mTopLevel(vT, 0) = glPTStatsP(vMax).Data(Val(Mid(vstr, 1 + (vT - 1) * 2, 2)), 0, 0)
-                mTopLevel(vT, 2) = glPTStatsP(vMax).Data(Val(Mid(vstr, 1 + (vT - 1) * 2, 2)), 0, 0)
-            Next vT
+            If vMax > 0 Then
+                For vT = 1 To 20
+                    ' Season mode fills only the overall current and new-total columns, from split 0
+                    ' and conference 0 of the record.
+                    mTopLevel(vT, 0) = glPTStatsP(vMax).Data(Val(Mid(vstr, 1 + (vT - 1) * 2, 2)), 0, 0)
+                    mTopLevel(vT, 2) = glPTStatsP(vMax).Data(Val(Mid(vstr, 1 + (vT - 1) * 2, 2)), 0, 0)
+                Next vT
+            End If
         End If
     End Sub
 
