@@ -273,7 +273,7 @@ Partial Module Enc_Create
 
         ' The last half-inning gets no footer inside the loop because no team change follows it,
         ' so its footer is written here.
-        If glGA(glData.RTSGame).PBP.Count > 0 Then
+        If glGA(glData.RTSGame).PBP.Count > 1 Then
 
             If mRuns = 1 Then
                 sString = Format(mRuns, "") & " run, "
@@ -434,9 +434,10 @@ Partial Module Enc_Create
                             End If
                         Case 6  '= removed from the game without replacement (always means that the number is now 8). bb=0
                         Case 9  '= for DH only: batter has replaced pitcher as the DH
-                            ' Code 9 assigns rather than appends, so any text built from earlier
-                            ' records for this team is replaced.
-                            PBP = glUIDDB(glBattersDB(glGA(glData.RTSGame).Team(J).BatRosterID(C)).UID).sNameF
+                            ' Code 9 appends like the other codes, after any text built from
+                            ' earlier records for this team.
+                            If PBP <> "" Then PBP = PBP & ", "
+                            PBP = PBP & glUIDDB(glBattersDB(glGA(glData.RTSGame).Team(J).BatRosterID(C)).UID).sNameF
                             PBP = PBP & " batting in DH spot"
                     End Select
 
