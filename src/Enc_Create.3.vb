@@ -178,7 +178,7 @@ Partial Module Enc_Create
                                     bNext = True
                                 End If
                         End Select
-                        If bNext = True Then
+                        If bNext = True AndAlso xA > 0 Then
                             iCount += 1
                             Enc_Globals.glEncAwards.Add(New c_encAwards)
                             glEncUID(xA).Awards.Add(New c_encAwards)
@@ -314,7 +314,7 @@ Partial Module Enc_Create
                                     bNext = True
                                 End If
                         End Select
-                        If bNext = True Then
+                        If bNext = True AndAlso xA > 0 Then
                             iCount += 1
                             Enc_Globals.glEncAwards.Add(New c_encAwards)
                             glEncUID(xA).Awards.Add(New c_encAwards)
@@ -424,8 +424,8 @@ Partial Module Enc_Create
 
         With mUIDSplits.Item(iOldUID)
             ' Half the string length is the number of index pairs. This loop stops at that count
-            ' minus 2.
-            For X = 0 To (Len("0304312205060708091011121314151617181925202123262724") / 2) - 2
+            ' minus 1.
+            For X = 0 To (Len("0304312205060708091011121314151617181925202123262724") / 2) - 1
                 .PitchSplits(iSplit).ReplayStats(X) += glLogP(iLoop).Data(Val(Mid("0304312205060708091011121314151617181925202123262724", (1 + X * 2), 2)))
             Next X
             EncPitchPTotals(.PitchSplits(iSplit).ReplayStats)
