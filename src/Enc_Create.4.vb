@@ -446,7 +446,7 @@ Partial Module Enc_Create
         Y = Stats(9) / 3 'IP
         If Y > 0 Then Stats(17) = x / Y
         'BB9
-        x = Stats(13) * 9 'BB, IP
+        x = Stats(14) * 9 'BB, IP
         Y = Stats(9) / 3
         If Y > 0 Then Stats(18) = x / Y
         'RPG
