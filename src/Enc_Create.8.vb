@@ -13,6 +13,7 @@ Partial Module Enc_Create
         Dim iTeam As Integer, iRound As Integer
         For g = 1 To glScheduleDB.Count - 1
             With glScheduleDB(g)
+                If .Cancelled Then Continue For
                 iRound = .Round
                 ' Round 0 is the final round; it is stored as 5 so it ranks above rounds 1-4.
                 If .Round = 0 Then iRound = 5
@@ -189,11 +190,12 @@ Partial Module Enc_Create
     ''' </summary>
     Sub AddTeamSummary(ByVal iYear As Integer)
         ' Indexed by team, manager slot 1-3 and 1 win / 2 loss. iMgrCA counts each team's schedule
-        ' entries seen so far.
+        ' entries seen so far, leaving out cancelled games.
         Dim iMgrPOY(glTeamsDB.Count - 1, 3, 2)
         Dim iMgrCA(glTeamsDB.Count - 1)
         For g = 1 To glScheduleDB.Count - 1
             With glScheduleDB(g)
+                If .Cancelled Then Continue For
                 For t = 0 To 1
                     Dim iMS As Integer = 1
 
@@ -478,12 +480,12 @@ Partial Module Enc_Create
                 If Pos > .ReplayStats(6) Then .ReplayStats(6) = Pos
 
                 .ReplayStats(14) += Pos
-                ' Per-year scopes keep that season's position. All-time scopes divide the position
-                ' sum by the manager's career Years.
+                ' Per-year scopes keep that season's position. The career scope divides the position
+                ' sum by the manager's career Years, and the franchise scope by his seasons there.
                 If .Year > 0 Then
                     .ReplayStats(7) = Pos
                 Else
-                    .ReplayStats(7) = .ReplayStats(14) / glEncManager(iM).Years
+                    .ReplayStats(7) = .ReplayStats(14) / fMgrScopeYears(iM, .Franchise, iYear, iTeam)
                 End If
                 If Pos = 1 Then .ReplayStats(13) += 1
 
@@ -501,13 +503,30 @@ Partial Module Enc_Create
                 If .Year > 0 Then
                     .RealStats(7) = RPos
                 Else
-                    .RealStats(7) = .RealStats(14) / glEncManager(iM).Years
+                    .RealStats(7) = .RealStats(14) / fMgrScopeYears(iM, .Franchise, iYear, iTeam)
                 End If
                 If RPos = 1 Then .RealStats(13) += 1
             End With
 
         Next
     End Sub
+    Private Function fMgrScopeYears(ByVal iM As Integer, ByVal iFr As Integer, ByVal iYear As Integer, ByVal iTeam As Integer) As Integer
+        If iFr = 0 Then Return glEncManager(iM).Years
+        Dim iCount As Integer = 0
+        Dim bCurrent As Boolean = False
+        For x = 0 To glEncManager(iM).YearStat.Count - 1
+            With glEncStatsM(glEncManager(iM).YearStat(x))
+                If .Year > 0 And .Team > 0 Then
+                    If glEncTeams(.Team).Franchise = iFr Then
+                        iCount += 1
+                        If .Year = iYear And .Team = iTeam Then bCurrent = True
+                    End If
+                End If
+            End With
+        Next
+        If Not bCurrent Then iCount += 1
+        Return iCount
+    End Function
 #End Region
 
 End Module
