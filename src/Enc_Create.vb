@@ -266,6 +266,12 @@ Partial Module Enc_Create
                 End If
             End If
 
+            If PlayerN.cName = "Ronald" And (PlayerN.sName = "Acuna" Or PlayerN.sName = "Acuna Jr." Or PlayerN.sName = "Acuna Jr") And PlayerN.Year > 2018 Then
+                If PlayerN.UIDS = "acunaro02" Then
+                    PlayerN.UIDS = "acunaro01"
+                End If
+            End If
+
             If PlayerN.UIDS = "reedaj02" Then
                 PlayerN.UIDS = "reedaj01"
             End If
