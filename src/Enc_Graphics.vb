@@ -76,7 +76,7 @@ Module Enc_Graphics
             Dim fi As FileInfo
             Dim aFiles As FileInfo() = Nothing
 
-            aFiles = di.GetFiles(pName & "*.jpg")
+            If di.Exists Then aFiles = di.GetFiles(pName & "*.jpg") Else aFiles = New FileInfo() {}
             For Each fi In aFiles
                 If InStr(fi.Name, "_") <> 0 Then
                     ' Drops the 4-character ".jpg" and reads the last nine characters as a year
@@ -88,7 +88,7 @@ Module Enc_Graphics
                     Dim syr As Integer = CInt(Val(Left(yr, 4)))
                     Dim fyr As Integer = CInt(Val(Right(yr, 4)))
 
-                    If Year >= syr And Year <= fyr Then
+                    If syr <> 0 And Year >= syr And Year <= fyr Then
                         syPic = glUserPath & "pictures\players\" & fi.Name
                         ' The first file whose range covers Year wins.
                         Exit For
