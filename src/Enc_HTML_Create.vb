@@ -127,7 +127,7 @@ Module Enc_HTML_Create
         'PLAYERS
 
         rowno += 1
-        Create_HTMLUpdate("Creating " & CStr(glEncData.HTMLUID.Count - 1) & " Player Pages", rowno)
+        Create_HTMLUpdate("Creating " & CStr(glEncData.HTMLUID.Count) & " Player Pages", rowno)
 
         For i = 0 To glEncData.HTMLUID.Count - 1
             WebEncPlayer(CInt(glEncData.HTMLUID.Item(i)))
