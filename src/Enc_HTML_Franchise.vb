@@ -222,7 +222,6 @@ Module Enc_HTML_Franchise
         glWebSR.Write("</thead>" + vbCr)
         glWebSR.Write("<tbody>" + vbCr)
         Dim wd As String = "12111112121111118"
-        glWebSR.Write("<tr" & fClassName("boxhead") & ">")
         ' There are 26 headings: Year and Team, then 24 stat columns filled in order from
         ' ReplayStats(0) to ReplayStats(23). W is index 0, BA index 17 and Fld% index 23.
         Dim xHead() As String = Split("Year*Team*W*L*POS*R/G*G*PA*AB*R*H*2B*3B*HR*RBI*SB*CS*BB*SO*BA*OBP*SLG*OPS*E*DP*Fld%", "*")
@@ -234,11 +233,11 @@ Module Enc_HTML_Franchise
                 Case 1
                     ' Widths are in percent. Team gets 3/28.4*100 = 10.6 and each other column
                     ' 1/28.4*100 = 3.5, which is 3 + 25 = 28 units against a divisor of 28.4.
-                    glWebSR.Write("<td align=left width=" & Chr(34) & Format(3 / 28.4 * 100, "###.0") & Chr(34) & "%><strong>" & xHead(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=" & Chr(34) & Format(3 / 28.4 * 100, "###.0") & "%" & Chr(34) & "><strong>" & xHead(i) & "</strong></td>" & vbCr)
                 Case 0
-                    glWebSR.Write("<td align=center width=" & Chr(34) & Format(1 / 28.4 * 100, "###.0") & Chr(34) & "%><strong>" & xHead(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=center width=" & Chr(34) & Format(1 / 28.4 * 100, "###.0") & "%" & Chr(34) & "><strong>" & xHead(i) & "</strong></td>" & vbCr)
                 Case Else
-                    glWebSR.Write("<td align=right width=" & Chr(34) & Format(1 / 28.4 * 100, "###.0") & Chr(34) & "%><strong>" & xHead(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=right width=" & Chr(34) & Format(1 / 28.4 * 100, "###.0") & "%" & Chr(34) & "><strong>" & xHead(i) & "</strong></td>" & vbCr)
             End Select
         Next i
 
@@ -379,7 +378,6 @@ Module Enc_HTML_Franchise
         glWebSR.Write("<thead>" + vbCr)
         glWebSR.Write("</thead>" + vbCr)
         glWebSR.Write("<tbody>" + vbCr)
-        glWebSR.Write("<tr" & fClassName("boxhead") & ">")
         ' There are 24 headings: Year and Team, then ReplayStats(0) to ReplayStats(21). RA/G is 3,
         ' ERA 4, WHIP 16, SO9 17, HR9 18 and Fld% 21. The team arrays use this layout; the player
         ' arrays read in the leader lists use other positions.
@@ -391,11 +389,11 @@ Module Enc_HTML_Franchise
             Select Case i
                 Case 1
                     ' Team gets 3/27.4*100 = 10.9 percent and each other column 1/27.4*100 = 3.6.
-                    glWebSR.Write("<td align=left width=" & Chr(34) & Format(3 / 27.4 * 100, "###.0") & Chr(34) & "%><strong>" & xHead(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=" & Chr(34) & Format(3 / 27.4 * 100, "###.0") & "%" & Chr(34) & "><strong>" & xHead(i) & "</strong></td>" & vbCr)
                 Case 0
-                    glWebSR.Write("<td align=center width=" & Chr(34) & Format(1 / 27.4 * 100, "###.0") & Chr(34) & "%><strong>" & xHead(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=center width=" & Chr(34) & Format(1 / 27.4 * 100, "###.0") & "%" & Chr(34) & "><strong>" & xHead(i) & "</strong></td>" & vbCr)
                 Case Else
-                    glWebSR.Write("<td align=right width=" & Chr(34) & Format(1 / 27.4 * 100, "###.0") & Chr(34) & "%><strong>" & xHead(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=right width=" & Chr(34) & Format(1 / 27.4 * 100, "###.0") & "%" & Chr(34) & "><strong>" & xHead(i) & "</strong></td>" & vbCr)
             End Select
         Next i
         glWebSR.Write("</tr>")
@@ -535,15 +533,15 @@ Module Enc_HTML_Franchise
         For i As Integer = 0 To UBound(xHead)
             Select Case i
                 Case 1, 16
-                    glWebSR.Write("<td align=left width=" & Chr(34) & Format((Val(Mid$(wd, i + 1, 1)) / 27.4 * 100), "###.0") & Chr(34) & "%><strong>" & xHead(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=" & Chr(34) & Format((Val(Mid$(wd, i + 1, 1)) / 27.4 * 100), "###.0") & "%" & Chr(34) & "><strong>" & xHead(i) & "</strong></td>" & vbCr)
                 Case 0, 2, 7, 9, 12, 13, 14, 15
                     If i = 2 Then
-                        glWebSR.Write("<td align=center width=" & Chr(34) & Format(1.5 * 100 / 27.4, "###.0") & Chr(34) & "%><strong>" & xHead(i) & "</strong></td>" & vbCr)
+                        glWebSR.Write("<td align=center width=" & Chr(34) & Format(1.5 * 100 / 27.4, "###.0") & "%" & Chr(34) & "><strong>" & xHead(i) & "</strong></td>" & vbCr)
                     Else
-                        glWebSR.Write("<td align=center width=" & Chr(34) & Format((Val(Mid$(wd, i + 1, 1)) / 27.4 * 100), "###.0") & Chr(34) & "%><strong>" & xHead(i) & "</strong></td>" & vbCr)
+                        glWebSR.Write("<td align=center width=" & Chr(34) & Format((Val(Mid$(wd, i + 1, 1)) / 27.4 * 100), "###.0") & "%" & Chr(34) & "><strong>" & xHead(i) & "</strong></td>" & vbCr)
                     End If
                 Case Else
-                    glWebSR.Write("<td align=right width=" & Chr(34) & Format((Val(Mid$(wd, i + 1, 1)) / 27.4 * 100), "###.0") & Chr(34) & "%><strong>" & xHead(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=right width=" & Chr(34) & Format((Val(Mid$(wd, i + 1, 1)) / 27.4 * 100), "###.0") & "%" & Chr(34) & "><strong>" & xHead(i) & "</strong></td>" & vbCr)
 
             End Select
         Next
@@ -783,13 +781,13 @@ Module Enc_HTML_Franchise
 
                     Else
                         glWebSR.Write("<td></td>" & vbCr)
-                        glWebSR.Write("<td></td>" & vbCr)
+                        glWebSR.Write("<td rowspan=3></td>" & vbCr)
 
                     End If
 
                     ' GetEncPLink also records the UID, so every linked player is added to
                     ' glEncData.HTMLUID.
-                    Dim sName As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                    Dim sName As String = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
 
                     glWebSR.Write("<td align=center><strong>" & sName & glEncUID(.UID).cName & "</a></strong></td>" & vbCr)
                     glWebSR.Write("</tr>" & vbCr)
@@ -819,7 +817,7 @@ Module Enc_HTML_Franchise
                         glWebSR.Write("<tr>" & vbCr)
                         glWebSR.Write("<td align=right>" & i + 1 & ". </td>" & vbCr)
 
-                        Dim sName As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                        Dim sName As String = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
 
                         glWebSR.Write("<td align=left>" & sName & GetEncUIDName(.UID) & "</a></td>" & vbCr)
 
@@ -933,11 +931,11 @@ Module Enc_HTML_Franchise
 
                     Else
                         glWebSR.Write("<td></td>" & vbCr)
-                        glWebSR.Write("<td></td>" & vbCr)
+                        glWebSR.Write("<td rowspan=3></td>" & vbCr)
 
                     End If
 
-                    Dim sName As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                    Dim sName As String = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
 
                     glWebSR.Write("<td align=center><strong>" & sName & glEncUID(.UID).cName & "</a></strong></td>" & vbCr)
                     glWebSR.Write("</tr>" & vbCr)
@@ -970,7 +968,7 @@ Module Enc_HTML_Franchise
                         glWebSR.Write("<tr>" & vbCr)
                         glWebSR.Write("<td align=left>" & i + 1 & ". </td>" & vbCr)
 
-                        Dim sName As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                        Dim sName As String = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
 
                         glWebSR.Write("<td align=left>" & sName & GetEncUIDName(.UID) & "</a></td>" & vbCr)
 
@@ -1075,11 +1073,11 @@ Module Enc_HTML_Franchise
 
                     Else
                         glWebSR.Write("<td></td>" & vbCr)
-                        glWebSR.Write("<td></td>" & vbCr)
+                        glWebSR.Write("<td rowspan=3></td>" & vbCr)
 
                     End If
 
-                    Dim sName As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                    Dim sName As String = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
 
                     glWebSR.Write("<td align=center><strong>" & sName & glEncUID(.UID).cName & "</a></strong></td>" & vbCr)
                     glWebSR.Write("</tr>" & vbCr)
@@ -1111,7 +1109,7 @@ Module Enc_HTML_Franchise
                         glWebSR.Write("<tr>" & vbCr)
                         glWebSR.Write("<td align=left>" & i + 1 & ". </td>" & vbCr)
 
-                        Dim sName As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                        Dim sName As String = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
 
                         glWebSR.Write("<td align=left>" & sName & GetEncUIDName(.UID) & "</a></td>" & vbCr)
 
@@ -1220,11 +1218,11 @@ Module Enc_HTML_Franchise
 
                     Else
                         glWebSR.Write("<td></td>" & vbCr)
-                        glWebSR.Write("<td></td>" & vbCr)
+                        glWebSR.Write("<td rowspan=3></td>" & vbCr)
 
                     End If
 
-                    Dim sName As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                    Dim sName As String = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
 
                     glWebSR.Write("<td align=center><strong>" & sName & glEncUID(.UID).cName & "</a></strong></td>" & vbCr)
                     glWebSR.Write("</tr>" & vbCr)
@@ -1256,7 +1254,7 @@ Module Enc_HTML_Franchise
                         glWebSR.Write("<tr>" & vbCr)
                         glWebSR.Write("<td align=left>" & i + 1 & ". </td>" & vbCr)
 
-                        Dim sName As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                        Dim sName As String = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
 
                         glWebSR.Write("<td align=left>" & sName & GetEncUIDName(.UID) & "</a></td>" & vbCr)
 
