@@ -67,10 +67,10 @@ Module Enc_HTML_Leaders
                         If glEncyclopedia.Playoff Then intQual = glEncyclopedia.PAQualP
 
                         Select Case PitcherListX
-                            Case 1, 4, 5, 6, 15
+                            Case 1, 4, 5, 6
 
-                                ' Only BATTING AVG, OBP, SLG, OPS and STRIKEOUTS (categories 1, 4,
-                                ' 5, 6 and 15) require the minimum. ReplayStats(1) is the value
+                                ' Only BATTING AVG, OBP, SLG and OPS (categories 1, 4, 5 and 6)
+                                ' require the minimum. ReplayStats(1) is the value
                                 ' compared with it, whatever the category. All other categories
                                 ' rank every matching record.
                                 If .ReplayStats(1) < intQual Then bAddStats = False
@@ -154,18 +154,18 @@ Module Enc_HTML_Leaders
 
                     glWebSR.Write("<td></td>" & vbCr)
                     ' The rowspan=3 photo fills column 2 for the name, second-name and value rows,
-                    ' which is why those two later rows write only two cells. Without a photo, two
-                    ' empty cells keep the layout.
+                    ' which is why those two later rows write only two cells. Without a photo, an
+                    ' empty rowspan=3 cell keeps the layout.
                     glWebSR.Write("<td rowspan=3 align=left><img src=" & Chr(34) & "../assets/" & strCPic & Chr(34) & "height= " & Chr(34) & "90" & Chr(34) & " width=" & Chr(34) & "60" & Chr(34) & " /></td>" & vbCr)
                 Else
                     glWebSR.Write("<td></td>" & vbCr)
-                    glWebSR.Write("<td></td>" & vbCr)
+                    glWebSR.Write("<td rowspan=3></td>" & vbCr)
                 End If
 
                 Dim PLink As String
                 ' Both name rows link to the same player page, built under "../players/" from
                 ' GetEncPLink plus ".htm".
-                PLink = "<a href=../players/" & GetEncPLink(PL.UID) & ".htm" & ">"
+                PLink = "<a href=" & Chr(34) & "../players/" & GetEncPLink(PL.UID) & ".htm" & Chr(34) & ">"
 
                 glWebSR.Write("<td align=center><strong>" & PLink & glEncUID(PL.UID).cName & "</a></strong></td>" & vbCr)
                 glWebSR.Write("</tr>" & vbCr)
@@ -212,7 +212,7 @@ Module Enc_HTML_Leaders
 
                     glWebSR.Write("<td align=left>" & q + 1 & ". </td>" & vbCr)
                     Dim ALink As String
-                    ALink = "<a href=../players/" & GetEncPLink(A.UID) & ".htm" & ">"
+                    ALink = "<a href=" & Chr(34) & "../players/" & GetEncPLink(A.UID) & ".htm" & Chr(34) & ">"
                     glWebSR.Write("<td align=left>" & ALink & GetEncUIDName(A.UID) & "</a></td>" & vbCr)
 
                     Dim strSt As String
@@ -297,7 +297,7 @@ Module Enc_HTML_Leaders
                         If glEncyclopedia.Playoff Then intQual = glEncyclopedia.PAQualP
 
                         Select Case PitcherListX
-                            Case 1, 4, 5, 6, 15
+                            Case 1, 4, 5, 6
 
                                 If .ReplayStats(1) < intQual Then bAddStats = False
                             Case Else
@@ -371,11 +371,11 @@ Module Enc_HTML_Leaders
                     glWebSR.Write("<td rowspan=3 align=left><img src=" & Chr(34) & "../assets/" & strCPic & Chr(34) & "height= " & Chr(34) & "90" & Chr(34) & " width=" & Chr(34) & "60" & Chr(34) & " /></td>" & vbCr)
                 Else
                     glWebSR.Write("<td></td>" & vbCr)
-                    glWebSR.Write("<td></td>" & vbCr)
+                    glWebSR.Write("<td rowspan=3></td>" & vbCr)
                 End If
 
                 Dim PLink As String
-                PLink = "<a href=../players/" & GetEncPLink(PL.UID) & ".htm" & ">"
+                PLink = "<a href=" & Chr(34) & "../players/" & GetEncPLink(PL.UID) & ".htm" & Chr(34) & ">"
 
                 glWebSR.Write("<td align=center><strong>" & PLink & glEncUID(PL.UID).cName & "</a></strong></td>" & vbCr)
                 glWebSR.Write("</tr>" & vbCr)
@@ -418,7 +418,7 @@ Module Enc_HTML_Leaders
 
                     glWebSR.Write("<td align=left>" & q + 1 & ". </td>" & vbCr)
                     Dim ALink As String
-                    ALink = "<a href=../players/" & GetEncPLink(A.UID) & ".htm" & ">"
+                    ALink = "<a href=" & Chr(34) & "../players/" & GetEncPLink(A.UID) & ".htm" & Chr(34) & ">"
                     glWebSR.Write("<td align=left>" & ALink & GetEncUIDName(A.UID) & "</a></td>" & vbCr)
 
                     Dim strSt As String
@@ -611,11 +611,11 @@ Module Enc_HTML_Leaders
                     glWebSR.Write("<td rowspan=3 align=left><img src=" & Chr(34) & "../assets/" & strCPic & Chr(34) & "height= " & Chr(34) & "90" & Chr(34) & " width=" & Chr(34) & "60" & Chr(34) & " /></td>" & vbCr)
                 Else
                     glWebSR.Write("<td></td>" & vbCr)
-                    glWebSR.Write("<td></td>" & vbCr)
+                    glWebSR.Write("<td rowspan=3></td>" & vbCr)
                 End If
 
                 Dim PLink As String
-                PLink = "<a href=../players/" & GetEncPLink(PL.UID) & ".htm" & ">"
+                PLink = "<a href=" & Chr(34) & "../players/" & GetEncPLink(PL.UID) & ".htm" & Chr(34) & ">"
 
                 glWebSR.Write("<td align=center><strong>" & PLink & glEncUID(PL.UID).cName & "</a></strong></td>" & vbCr)
                 glWebSR.Write("</tr>" & vbCr)
@@ -670,7 +670,7 @@ Module Enc_HTML_Leaders
 
                     glWebSR.Write("<td align=left>" & q + 1 & ". </td>" & vbCr)
                     Dim ALink As String
-                    ALink = "<a href=../players/" & GetEncPLink(A.UID) & ".htm" & ">"
+                    ALink = "<a href=" & Chr(34) & "../players/" & GetEncPLink(A.UID) & ".htm" & Chr(34) & ">"
                     glWebSR.Write("<td align=left>" & ALink & GetEncUIDName(A.UID) & "</a></td>" & vbCr)
 
                     Dim strSt As String
@@ -857,11 +857,11 @@ Module Enc_HTML_Leaders
                     glWebSR.Write("<td rowspan=3 align=left><img src=" & Chr(34) & "../assets/" & strCPic & Chr(34) & "height= " & Chr(34) & "90" & Chr(34) & " width=" & Chr(34) & "60" & Chr(34) & " /></td>" & vbCr)
                 Else
                     glWebSR.Write("<td></td>" & vbCr)
-                    glWebSR.Write("<td></td>" & vbCr)
+                    glWebSR.Write("<td rowspan=3></td>" & vbCr)
                 End If
 
                 Dim PLink As String
-                PLink = "<a href=../players/" & GetEncPLink(PL.UID) & ".htm" & ">"
+                PLink = "<a href=" & Chr(34) & "../players/" & GetEncPLink(PL.UID) & ".htm" & Chr(34) & ">"
 
                 glWebSR.Write("<td align=center><strong>" & PLink & glEncUID(PL.UID).cName & "</a></strong></td>" & vbCr)
                 glWebSR.Write("</tr>" & vbCr)
@@ -912,7 +912,7 @@ Module Enc_HTML_Leaders
 
                     glWebSR.Write("<td align=left>" & q + 1 & ". </td>" & vbCr)
                     Dim ALink As String
-                    ALink = "<a href=../players/" & GetEncPLink(A.UID) & ".htm" & ">"
+                    ALink = "<a href=" & Chr(34) & "../players/" & GetEncPLink(A.UID) & ".htm" & Chr(34) & ">"
                     glWebSR.Write("<td align=left>" & ALink & GetEncUIDName(A.UID) & "</a></td>" & vbCr)
 
                     Dim strSt As String
