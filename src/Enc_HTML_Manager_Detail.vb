@@ -14,8 +14,8 @@ Module Enc_HTML_Manager_Detail
         Dim sPath As String = glUserPath & "ENCHTML\" & sEncName & "\managers\"
         Dim sPathAsset As String = glUserPath & "ENCHTML\" & sEncName & "\assets\"
         glEncData.PlayerID = sWhich
-        ' Element 0 serves both as a glEncFranchise index for the logo and as the team number
-        ' that picks the picture.
+        ' Element 0 is a glEncFranchise index, used both for the logo and to pick the
+        ' picture.
         Dim sBestFranchiseM As String() = Split(fGetBestFranchiseM(glEncData.PlayerID), ":")
         With glEncManager(sWhich)
             Dim sLogo As String = fGetFranchiseLogo(glEncFranchise(Val(sBestFranchiseM(0))).LogoTeam, 0)
@@ -47,12 +47,12 @@ Module Enc_HTML_Manager_Detail
                     End If
                 End With
             Next
-            ' The picture comes from the first season, in stored order, whose team matches
-            ' element 0 of the best franchise.
+            ' The picture comes from the first season, in stored order, whose team belongs to
+            ' the franchise in element 0 of the best franchise.
             For i = 0 To .YearStat.Count - 1
                 With glEncStatsM(.YearStat(i))
                     If .Year > 0 Then
-                        If .Team = Val(sBestFranchiseM(0)) Then
+                        If glEncTeams(.Team).Franchise = Val(sBestFranchiseM(0)) Then
                             sLastTeam = glEncTeams(.Team).sName
                             sLastImage = fGetManagerPicture(glEncManager(glEncData.PlayerID).UID, sLastTeam)
                             Exit For
@@ -169,8 +169,8 @@ Module Enc_HTML_Manager_Detail
                 If y > 1 Then
                     ' We know .year will never be 0, so these will never match in the first loop
                     If glEncStatsM(glEncManager(glEncData.PlayerID).YearStat(iSortYears(y - 1))).Year = iYear Then
-                        ' A repeated year is passed as -1. Only 0 is turned into TOTAL by the
-                        ' stat line.
+                        ' A repeated year is passed as -1, which the stat line shows as a
+                        ' blank; only 0 is turned into TOTAL.
                         iYear = -1
                     End If
                 End If
@@ -202,7 +202,6 @@ Module Enc_HTML_Manager_Detail
                         With glEncStatsM(glEncManager(glEncData.PlayerID).YearStat(i))
                             ' The season total is the record with that year and Team 0.
                             If .Year = iYearCheck And .Team = 0 Then
-                                Display_Subs.AddGridRow(glSeasonW.g_EncManagerDetail, 0)
                                 AddEncManagerHTMLStatLine("Total", -1, glSeasonW.g_EncManagerDetail.RowDefinitions.Count - 1, .ReplayStats, False, True)
                             End If
                         End With
@@ -300,11 +299,11 @@ Module Enc_HTML_Manager_Detail
         ' 3.6%.
         Dim sTitle() As String = Split("G*W*L*W/L%*G>500*FIN*POG*POW*POL*POW-L%*CHAMP*PENN", "*")
         glWebSR.Write("<tr" & fClassName("boxhead") & ">")
-        glWebSR.Write("<td align=center width=" & Chr(34) & Format(100 / 28 * 1, "###.0") & Chr(34) & "%><strong>Year</strong></td>" & vbCr)
-        glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & Chr(34) & "%><strong>Team</strong></td>" & vbCr)
+        glWebSR.Write("<td align=center width=" & Chr(34) & Format(100 / 28 * 1, "###.0") & "%" & Chr(34) & "><strong>Year</strong></td>" & vbCr)
+        glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & "%" & Chr(34) & "><strong>Team</strong></td>" & vbCr)
         Dim i As Integer
         For i = 0 To UBound(sTitle)
-            glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 28 * 1, "###.0") & Chr(34) & "%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 28 * 1, "###.0") & "%" & Chr(34) & "><strong>" & sTitle(i) & "</strong></td>" & vbCr)
         Next
         glWebSR.Write("</tr>")
     End Sub
@@ -317,6 +316,7 @@ Module Enc_HTML_Manager_Detail
         If bBold = True Then sDB = "B"
         If bItalic = True Then sDB = sDB & "I"
         Dim sYear As String = iYears
+        If iYears = -1 Then sYear = ""
         If iYears = 0 Then
             sYear = "TOTAL"
             glWebSR.Write("<tr " & fClassName("borderbottom3") & ">")
