@@ -13,11 +13,11 @@ Module Enc_HTML_Managers
                 Case 1
                     ' Widths are in units out of 26.4. The name column gets 100 / 26.4 * 3 =
                     ' 11.4% and every other column 100 / 26.4 = 3.8%.
-                    glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 26.4 * 3, "###.0") & Chr(34) & "%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 26.4 * 3, "###.0") & "%" & Chr(34) & "><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case 2, 3, 4
-                    glWebSR.Write("<td align=center width=" & Chr(34) & Format(100 / 26.4 * 1, "###.0") & Chr(34) & "%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=center width=" & Chr(34) & Format(100 / 26.4 * 1, "###.0") & "%" & Chr(34) & "><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case Else
-                    glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 26.4 * 1, "###.0") & Chr(34) & "%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 26.4 * 1, "###.0") & "%" & Chr(34) & "><strong>" & sTitle(i) & "</strong></td>" & vbCr)
             End Select
         Next
         glWebSR.Write("</tr>")
@@ -48,7 +48,7 @@ Module Enc_HTML_Managers
                 sTempName = sTempName & ", " & glEncManager(.UID).cName
                 ' When a real-stats row follows, that row carries the bottom border, so the
                 ' replay row gets none.
-                If glEncyclopedia.RealStats = True And glEncyclopedia.Playoff = False Then
+                If glEncyclopedia.RealStats = True Then
                     glWebSR.Write("<tr>")
                 Else
                     glWebSR.Write("<tr " & fClassName("borderbottom") & ">")
@@ -56,7 +56,7 @@ Module Enc_HTML_Managers
                 glWebSR.Write("<td align=right>" & m & ". </td>" & vbCr)
                 ' The link uses the untrimmed names, matching the file name the detail page is
                 ' saved under.
-                glWebSR.Write("<td align=left><a href=../managers/" & glEncManager(.UID).sName & "_" & glEncManager(.UID).cName & ".htm>" & sTempName & "</a></td>" & vbCr)
+                glWebSR.Write("<td align=left><a href=" & Chr(34) & "../managers/" & glEncManager(.UID).sName & "_" & glEncManager(.UID).cName & ".htm" & Chr(34) & ">" & sTempName & "</a></td>" & vbCr)
                 glWebSR.Write("<td align=center>" & glEncManager(.UID).Years & "</td>" & vbCr)
                 glWebSR.Write("<td align=center>" & glEncManager(.UID).StartY & "</td>" & vbCr)
                 glWebSR.Write("<td align=center>" & glEncManager(.UID).EndYear & "</td>" & vbCr)
