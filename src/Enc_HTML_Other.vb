@@ -114,26 +114,26 @@ Module Enc_HTML_Other
                     ' example, 7.5 / 56 * 100 = 13.39 and is written as "13.4"; 2.5 / 56 * 100 =
                     ' 4.46 and is written as "4.5".
                     glWebSR.Write( _
-                                "<td align=left width=""" & Format(7.5 / 56 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(7.5 / 56 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
 
                 Case 3
                     glWebSR.Write(
-                                "<td align=left width=""" & Format(5 / 56 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(5 / 56 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case 1
                     glWebSR.Write(
-                                "<td align=center width=""" & Format(2.5 / 56 * 100, "###.0") & """%>" &
+                                "<td align=center width=""" & Format(2.5 / 56 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
 
                 Case 12, 13
                     glWebSR.Write(
-                                "<td align=left width=""" & Format(5 / 56 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(5 / 56 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
 
                 Case Else
                     glWebSR.Write(
-                                "<td align=right width=""" & Format(2.5 / 56 * 100, "###.0") & """%>" &
+                                "<td align=right width=""" & Format(2.5 / 56 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
             End Select
 
@@ -333,15 +333,15 @@ Module Enc_HTML_Other
             Select Case x
                 Case 1, 6, 7
                     glWebSR.Write( _
-                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case 8, 9
                     glWebSR.Write(
-                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case Else
                     glWebSR.Write(
-                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
             End Select
         Next
@@ -366,15 +366,15 @@ Module Enc_HTML_Other
             Select Case x
                 Case 2
                     glWebSR.Write( _
-                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case 7
                     glWebSR.Write(
-                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case Else
                     glWebSR.Write(
-                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
 
             End Select
@@ -430,7 +430,7 @@ Module Enc_HTML_Other
 
                 ' The team that made the highlight is shown in bold.
                 If z.GameTeam = glEncGames(z.GID).Teams(pteam) Then
-                    glWebSR.Write("<td align=left>" & "<strong> " & glEncTeams(glEncGames(z.GID).Teams(pteam)).Name & "<strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left>" & "<strong> " & glEncTeams(glEncGames(z.GID).Teams(pteam)).Name & "</strong></td>" & vbCr)
                 Else
                     glWebSR.Write("<td align=left>" & " " & glEncTeams(glEncGames(z.GID).Teams(pteam)).Name & "</td>" & vbCr)
                 End If
@@ -477,20 +477,20 @@ Module Enc_HTML_Other
             Select Case x
                 Case 1
                     glWebSR.Write( _
-                                "<td align=left width=""" & Format(25 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(25 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
 
                 Case 2, 3
                     glWebSR.Write(
-                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case 4, 5
                     glWebSR.Write(
-                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case Else
                     glWebSR.Write(
-                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
             End Select
 
@@ -601,15 +601,15 @@ Module Enc_HTML_Other
             Select Case x
                 Case 1, 5, 6
                     glWebSR.Write( _
-                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case 7, 8
                     glWebSR.Write(
-                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case Else
                     glWebSR.Write(
-                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
 
             End Select
@@ -772,19 +772,19 @@ Module Enc_HTML_Other
             Select Case x
                 Case 1, 9, 10
                     glWebSR.Write( _
-                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case 13
                     glWebSR.Write( _
-                                "<td align=left width=""" & Format(25 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(25 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case 11, 12
                     glWebSR.Write(
-                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case Else
                     glWebSR.Write(
-                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
             End Select
         Next
@@ -802,7 +802,7 @@ Module Enc_HTML_Other
 
         ' For sort 23 the last header is "Note", over the z.Text cell that ShowEncHTMLHighlights5
         ' writes on the first row of each highlight.
-        sTitle = Split("*Player*IP*H*R*ER*BB*SO*HR*For*Against*on*Result**", "*")
+        sTitle = Split("*Player*IP*H*R*ER*BB*SO*HR*For*Against*on*Result*", "*")
 
         If glEncFilter.Sort = 23 Then
             sTitle = Split("*Player*IP*H*R*ER*BB*SO*HR*For*Against*on*Result*Note", "*")
@@ -813,19 +813,19 @@ Module Enc_HTML_Other
             Select Case x
                 Case 1, 9, 10
                     glWebSR.Write( _
-                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(5 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case 13
                     glWebSR.Write( _
-                                "<td align=left width=""" & Format(25 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(25 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case 11, 12
                     glWebSR.Write( _
-                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=left width=""" & Format(10 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
                 Case Else
                     glWebSR.Write(
-                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & """%>" &
+                                "<td align=center width=""" & Format(5 / 3 / 44 * 100, "###.0") & "%"">" &
                                 "<strong>" & sTitle(x) & "</strong></td>" & vbCr)
             End Select
         Next
