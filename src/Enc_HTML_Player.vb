@@ -82,7 +82,7 @@ Module Enc_HTML_Player
                 FileCopy(sPic, sDir3 & tFileName)
             End If
             Column_Header_Box("franchiselogo", "", glWebSR)
-            glWebSR.WriteLine("<img" & " align=center" & " src=" & Chr(34) & "../assets/" & tFileName & Chr(34) & "height= " & Chr(34) & "120" & Chr(34) & " width=" & Chr(34) & "90" & Chr(34) & " />")
+            If sPic <> "" Then glWebSR.WriteLine("<img" & " align=center" & " src=" & Chr(34) & "../assets/" & tFileName & Chr(34) & "height= " & Chr(34) & "120" & Chr(34) & " width=" & Chr(34) & "90" & Chr(34) & " />")
             Div_Footer_Box(glWebSR)
 
 
@@ -245,17 +245,19 @@ Module Enc_HTML_Player
             Dim iPA As Integer, iIP As Integer
             Dim iBatID As Integer, iPitchID As Integer
             ' iPA and iIP decide which sections are written; with both zero, only the summary and
-            ' fielding tables appear. Each is first read from the regular-season career record. It
-            ' is then replaced from the playoff record when the page is for the playoffs and that
-            ' record index is nonzero.
+            ' fielding tables appear. Each is first read from the regular-season career record.
+            ' When the page is for the playoffs it is instead read from the playoff record, and
+            ' stays zero when that record index is zero.
             iBatID = .BatStatR(0) : If iBatID > 0 Then iPA = glEncStatsP_B(.BatStatR(0)).ReplayStats(1) + glEncStatsP_B(.BatStatR(0)).ReplayStats(9) + glEncStatsP_B(.BatStatR(0)).ReplayStats(10)
             If glEncyclopedia.Playoff Then
+                iPA = 0
                 iBatID = .BatStatP(0) : If iBatID > 0 Then iPA = glEncStatsP_B(.BatStatP(0)).ReplayStats(1) + glEncStatsP_B(.BatStatP(0)).ReplayStats(9) + glEncStatsP_B(.BatStatP(0)).ReplayStats(10)
             End If
             ' Column 10 of the pitching record is the IP column, kept in outs, so a single
             ' recorded out is enough to show the pitching tables.
             iPitchID = .PitchStatR(0) : If iPitchID > 0 Then iIP = glEncStatsP_P(.PitchStatR(0)).ReplayStats(10)
             If glEncyclopedia.Playoff Then
+                iIP = 0
                 iPitchID = .PitchStatP(0) : If iPitchID > 0 Then iIP = glEncStatsP_P(.PitchStatP(0)).ReplayStats(10)
             End If
 
@@ -365,6 +367,8 @@ Module Enc_HTML_Player
             End If
 
         End With
+        glWebSR.Write("</tbody>" & vbCr) : glWebSR.Write("</table>" & vbCr)
+        Div_Footer_Box(glWebSR)
     End Sub
     Public Sub ShowEncPlayerHTMLPitchingSplitsTeam()
         Column_Header_Box("franchiseheaderrow", "", glWebSR)
@@ -543,7 +547,7 @@ Module Enc_HTML_Player
                     AddEncHTMLPlayerPitchHeaderSplit()
             End Select
             Dim tpPS As c_EncStatsSplit = mUIDSplit.PitchSplits(i)
-            If tpPS.ReplayStats(1) + tpPS.ReplayStats(3) > 0 Then
+            If tpPS.ReplayStats(10) > 0 Then
                 Dim ssText() As String = Split("Home*Road*As Starter*As Sub*In Wins*In Losses*Batting 1st*Batting 2nd*" &
                                                "Batting 3rd*Batting 4th*Batting 5th*Batting 6th*Batting 7th*Batting 8th*" &
                                                "Batting 9th", "*")
@@ -908,7 +912,6 @@ Module Enc_HTML_Player
             ' Here CAREER and REAL sit inside the multi-year block and also need at least two team
             ' total rows.
             If iRows > 1 Then
-                AddGridRow(glSeasonW.g_EncPlayerDetail, 0)
                 If glEncyclopedia.Playoff = True Then
                     AddEncPlayerHTMLStatLineDetailP("CAREER", 0, glSeasonW.g_EncPlayerDetail.RowDefinitions.Count - 1, glEncStatsP_P(glEncUID(glEncData.PlayerID).PitchStatP(0)).ReplayStats, True, False)
                 Else
@@ -1119,7 +1122,7 @@ Module Enc_HTML_Player
                         AddEncPlayerHTMLStatLineF("TOTAL", lTotal, glSeasonW.g_EncPlayerDetail.RowDefinitions.Count - 1, glEncStatsP_F(.FieldStatR(0)).ReplayStats, True, False, False)
                     End If
                 End If
-                If glEncyclopedia.NoRealStats = False Then
+                If glEncyclopedia.Playoff = False And glEncyclopedia.NoRealStats = False Then
                     AddEncPlayerHTMLStatLineF("REAL", lTotal, glSeasonW.g_EncPlayerDetail.RowDefinitions.Count - 1, glEncStatsP_F(.FieldStatR(0)).RealStats, False, True, True)
                 End If
 
@@ -1623,11 +1626,11 @@ Module Enc_HTML_Player
         glWebSR.Write("<tr" & fClassName("boxhead") & ">")
         ' Widths are in 28ths of the table. The first column gets three units (100 / 28 * 3 prints
         ' "10.7") and each stat column one unit (100 / 28 prints "3.6").
-        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & Chr(34) & "%" & "><strong>Franchise</strong></td>" & vbCr)
+        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & "%" & Chr(34) & "><strong>Franchise</strong></td>" & vbCr)
         For i As Integer = 0 To UBound(sCols)
-            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
         Next
-        glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & "</strong></td>" & vbCr)
+        glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & "</strong></td>" & vbCr)
 
         glWebSR.Write("</tr>")
     End Sub
@@ -1637,11 +1640,11 @@ Module Enc_HTML_Player
         Dim sCols() As String
         sCols = Split("G*PA*AB*R*H*2B*3B*HR*RBI*SB*CS*BB*SO*BA*OBP*SLG*OPS*TB*GDP*HBP*SH*SF*IBB", "*")
         glWebSR.Write("<tr" & fClassName("boxhead") & ">")
-        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & Chr(34) & "%" & "><strong>SPLIT</strong></td>" & vbCr)
+        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & "%" & Chr(34) & "><strong>SPLIT</strong></td>" & vbCr)
         For i As Integer = 0 To UBound(sCols)
-            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
         Next
-        glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & "</strong></td>" & vbCr)
+        glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & "</strong></td>" & vbCr)
 
         glWebSR.Write("</tr>")
     End Sub
@@ -1650,9 +1653,9 @@ Module Enc_HTML_Player
         Dim sCols() As String
         sCols = Split("W*L*W-L%*ERA*G*GS*GF*CG*SHO*SV*IP*H*R*ER*HR*BB*IBB*SO*HBP*BK*WP*BF*WHIP*K/BB*K/9", "*")
         glWebSR.Write("<tr" & fClassName("boxhead") & ">")
-        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & Chr(34) & "%" & "><strong>SPLIT</strong></td>" & vbCr)
+        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & "%" & Chr(34) & "><strong>SPLIT</strong></td>" & vbCr)
         For i As Integer = 0 To UBound(sCols)
-            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
         Next
         glWebSR.Write("</tr>")
     End Sub
@@ -1662,11 +1665,11 @@ Module Enc_HTML_Player
         sCols = Split("Year*G*PA*AB*R*H*2B*3B*HR*RBI*SB*CS*BB*SO*BA*OBP*SLG*OPS*TB*GDP*HBP*SH*SF*IBB", "*")
 
         glWebSR.Write("<tr" & fClassName("boxhead") & ">")
-        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & Chr(34) & "%" & "><strong>Team</strong></td>" & vbCr)
+        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & "%" & Chr(34) & "><strong>Team</strong></td>" & vbCr)
         For i As Integer = 0 To UBound(sCols)
-            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
         Next
-        glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & "</strong></td>" & vbCr)
+        glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & "</strong></td>" & vbCr)
         glWebSR.Write("</tr>")
     End Sub
 
@@ -1676,11 +1679,11 @@ Module Enc_HTML_Player
         sCols = Split("Year*W*L*W-L%*ERA*G*GS*GF*CG*SHO*SV*IP*H*R*ER*HR*BB*IBB*SO*HBP*BK*WP*BF*WHIP*K/BB*K/9", "*")
 
         glWebSR.Write("<tr" & fClassName("boxhead") & ">")
-        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & Chr(34) & "%" & "><strong>Team</strong></td>" & vbCr)
+        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & "%" & Chr(34) & "><strong>Team</strong></td>" & vbCr)
         For i As Integer = 0 To UBound(sCols)
-            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
         Next
-        glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & "</strong></td>" & vbCr)
+        glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & "</strong></td>" & vbCr)
         glWebSR.Write("</tr>")
 
 
@@ -1693,9 +1696,9 @@ Module Enc_HTML_Player
         sCols = Split("Yrs*W*L*W-L%*ERA*G*GS*GF*CG*SHO*SV*IP*H*R*ER*HR*BB*IBB*SO*HBP*BK*WP*BF*WHIP*K/BB*K/9", "*")
 
         glWebSR.Write("<tr" & fClassName("boxhead") & ">")
-        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & Chr(34) & "%" & "><strong>Franchise</strong></td>" & vbCr)
+        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & "%" & Chr(34) & "><strong>Franchise</strong></td>" & vbCr)
         For i As Integer = 0 To UBound(sCols)
-            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & sCols(i) & "</strong></td>" & vbCr)
         Next
         glWebSR.Write("</tr>")
 
@@ -1706,14 +1709,14 @@ Module Enc_HTML_Player
         sText = Split("Yrs*G*GS*INN*PO*A*E*TC*DP*PB*FP*RF9*RFg*SB*CS*PKO", "*")
 
         glWebSR.Write("<tr" & fClassName("boxhead") & ">")
-        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & Chr(34) & "%" & "><strong>Position</strong></td>" & vbCr)
+        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & "%" & Chr(34) & "><strong>Position</strong></td>" & vbCr)
         For i As Integer = 0 To UBound(sText)
-            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & sText(i) & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & sText(i) & "</strong></td>" & vbCr)
         Next
         ' The Position column (3 units) plus 16 labels makes 19 units; the nine empty cells bring
         ' the row to 28.
         For i As Integer = 1 To 9
-            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & "</strong></td>" & vbCr)
         Next
         glWebSR.Write("</tr>")
     End Sub
@@ -1727,12 +1730,12 @@ Module Enc_HTML_Player
         sText(0) = sPos(Pos - 1)
 
         glWebSR.Write("<tr" & fClassName("boxhead") & ">")
-        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & Chr(34) & "%" & "><strong>" & sText(0) & "</strong></td>" & vbCr)
+        glWebSR.Write("<td align=left" & " width=" & Chr(34) & Format(100 / 28 * 3, "###.0") & "%" & Chr(34) & "><strong>" & sText(0) & "</strong></td>" & vbCr)
         For i As Integer = 1 To UBound(sText)
-            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & sText(i) & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & sText(i) & "</strong></td>" & vbCr)
         Next
         For i As Integer = 1 To 9
-            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & Chr(34) & "%" & "><strong>" & "</strong></td>" & vbCr)
+            glWebSR.Write("<td align=right" & " width=" & Chr(34) & Format(100 / 28, "###.0") & "%" & Chr(34) & "><strong>" & "</strong></td>" & vbCr)
         Next
         glWebSR.Write("</tr>")
     End Sub
