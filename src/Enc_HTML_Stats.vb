@@ -34,9 +34,9 @@ Module Enc_HTML_Stats
                     ' Widths are shares of an 11.36-unit scale. The name column gets 1.2 units,
                     ' 100 / 11.36 * 1.2 = 10.56, printed "10.6"; every other column gets 0.4
                     ' units, printed "3.5".
-                    glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 1.2, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 1.2, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
                 Case Else
-                    glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
                 End Select
             Next y
             glWebSR.Write("</tr>")
@@ -51,9 +51,9 @@ Module Enc_HTML_Stats
             For y = 0 To UBound(s1)
                 Select Case y
                 Case 1
-                    glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 1.2, "###.0") & Chr(34) & "%>" & "<strong>" & s1(y) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 1.2, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s1(y) & "</strong></td>" & vbCr)
                 Case Else
-                    glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & Chr(34) & "%>" & "<strong>" & s1(y) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s1(y) & "</strong></td>" & vbCr)
                 End Select
             Next y
             glWebSR.Write("</tr>")
@@ -67,13 +67,13 @@ Module Enc_HTML_Stats
         For y1 = 0 To UBound(s1)
             Select Case y1
             Case 1
-                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 1.2, "###.0") & Chr(34) & "%>" & "<strong>" & s1(y1) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 1.2, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s1(y1) & "</strong></td>" & vbCr)
             Case 2
-                glWebSR.Write("<td align=center width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & Chr(34) & "%>" & "<strong>" & s1(y1) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=center width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s1(y1) & "</strong></td>" & vbCr)
             Case 3
-                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 0.8, "###.0") & Chr(34) & "%>" & "<strong>" & s1(y1) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 0.8, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s1(y1) & "</strong></td>" & vbCr)
             Case Else
-                glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & Chr(34) & "%>" & "<strong>" & s1(y1) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s1(y1) & "</strong></td>" & vbCr)
             End Select
         Next y1
         glWebSR.Write("</tr>")
@@ -304,7 +304,7 @@ Module Enc_HTML_Stats
                 ' Only the top ten names link to player pages. Pages are written under reports\,
                 ' so ../players/ points to the players folder beside it.
                 If x < 11 Then
-                    Dim s$ = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                    Dim s$ = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
                     glWebSR.Write("<td align=left>" & s & sName & "</a></td>" & vbCr)
                 Else
                     glWebSR.Write("<td align=left> " & sName & "</td>" & vbCr)
@@ -356,13 +356,13 @@ Module Enc_HTML_Stats
         For y = 0 To UBound(s)
             Select Case y
             Case 1
-                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 1.2, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 1.2, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
             Case 3
-                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 0.6, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.36 * 0.6, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
             Case 2
-                glWebSR.Write("<td align=center width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=center width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
             Case Else
-                glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.36 * 0.4, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
             End Select
         Next y
         glWebSR.Write("</tr>")
@@ -399,7 +399,7 @@ Module Enc_HTML_Stats
 
                 glWebSR.Write("<td align=right>" & x & ". </td>" & vbCr)
                 If x < 11 Then
-                    Dim s$ = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                    Dim s$ = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
                     glWebSR.Write("<td align=left>" & s & sName & "</a></td>" & vbCr)
                 Else
                     glWebSR.Write("<td align=left> " & sName & "</td>" & vbCr)
@@ -458,9 +458,9 @@ Module Enc_HTML_Stats
             Case 1
                 ' Pitching tables use an 11.76-unit scale: 100 / 11.76 * 1.2 prints "10.2" for the
                 ' name and 0.4 units print "3.4".
-                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.76 * 1.2, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.76 * 1.2, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
             Case Else
-                glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.76 * 0.4, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.76 * 0.4, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
             End Select
         Next y
         glWebSR.Write("</tr>")
@@ -495,7 +495,7 @@ Module Enc_HTML_Stats
                 End If
                 glWebSR.Write("<td align=right>" & x & ". </td>" & vbCr)
                 If x < 11 Then
-                    Dim s$ = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                    Dim s$ = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
                     glWebSR.Write("<td align=left>" & s & sName & "</a></td>" & vbCr)
                 Else
                     glWebSR.Write("<td align=left> " & sName & "</td>" & vbCr)
@@ -564,14 +564,14 @@ Module Enc_HTML_Stats
         For y = 0 To UBound(s)
             Select Case y
             Case 1
-                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.76 * 1.2, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.76 * 1.2, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
             Case 2
-                glWebSR.Write("<td align=center width=" & Chr(34) & Format(100 / 11.76 * 0.4, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=center width=" & Chr(34) & Format(100 / 11.76 * 0.4, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
             Case 3
-                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.76 * 0.6, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=left width=" & Chr(34) & Format(100 / 11.76 * 0.6, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
 
             Case Else
-                glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.76 * 0.4, "###.0") & Chr(34) & "%>" & "<strong>" & s(y) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=right width=" & Chr(34) & Format(100 / 11.76 * 0.4, "###.0") & "%" & Chr(34) & ">" & "<strong>" & s(y) & "</strong></td>" & vbCr)
             End Select
         Next y
         glWebSR.Write("</tr>")
@@ -605,7 +605,7 @@ Module Enc_HTML_Stats
                 End If
                 glWebSR.Write("<td align=right>" & x & ". </td>" & vbCr)
                 If x < 11 Then
-                    Dim s$ = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                    Dim s$ = "<a href=" & Chr(34) & "../players/" & GetEncPLink(.UID) & ".htm" & Chr(34) & ">"
                     glWebSR.Write("<td align=left>" & s & sName & "</a></td>" & vbCr)
                 Else
                     glWebSR.Write("<td align=left> " & sName & "</td>" & vbCr)
