@@ -222,6 +222,14 @@ Module Engine_Chartbook_Results
         If glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 7 Then If glGame(glData.RTSGame).ThisPBP.Result <> 9 Then batterevent = "Batter is safe at third."
         If glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 6 Then If glGame(glData.RTSGame).ThisPBP.Result <> 8 Then batterevent = "Batter is safe at second."
 
+        If batterevent <> "" Then
+            If baseevent <> "" Then
+                baseevent = baseevent.TrimEnd("."c) & ". " & batterevent
+            Else
+                baseevent = batterevent
+            End If
+        End If
+
         If baseevent <> "" Then
             ' Nothing is written when the text is empty.
             AddComm("[X" & baseevent & "T0", "E")
@@ -371,12 +379,16 @@ Module Engine_Chartbook_Results
         ' still resolved.
         baseevent = "On the error: " & runnerevent + baseevent
 
-        For ii = 1 To 3
+        For ii = 0 To 3
 
             t1 = ""
 
             If glGame(glData.RTSGame).pitch.Speed(ii) > 0 Then
                 t1 = " (Speed > " & Format(glGame(glData.RTSGame).pitch.Speed(ii), "")
+            End If
+
+            If glGame(glData.RTSGame).pitch.Speed(ii) < 0 Then
+                t1 = " (Speed < " & Format(-glGame(glData.RTSGame).pitch.Speed(ii), "")
             End If
 
             If glGame(glData.RTSGame).pitch.Out2(ii) Then
@@ -829,7 +841,7 @@ Module Engine_Chartbook_Results
                     End Select
                     If Not bUnEarned Then ERRun = 0
             End Select
-            If ERRun < 0 Then ERRun = ERRun
+            If ERRun < 0 Then ERRun = 0
             ' The sign is kept: a negative value marks an unearned runner. A value of 0 takes the
             ' subtract branch and becomes -ERRun.
             If glGame(glData.RTSGame).BasesEarned(sBase) > 0 Then
