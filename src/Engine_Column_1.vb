@@ -755,5 +755,6 @@ Module Engine_Column_1
             Case 6
                 dp += "2110N"
         End Select
+        glAnim.Notes = dp
     End Sub
 End Module
