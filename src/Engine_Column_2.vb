@@ -321,7 +321,7 @@ Module Engine_Column_2
                 ShowChartBook("Column2", "5660", False, False)
             End If
         Else
-            If glGame(glData.RTSGame).ThisPBP.Fielder(1) = 0 Then glGame(glData.RTSGame).ThisPBP.Fielder(1) = 0
+            If glGame(glData.RTSGame).ThisPBP.Fielder(1) = 0 Then glGame(glData.RTSGame).ThisPBP.Fielder(1) = 6 + Int((glGame(glData.RTSGame).Dice.Dice(3) + 1) / 2)
             ' Clearing the flag limits the suppressed display to this one call.
             glComm.Misc = fGetFieldPosShort(glGame(glData.RTSGame).ThisPBP.Fielder(1), True) : glGame(glData.RTSGame).NoCol2Display = False
         End If
