@@ -568,7 +568,7 @@ Module Engine_Column_3
 
             Else ' old chart book procedure
                 ShowChartBook("Column3", "4352DP", False)
-                glGame(glData.RTSGame).ThisPBP.Fielder(2) = 4
+                glGame(glData.RTSGame).ThisPBP.Fielder(2) = 10 - glGame(glData.RTSGame).ThisPBP.Fielder(1)
                 glGame(glData.RTSGame).ThisPBP.BaseResult(2) = 2
                 glGame(glData.RTSGame).ThisPBP.Out(2) = 1
             End If
