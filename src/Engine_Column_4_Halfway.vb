@@ -143,8 +143,8 @@ Module Engine_Column_4_Halfway
 
 
         ' This routine runs in two passes. The first shows the chart, records the force at second
-        ' and requests a reroll when first is occupied. The pass with HaveReRolled set chooses
-        ' between double play and fielder's choice.
+        ' and requests a reroll when first is occupied and the inning goes on. The pass with
+        ' HaveReRolled set chooses between double play and fielder's choice.
         If glGame(glData.RTSGame).pitch.HaveReRolled = False Then
 
             If glGame(glData.RTSGame).pitch.Result = 6 Then '6
@@ -177,10 +177,14 @@ Module Engine_Column_4_Halfway
                 End Select
                 glGame(glData.RTSGame).ThisPBP.Out(2) = 1
                 glGame(glData.RTSGame).ThisPBP.BaseResult(1) = 2
-                glGame(glData.RTSGame).pitch.NeedReRoll = 14
-                ' 1 - Bat picks the other of the two team indexes, so the fielding side makes the
-                ' reroll.
-                glGame(glData.RTSGame).pitch.ReRollTeam = 1 - glGame(glData.RTSGame).Bat
+                If glGame(glData.RTSGame).Outs < 2 Then
+                    glGame(glData.RTSGame).pitch.NeedReRoll = 14
+                    ' 1 - Bat picks the other of the two team indexes, so the fielding side makes the
+                    ' reroll.
+                    glGame(glData.RTSGame).pitch.ReRollTeam = 1 - glGame(glData.RTSGame).Bat
+                Else
+                    glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 5
+                End If
 
 
             End If
@@ -278,7 +282,7 @@ Module Engine_Column_4_Halfway
                 Else
                     glGame(glData.RTSGame).ThisPBP.Fielder(2) = 3
                     glGame(glData.RTSGame).ThisPBP.Out(2) = 1
-                    glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 2
+                    glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 1
                 End If
 
                 If glGame(glData.RTSGame).Outs < 2 Then
@@ -369,6 +373,7 @@ Module Engine_Column_4_Halfway
             ' is fielded for an out. At or under it, the ball goes through for a hit.
             If glGame(glData.RTSGame).Dice.FielderDie > fGetFielderDef(glGame(glData.RTSGame).ThisPBP.Fielder(1)) Then
                 glGame(glData.RTSGame).ThisPBP.Result = PBPType.GO
+                glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 5
                 ' When the ball goes to 5 with a runner on second, the out is the lead runner at
                 ' third instead of the force at second.
                 If glGame(glData.RTSGame).ThisPBP.Fielder(1) = 5 And glGame(glData.RTSGame).Bases(2) > 0 Then
@@ -377,17 +382,22 @@ Module Engine_Column_4_Halfway
                     glGame(glData.RTSGame).ThisPBP.BaseResult(2) = 3
                 Else
                     ShowChartBook("Column4HW", "2630O", False, False)
-                    If glGame(glData.RTSGame).ThisPBP.Fielder(1) = 3 Then
-                        glGame(glData.RTSGame).ThisPBP.Fielder(2) = 6
+                    If glGame(glData.RTSGame).Bases(1) = 0 Then
+                        glGame(glData.RTSGame).ThisPBP.Fielder(2) = 3
+                        glGame(glData.RTSGame).ThisPBP.Out(2) = 1
+                        glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 1
                     Else
-                        glGame(glData.RTSGame).ThisPBP.Fielder(2) = 4
-                    End If
+                        If glGame(glData.RTSGame).ThisPBP.Fielder(1) = 3 Then
+                            glGame(glData.RTSGame).ThisPBP.Fielder(2) = 6
+                        Else
+                            glGame(glData.RTSGame).ThisPBP.Fielder(2) = 4
+                        End If
 
-                    glGame(glData.RTSGame).ThisPBP.Out(2) = 1
-                    glGame(glData.RTSGame).ThisPBP.BaseResult(1) = 2
+                        glGame(glData.RTSGame).ThisPBP.Out(2) = 1
+                        glGame(glData.RTSGame).ThisPBP.BaseResult(1) = 2
+                    End If
                 End If
 
-                glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 5
                 If glGame(glData.RTSGame).Outs < 2 Then
                     AdvanceRunnersChartBook(1)
                     CopyBaseAnim(True)
