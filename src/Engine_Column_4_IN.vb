@@ -278,8 +278,10 @@ Module Engine_Column_4_IN
 					glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 1
 					' The runner on second moves only when third is open, so two runners never end
 					' on one base.
-					If glGame(glData.RTSGame).Bases(3) = 0 And glGame(glData.RTSGame).Bases(2) > 0 Then glGame(glData.RTSGame).ThisPBP.BaseResult(2) = 7
-					If glGame(glData.RTSGame).Bases(1) > 0 Then glGame(glData.RTSGame).ThisPBP.BaseResult(1) = 6
+					If glGame(glData.RTSGame).Outs < 2 Then
+						If glGame(glData.RTSGame).Bases(3) = 0 And glGame(glData.RTSGame).Bases(2) > 0 Then glGame(glData.RTSGame).ThisPBP.BaseResult(2) = 7
+						If glGame(glData.RTSGame).Bases(1) > 0 Then glGame(glData.RTSGame).ThisPBP.BaseResult(1) = 6
+					End If
 					CopyBaseAnim(False)
 				End If
 			Else
