@@ -145,7 +145,7 @@ Module Engine_Column_5
             If glGame(glData.RTSGame).pitch.PitchCode.SmallK = True And sBaseString <> "000" Then
                 StrikeOut()
                 glGame(glData.RTSGame).ChartBookBefore = "2-5- GROUND OUT"
-                glComm.DR = Format$(glGame(glData.RTSGame).ThisPBP.Result, "")
+                glComm.DR = Format$(glGame(glData.RTSGame).pitch.Result, "")
                 ShowChartBook("Column5", "K", False, False)
             Else
                 glGame(glData.RTSGame).ChartBookAfter = "6-10- BASE ON BALLS"
