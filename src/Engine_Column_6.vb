@@ -305,7 +305,7 @@ Module Engine_Column_6
             StandardSingle(0, False, True, False)
         Else
             If fDoubleWins() = True Then
-                StandardSingle(0, False, True, False)
+                StandardDouble(0, False, True)
             Else
                 glComm.DirF = "INTO CORNER"
                 ShowChartBook("General", "triple", False, False)
