@@ -61,8 +61,8 @@ Module Engine_GameStats
             glGame(glData.RTSGame).InnUnEarned = True
             For iBase = 1 To 3
                 If glGame(glData.RTSGame).Bases(iBase) > 0 Then
-                    ' Flips the sign of BasesEarned for each occupied base.
-                    glGame(glData.RTSGame).BasesEarned(iBase) = -glGame(glData.RTSGame).BasesEarned(iBase)
+                    ' Flips the sign of positive BasesEarned entries for each occupied base.
+                    If glGame(glData.RTSGame).BasesEarned(iBase) > 0 Then glGame(glData.RTSGame).BasesEarned(iBase) = -glGame(glData.RTSGame).BasesEarned(iBase)
                 End If
             Next iBase
         End If
@@ -214,6 +214,7 @@ Module Engine_GameStats
                 PutError(glGame(glData.RTSGame).pitch.ErrorFielder)
                 glGame(glData.RTSGame).ThisPBP.FielderID(1) = glGA(glData.RTSGame).Team(1 - glGame(glData.RTSGame).Bat).BatStats(glGame(glData.RTSGame).Team(1 - glGame(glData.RTSGame).Bat).Field(nF)).Id
             End If
+            nErrorF = glGame(glData.RTSGame).pitch.ErrorFielder
             ' Each error counts as a missed out for the unearned checks below.
             glGame(glData.RTSGame).MissedOut += 1
             glGame(glData.RTSGame).MissedOutTot += 1
