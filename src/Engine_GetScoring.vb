@@ -871,6 +871,24 @@ Module Engine_GetScoring
                 t = t & "PO"
 
 
+            Case 21
+                t = t & "Out-Illegal Bat"
+            Case 26
+                t = t & "Out-own batted ball"
+            Case 23 '"Base on Balls + Wild Pitch"
+                t = t & "W+WP"
+            Case 24
+            Case 25
+                t = t & "K+PO"
+            Case 33 '"Base on Balls + Passed ball"
+                t = t & "W+PB"
+            Case 34 ' "Strikeout + Passed Ball"
+                t = t & "K+PB"
+            Case 35 ' "Passed Ball + Error"
+                t = t & "PB+E"
+            Case 36 '"Base on Balls + Passed Ball + Error <by>"
+                t = t & "W+PB+E" & Format(ThisPBP.ErrorFielder, "")
+
             Case 99
                 t = t & "CI"
 
