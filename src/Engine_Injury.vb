@@ -71,7 +71,7 @@ Module Engine_Injury
     Public Function fCanReplaceFielder() As Boolean
         fCanReplaceFielder = False
         With glGame(glData.RTSGame)
-            If .Team(1 - .Bat).BullPenPitchers > 0 Then fCanReplaceFielder = True
+            If fGetNoPinchHitters(1 - .Bat) > 0 Then fCanReplaceFielder = True
         End With
     End Function
     ''' <summary>
