@@ -143,7 +143,10 @@ Module Engine_Input
         bReady = True
 
         Dim s As Object = CType(sender, System.Windows.FrameworkElement).Tag
-        If glGA(glData.RTSGame).Over Then Exit Sub
+        If glGA(glData.RTSGame).Over Then
+            bReady = False
+            Exit Sub
+        End If
 
         glGame(glData.RTSGame).AIPitch = False
         glGame(glData.RTSGame).AIBat = False
