@@ -1046,7 +1046,7 @@ NoHomerShow:
         ' A batter in the pitcher's slot is ejected only when both a pitcher and a pinch hitter
         ' are available. Any other batter needs only a pinch hitter.
         If glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).BatterUp = glGame(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).PitcherSlot Then
-            If fAnyPitcherAvB(1 - glGame(glData.RTSGame).Bat) > 0 Then
+            If fAnyPitcherAvB(glGame(glData.RTSGame).Bat) > 0 Then
                 If fGetNoPinchHitters(glGame(glData.RTSGame).Bat) > 0 Then
                     PH = True
                 End If
