@@ -12,7 +12,7 @@ Module Engine_RP_001
                     Case 0, 1
                         Rare_001_2_01()
                     Case 2
-                        Rare_001_4_0()
+                        Rare_001_2_2()
                 End Select
             Case 3 : Rare_010_12_12_OLD()
                 'OK
@@ -509,7 +509,7 @@ Module Engine_RP_001
                 glGame(glData.RTSGame).ThisPBP.Out(2) = 1
                 glGame(glData.RTSGame).ThisPBP.BaseResult(3) = 4
             Else ' Runner advances
-                ShowChartBook("RarePlay001", "080E", False, False)
+                ShowChartBook("RarePlay001", "080H", False, False)
                 glGame(glData.RTSGame).ThisPBP.BaseResult(3) = 8
                 CopyBaseAnim(True)
             End If
