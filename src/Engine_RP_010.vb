@@ -102,7 +102,7 @@ Module Engine_RP_010
                 End If
             Case 2
                 If glGame(glData.RTSGame).Park.Dome Then
-                    ShowChartBook("RarePlay000", "020DOME")
+                    ShowChartBook("RarePlay010", "020DOME")
                 Else
                     ShowChartBook("RarePlay010", "022")
                     glGame(glData.RTSGame).Wind = -2
