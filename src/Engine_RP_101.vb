@@ -47,8 +47,8 @@ Module Engine_RP_101
                 End Select
             Case 12
                 Select Case glGame(glData.RTSGame).Outs
-                    Case 0 : Rare_101_12_1()
-                    Case 1 : Rare_101_12_0()
+                    Case 0 : Rare_101_12_0()
+                    Case 1 : Rare_101_12_1()
                     Case 2 : Rare_101_12_2()
                 End Select
         End Select
