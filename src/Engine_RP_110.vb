@@ -816,7 +816,7 @@ Module Engine_RP_110
         End If
         If glGame(glData.RTSGame).pitch.HaveDoubleReRolled = True Then
             glGame(glData.RTSGame).pitch.NeedReRoll = False
-
+            SetFielderDie(False)
             If glGame(glData.RTSGame).Dice.FielderDie > fGetRunner(1).Speed Then
                 Anim_Comm.ShowChartBook("RarePlay110", "090H2", False, False)
                 glGame(glData.RTSGame).ThisPBP.Fielder(3) = 3
@@ -1140,7 +1140,7 @@ Module Engine_RP_110
                 glGame(glData.RTSGame).ThisPBP.BFPBatter = False
                 glGame(glData.RTSGame).ThisPBP.ForwardBatter = False
             Else
-                Anim_Comm.ShowChartBook("RarePlay110", "122O", False, False)
+                Anim_Comm.ShowChartBook("RarePlay110", "122E", False, False)
                 Hit(4, 0)
                 CopyBaseAnim(True)
             End If
