@@ -23,7 +23,7 @@ Module Engine_Results
         sB = glGame(glData.RTSGame).Team(sT).Lineup(glGame(glData.RTSGame).Team(sT).BatterUp)
 
         '///If an inherited batter gets a SO, change the Inherited Batter's stats (H or A)
-        If glGame(glData.RTSGame).InheritedBatter > 0 And glGA(glData.RTSGame).PBP.Count > 0 Then
+        If glGame(glData.RTSGame).InheritedBatter > 0 And glGA(glData.RTSGame).PBP.Count > 1 Then
             ' The entry before the last one is read. When its result is 24, the strikeout goes to
             ' InheritedBatter's line instead of the current lineup batter's, still on the batting
             ' team.
