@@ -58,14 +58,14 @@ Module Engine_Steal_ActionChart
         glGame(glData.RTSGame).pitch.NeedReRoll = 0
         IncrementReRoll()
 
-        ' Clearing the code forces the next ShowSteal_Action to reload the runner's grade from the
-        ' roster.
-        glGame(glData.RTSGame).Steal.StealCode(glGame(glData.RTSGame).Steal.StealBase) = ""
         ' Only the first pass reads the chart. Later passes resolve the follow-up using the
         ' ActionChartResult stored here, so that value must survive between calls.
         If Not glGame(glData.RTSGame).pitch.HaveDoubleReRolled Then
             SetOtherDice(False)
             DisplayActionChart(False, True)
+            ' Clearing the code forces the next ShowSteal_Action to reload the runner's grade from the
+            ' roster.
+            glGame(glData.RTSGame).Steal.StealCode(glGame(glData.RTSGame).Steal.StealBase) = ""
 
             Dim Steal_AC As String = ""
             ' These row strings must match the ones in DisplayActionChart, or the drawn chart will
