@@ -14,6 +14,7 @@ Module Engine_Stealing_Manual
                     If glGame(glData.RTSGame).Steal.BlockSteal(x + 1) = True Then
                         NoStealer = True
                         glGame(glData.RTSGame).Steal.StealCode(x) = ""
+                        glGame(glData.RTSGame).Steal.BlockSteal(x) = True
                     End If
                 End If
             End If
