@@ -45,6 +45,8 @@ Module Engine_WPA
 
         glEncFranchiseList.Clear()
 
+        Try
+
         ' The body runs before the end check, so the file must hold at least one line.
         Do
             Data = SR.ReadLine.Split(Chr(44))
@@ -78,8 +80,10 @@ Module Engine_WPA
 
         Loop Until SR.EndOfStream = True
 
-        SR.Close()
-        FD.Close()
+        Finally
+            SR.Close()
+            FD.Close()
+        End Try
 
         ' Parks are reloaded each time the franchise list is.
         LoadParksList()
@@ -211,7 +215,7 @@ Module Engine_WPA
                         Case 1, 2, 3, 4
                             mBase(1) = -100
                         Case 6, 7, 8
-                            mBase(2) = 100
+                            mBase(1) = 100
                     End Select
                 End If
 
