@@ -368,7 +368,7 @@ Module File_LoadSave
     End Sub
 
     Public Function fGAStarted(ByVal sID As Integer) As Boolean
-        Return IO.File.Exists(glUserPath & "Seasons\" & glYear & "\Savegame\" & Right("0000" & Format(sID, ""), 4) & ".sav")
+        Return IO.File.Exists(glUserPath & "Seasons\" & glYear & "\Savegame\" & Right("0000" & Format(sID, ""), 4) & "_GA.sav")
     End Function
 
     Public Function iSSaveGame() As Boolean
