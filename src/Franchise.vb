@@ -10,6 +10,7 @@ Module Franchise
 		' FileMode.Create replaces any earlier export. The folder must already exist.
 		objfile = New FileStream(vFile & "Lahman_Output.txt", FileMode.Create, FileAccess.Write)
 		filewriter = New StreamWriter(objfile)
+		Try
 		For q = 0 To glSeasons.Count - 1
 			LSBinary(glBattersDB, glUserPath & "seasons\" & glSeasons(q) & "\batters.re4", True)
 			' Index 0 is never exported.
@@ -28,7 +29,9 @@ Module Franchise
 				End With
 			Next
 		Next
+		Finally
 		filewriter.Close()
 		objfile.Close()
+		End Try
 	End Sub
 End Module
