@@ -227,7 +227,7 @@ Module Game_Control
     Public Sub AddDP()
         Dim iBatPos As Integer
 
-        iBatPos = glGame(glData.RTSGame).ThisPBP.BatterUp
+        iBatPos = glGame(glData.RTSGame).ThisPBP.Batter
 
 
         glGA(glData.RTSGame).Team(1 - glGame(glData.RTSGame).Bat).DP = glGA(glData.RTSGame).Team(1 - glGame(glData.RTSGame).Bat).DP + 1
@@ -292,7 +292,9 @@ Module Game_Control
     ''' SetNewAB calls ClearPitchDown itself. Passing True skips DisplayNewAB and PreABAI.
     ''' </summary>
     Public Sub SetNextPitch()
+        Dim bNoAction As Boolean = glGame(glData.RTSGame).pitch.NoAction
         ClearPitchDown()
+        glGame(glData.RTSGame).pitch.NoAction = bNoAction
         SetNewAB(True)
     End Sub
     Public Sub SetFielderID()
