@@ -293,6 +293,7 @@ Module Game_LoadUp
 60:     For B = 1 To glBattersDB.Count - 1
 70:         If glBattersDB(B).Team = glGA(glData.RTSGame).Team(sT).id Then
 80:             If tmpTeamGames > 0 Then
+                    pB = 0
 90:                 For G = 0 To 5
 100:                    If glUIDDB(glBattersDB(B).UID).TeamBT(G) = glGA(glData.RTSGame).Team(sT).id Then
 110:                        pB = glUIDDB(glBattersDB(B).UID).TeamBS(G)
@@ -827,6 +828,7 @@ Module Game_LoadUp
 120:                S = fGetBestFielder(glGame(glData.RTSGame).Starters.Field(cc, tt), tt, False)
 130:                glGA(glData.RTSGame).Team(tt).BatStats(cc).id = S
 140:                glGame(glData.RTSGame).glTeam(tt).BatRoster(glGA(glData.RTSGame).Team(tt).BatStats(cc).id).InGame = True
+                    FindCumStats(tt, S, cc)
 
 150:            End If
 160:        Next cc
@@ -840,6 +842,7 @@ Module Game_LoadUp
 210:                If vUID = sUID Then
 220:                    glGA(glData.RTSGame).Team(tt).BatStats(10).id = cc
 230:                    glGame(glData.RTSGame).glTeam(tt).BatRoster(cc).InGame = True
+                        FindCumStats(tt, cc, 10)
 240:                    Exit For
 250:                End If
 260:            Next cc
@@ -1245,8 +1248,8 @@ Module Game_LoadUp
 
     End Function
     ''' <summary>
-    ''' True when, before the first schedule entry dated on another day, an unarchived game other
-    ''' than this one involves the team.
+    ''' True when, before the first schedule entry after this game dated on another day, an
+    ''' unarchived game other than this one involves the team.
     ''' </summary>
     Function fIsNextGameToday(sT As Integer) As Boolean
         'checks to see if he plays in the next game today.  If he does, then we can reserve him for the game today
@@ -1263,7 +1266,7 @@ Module Game_LoadUp
                     End If
                 End If
             Else
-150:            Exit For
+150:            If G > [glGA](glData.RTSGame).id Then Exit For
             End If
         Next G
 
