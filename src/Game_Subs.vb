@@ -133,6 +133,7 @@ Module Game_Subs
                         If sSlot = 0 Then
                         Else
                             Done = False
+                            Runs = 0
                             If glGame(glData.RTSGame).SillySecond = False Then
                                 If glGame(glData.RTSGame).Bases(1) > 0 Then Runs += 1
                                 If glGame(glData.RTSGame).Bases(2) > 0 Then Runs += 1
@@ -415,11 +416,11 @@ Module Game_Subs
     Public Sub SetBoxPos(ByVal sOld As Integer, ByVal sNew As Integer, ByVal sT As Integer)
         Dim T As Integer, sFind As String, sPos As Integer
         ' A slot of 99 with a DH, or 9 without one, appends at the end. Both tests read
-        ' Team(0).DH.
-        If sOld = 99 And glGA(glData.RTSGame).Team(0).DH = 1 Then
+        ' Team(sT).DH.
+        If sOld = 99 And glGA(glData.RTSGame).Team(sT).DH = 1 Then
             sPos = Right$("00" & Format$(sNew), 2)
             glGA(glData.RTSGame).Team(sT).BoxOrder += Right$("00" & Format$(sPos), 2)
-        ElseIf sOld = 9 And glGA(glData.RTSGame).Team(0).DH = 0 Then
+        ElseIf sOld = 9 And glGA(glData.RTSGame).Team(sT).DH = 0 Then
             sPos = Right$("00" & Format$(sNew), 2)
             glGA(glData.RTSGame).Team(sT).BoxOrder += Right$("00" & Format$(sPos), 2)
         Else
