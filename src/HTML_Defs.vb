@@ -24,7 +24,7 @@ Module HTML_Defs
 
 
     Public Sub WebOpen(File As String)
-        glWebFS = New FileStream(File, FileMode.OpenOrCreate, FileAccess.Write)
+        glWebFS = New FileStream(File, FileMode.Create, FileAccess.Write)
         glWebSR = New StreamWriter(glWebFS)
     End Sub
 
