@@ -424,7 +424,7 @@ Module Help_Show
         ' displayed.
         If System.IO.File.Exists(glPath & "Help\" & strFileName & ".rtf") Then
             Dim textRange As Documents.TextRange = New Documents.TextRange(glData.rtbHelp.Document.ContentStart, glData.rtbHelp.Document.ContentEnd)
-            Dim fileStream As System.IO.FileStream = New System.IO.FileStream(glPath & "Help\" & strFileName & ".rtf", System.IO.FileMode.OpenOrCreate)
+            Dim fileStream As System.IO.FileStream = New System.IO.FileStream(glPath & "Help\" & strFileName & ".rtf", System.IO.FileMode.Open, System.IO.FileAccess.Read)
             ' Loading into a range that spans the whole document replaces all of its content.
             textRange.Load(fileStream, System.Windows.DataFormats.Rtf)
             fileStream.Close()
