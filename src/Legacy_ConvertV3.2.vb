@@ -19,7 +19,7 @@ Partial Module Legacy_ConvertV3
         Dim Temp() As String
         Do
             Temp = Split(sR.ReadLine, ",")
-            If Temp(0) <> "<END>" Then
+            If Temp(0) <> "<END>" AndAlso UBound(Temp) >= 1 Then
                 ' Only the file's name field is compared as written; the team name is trimmed
                 ' first.
                 If Temp(1) = Trim(glTeamsDB(sT).Name) Then
@@ -28,7 +28,7 @@ Partial Module Legacy_ConvertV3
                     Temp(0) = "<END>"
                 End If
             End If
-        Loop Until Temp(0) = "<END>"
+        Loop Until Temp(0) = "<END>" Or sR.EndOfStream
 
         fs.Close()
         sR.Close()
@@ -288,7 +288,7 @@ Partial Module Legacy_ConvertV3
             ' Progress is shown for the first file and then every 100th, which limits the number
             ' of repaints.
             If cntr Mod 100 = 0 Or cntr = 1 Then
-                TB.Text = "Converting Box " & Format$(cntr) & " of " & Format$(UBound(files) - 1)
+                TB.Text = "Converting Box " & Format$(cntr) & " of " & Format$(UBound(files) + 1)
                 DoEvents()
             End If
             ConvertBoxScore(fInfo.Name)
@@ -409,11 +409,8 @@ Partial Module Legacy_ConvertV3
                             bat.Stats.RealF_T(11, 0) += Val(temp(10 + j))
                         End If
 
-                        bat.Stats.FieldG(0) += Val(temp(10 + j))
                         bat.Stats.LineupG(j, 0) = Val(temp(10 + j))
                         bat.Stats.LineupG(0, 0) += Val(temp(10 + j))
-                        bat.Stats.LineupG_S(j, 0) = Val(temp(10 + j))
-                        bat.Stats.LineupG_S(0, 0) += Val(temp(10 + j))
                         ' Column 1 is the count times field 1, and column 2 is the remainder. For
                         ' example, 40 and 0.25 give 10 and 30. Math.Round rounds halves to even,
                         ' so 2.5 becomes 2.
@@ -446,6 +443,9 @@ Partial Module Legacy_ConvertV3
             Next
 
         Loop
+
+        sR.Close()
+        fs.Close()
 
         ' The file is read a second time for the pitcher fields 22 to 28.
         fs = New IO.FileStream(glPath & "Data\fix\RAFTUsage.txt", IO.FileMode.Open, IO.FileAccess.Read)
@@ -488,6 +488,9 @@ Partial Module Legacy_ConvertV3
                 End If
             Next
         Loop
+
+        sR.Close()
+        fs.Close()
 
     End Sub
 
