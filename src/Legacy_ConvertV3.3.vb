@@ -37,29 +37,29 @@ Partial Module Legacy_ConvertV3
                                 ' Column 0 holds the full count and columns 1 and 2 split it in
                                 ' half, with column 2 taken as the remainder. For example, 6 games
                                 ' give 6, 3 and 3.
-                                .Stats.LineupG(i2, 1) = CInt(Val(strData(9 + i2)) / 2)
-                                .Stats.LineupG(0, 1) += Val(strData(9 + i2)) / 2
+                                .Stats.LineupG(i2, 1) = CInt(Val(strData(9 + i2))) \ 2
+                                .Stats.LineupG(0, 1) += CInt(Val(strData(9 + i2))) \ 2
 
-                                .Stats.LineupG(i2, 2) = CInt(Val(strData(9 + i2)) - Val(strData(9 + i2)) / 2)
-                                .Stats.LineupG(0, 2) += Val(strData(9 + i2)) - Val(strData(9 + i2)) / 2
+                                .Stats.LineupG(i2, 2) = CInt(Val(strData(9 + i2))) - CInt(Val(strData(9 + i2))) \ 2
+                                .Stats.LineupG(0, 2) += CInt(Val(strData(9 + i2))) - CInt(Val(strData(9 + i2))) \ 2
 
                                 .Stats.LineupG_S(i2, 0) = CInt(Val(strData(9 + i2)))
                                 .Stats.LineupG_S(0, 0) += Val(strData(9 + i2))
 
-                                .Stats.LineupG_S(i2, 1) = CInt(Val(strData(9 + i2)) / 2)
-                                .Stats.LineupG_S(0, 1) += Val(strData(9 + i2)) / 2
+                                .Stats.LineupG_S(i2, 1) = CInt(Val(strData(9 + i2))) \ 2
+                                .Stats.LineupG_S(0, 1) += CInt(Val(strData(9 + i2))) \ 2
 
-                                .Stats.LineupG_S(i2, 2) = CInt(Val(strData(9 + i2)) - Val(strData(9 + i2)) / 2)
-                                .Stats.LineupG_S(0, 2) += Val(strData(9 + i2)) - Val(strData(9 + i2)) / 2
+                                .Stats.LineupG_S(i2, 2) = CInt(Val(strData(9 + i2))) - CInt(Val(strData(9 + i2))) \ 2
+                                .Stats.LineupG_S(0, 2) += CInt(Val(strData(9 + i2))) - CInt(Val(strData(9 + i2))) \ 2
 
                                 .Stats.Lineup(i2, 0) = CInt(Val(strData(0 + i2)))
                                 .Stats.Lineup(0, 0) += Val(strData(0 + i2))
 
-                                .Stats.Lineup(i2, 1) = CInt(Val(strData(0 + i2)) / 2)
-                                .Stats.Lineup(0, 1) += Val(strData(0 + i2)) / 2
+                                .Stats.Lineup(i2, 1) = CInt(Val(strData(0 + i2))) \ 2
+                                .Stats.Lineup(0, 1) += CInt(Val(strData(0 + i2))) \ 2
 
-                                .Stats.Lineup(i2, 2) = CInt(Val(strData(0 + i2)) - Val(strData(0 + i2)) / 2)
-                                .Stats.Lineup(0, 2) += Val(strData(0 + i2)) - Val(strData(0 + i2)) / 2
+                                .Stats.Lineup(i2, 2) = CInt(Val(strData(0 + i2))) - CInt(Val(strData(0 + i2))) \ 2
+                                .Stats.Lineup(0, 2) += CInt(Val(strData(0 + i2))) - CInt(Val(strData(0 + i2))) \ 2
                             Next
                         End If
                     End With
@@ -97,29 +97,29 @@ Partial Module Legacy_ConvertV3
                                 .Stats.LineupG(i2, 0) = CInt(Val(strData(9 + i2)))
                                 .Stats.LineupG(0, 0) += Val(strData(9 + i2))
 
-                                .Stats.LineupG(i2, 1) = CInt(Val(strData(9 + i2)) / 2)
-                                .Stats.LineupG(0, 1) += Val(strData(9 + i2)) / 2
+                                .Stats.LineupG(i2, 1) = CInt(Val(strData(9 + i2))) \ 2
+                                .Stats.LineupG(0, 1) += CInt(Val(strData(9 + i2))) \ 2
 
-                                .Stats.LineupG(i2, 2) = CInt(Val(strData(9 + i2)) - Val(strData(9 + i2)) / 2)
-                                .Stats.LineupG(0, 2) += Val(strData(9 + i2)) - Val(strData(9 + i2)) / 2
+                                .Stats.LineupG(i2, 2) = CInt(Val(strData(9 + i2))) - CInt(Val(strData(9 + i2))) \ 2
+                                .Stats.LineupG(0, 2) += CInt(Val(strData(9 + i2))) - CInt(Val(strData(9 + i2))) \ 2
 
                                 .Stats.LineupG_S(i2, 0) = CInt(Val(strData(9 + i2)))
                                 .Stats.LineupG_S(0, 0) += Val(strData(9 + i2))
 
-                                .Stats.LineupG_S(i2, 1) = CInt(Val(strData(9 + i2)) / 2)
-                                .Stats.LineupG_S(0, 1) += Val(strData(9 + i2)) / 2
+                                .Stats.LineupG_S(i2, 1) = CInt(Val(strData(9 + i2))) \ 2
+                                .Stats.LineupG_S(0, 1) += CInt(Val(strData(9 + i2))) \ 2
 
-                                .Stats.LineupG_S(i2, 2) = CInt(Val(strData(9 + i2)) - Val(strData(9 + i2)) / 2)
-                                .Stats.LineupG_S(0, 2) += Val(strData(9 + i2)) - Val(strData(9 + i2)) / 2
+                                .Stats.LineupG_S(i2, 2) = CInt(Val(strData(9 + i2))) - CInt(Val(strData(9 + i2))) \ 2
+                                .Stats.LineupG_S(0, 2) += CInt(Val(strData(9 + i2))) - CInt(Val(strData(9 + i2))) \ 2
 
                                 .Stats.Lineup(i2, 0) = CInt(Val(strData(0 + i2)))
                                 .Stats.Lineup(0, 0) += Val(strData(0 + i2))
 
-                                .Stats.Lineup(i2, 1) = CInt(Val(strData(0 + i2)) / 2)
-                                .Stats.Lineup(0, 1) += Val(strData(0 + i2)) / 2
+                                .Stats.Lineup(i2, 1) = CInt(Val(strData(0 + i2))) \ 2
+                                .Stats.Lineup(0, 1) += CInt(Val(strData(0 + i2))) \ 2
 
-                                .Stats.Lineup(i2, 2) = CInt(Val(strData(0 + i2)) - Val(strData(0 + i2)) / 2)
-                                .Stats.Lineup(0, 2) += Val(strData(0 + i2)) - Val(strData(0 + i2)) / 2
+                                .Stats.Lineup(i2, 2) = CInt(Val(strData(0 + i2))) - CInt(Val(strData(0 + i2))) \ 2
+                                .Stats.Lineup(0, 2) += CInt(Val(strData(0 + i2))) - CInt(Val(strData(0 + i2))) \ 2
                             Next
                         End If
                     End With
