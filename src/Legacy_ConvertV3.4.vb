@@ -223,8 +223,9 @@ Partial Module Legacy_ConvertV3
         End If
         Dim Temp_LU As New Collection(Of c_LineupsDB)
 
-        Dim ReadFile As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\TeamLU.txt", System.IO.FileMode.Open)
+        Dim ReadFile As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\TeamLU.txt", System.IO.FileMode.Open, System.IO.FileAccess.Read)
         Dim Reader As New System.IO.StreamReader(ReadFile)
+        Try
         ' The first line holds the lineup count. A blank or non-numeric first line gives 0, and no
         ' rows are read.
         Dim wkCountDB As Integer = Val(Reader.ReadLine)
@@ -252,10 +253,12 @@ Partial Module Legacy_ConvertV3
                 Temp_LU.Add(temp)
             End With
         Next I
+        Finally
         Reader.Close()
         ReadFile.Close()
         Reader.Dispose()
         ReadFile.Dispose()
+        End Try
         ' Team numbers run from 1 to Count - 1. Lineups whose Team is 0 or not below
         ' glTeamsDB.Count go into no file.
         For I As Integer = 1 To glTeamsDB.Count - 1
@@ -287,8 +290,9 @@ Partial Module Legacy_ConvertV3
 
         ' FileMode.Open throws if batinj.txt is missing. Unlike the lineup converter, there is no
         ' existence check first.
-        Dim ReadFile As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\batinj.txt", System.IO.FileMode.Open)
+        Dim ReadFile As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\batinj.txt", System.IO.FileMode.Open, System.IO.FileAccess.Read)
         Dim Reader As New System.IO.StreamReader(ReadFile)
+        Try
         ' After the count line, each batter takes two lines: column 0 of INJ, then column 1. Each
         ' line holds 202 values for indices 0 to 201. A line with fewer values throws.
         Dim wkCountDB As Integer = Val(Reader.ReadLine)
@@ -307,9 +311,11 @@ Partial Module Legacy_ConvertV3
                 wkCol += 1
             Next J
         Next I
+        Finally
         Reader.Close()
         ReadFile.Close()
         Reader.Dispose()
         ReadFile.Dispose()
+        End Try
     End Sub
 End Module
