@@ -11,9 +11,10 @@ Partial Module Legacy_ConvertV3
         ' the same order as the database. This must run after LegacyReset, because LegacyReset
         ' replaces these arrays with empty ones.
         Dim FileN01 As String = glUserPath & "Seasons\" & glYear & "\Export_V4\pitchinj.txt"
-        Dim FileZ01 As New System.IO.FileStream(FileN01, IO.FileMode.Open)
+        Dim FileZ01 As New System.IO.FileStream(FileN01, IO.FileMode.Open, IO.FileAccess.Read)
         Dim StreamZ01 As New System.IO.StreamReader(FileZ01)
 
+        Try
         Dim IP As Integer = Val(StreamZ01.ReadLine())
 
         For X1 As Integer = 1 To IP
@@ -44,11 +45,13 @@ Partial Module Legacy_ConvertV3
             Next
         Next
 
+        Finally
         StreamZ01.Close()
         FileZ01.Close()
 
         StreamZ01.Dispose()
         FileZ01.Dispose()
+        End Try
 
     End Sub
 
@@ -135,7 +138,7 @@ Partial Module Legacy_ConvertV3
 
     Public Sub LegacyConvertSchedule()
 
-        Dim Filex01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Schedule.txt", IO.FileMode.Open)
+        Dim Filex01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Schedule.txt", IO.FileMode.Open, IO.FileAccess.Read)
 
         glScheduleDB.Clear()
 
@@ -204,7 +207,7 @@ Partial Module Legacy_ConvertV3
     ''' </summary>
     Public Sub LegacyConvertScheduleType()
 
-        Dim Filex01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\ScheduleT.txt", IO.FileMode.Open)
+        Dim Filex01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\ScheduleT.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim Streamx01 As New System.IO.StreamReader(Filex01)
 
         Dim intPlayoffGames As Integer
@@ -224,7 +227,7 @@ Partial Module Legacy_ConvertV3
 
     Public Sub LegacyConvertScheduleRound()
 
-        Dim Filex01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\ScheduleR.txt", IO.FileMode.Open)
+        Dim Filex01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\ScheduleR.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim Streamx01 As New System.IO.StreamReader(Filex01)
 
         For X As Integer = 1 To glScheduleDB.Count - 1
@@ -244,7 +247,7 @@ Partial Module Legacy_ConvertV3
 
     Public Sub LegacyConvertSchedule_AS()
 
-        Dim Filex01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Schedule_AS.txt", IO.FileMode.Open)
+        Dim Filex01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Schedule_AS.txt", IO.FileMode.Open, IO.FileAccess.Read)
 
         ' The result goes into a separate collection saved straight to its own .re4 file, and
         ' glScheduleDB is left as it was.
@@ -286,7 +289,7 @@ Partial Module Legacy_ConvertV3
 
     Public Sub LegacyConvertSchedule_AP()
 
-        Dim Filex01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Schedule_AP.txt", IO.FileMode.Open)
+        Dim Filex01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Schedule_AP.txt", IO.FileMode.Open, IO.FileAccess.Read)
 
         Dim Tschdb As New ObjectModel.ObservableCollection(Of c_ScheduleDB)
 
@@ -341,7 +344,7 @@ Partial Module Legacy_ConvertV3
         ' instead open without checking, so a missing file throws.
         If IO.File.Exists(glUserPath & "Seasons\" & glYear & "\Export_V4\Conf.txt") Then
 
-            Dim FileCon01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Conf.txt", IO.FileMode.Open)
+            Dim FileCon01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Conf.txt", IO.FileMode.Open, IO.FileAccess.Read)
 
             Dim StreamCon01 As New System.IO.StreamReader(FileCon01)
 
@@ -372,7 +375,7 @@ Partial Module Legacy_ConvertV3
 
         If IO.File.Exists(glUserPath & "Seasons\" & glYear & "\Export_V4\Playoff.txt") Then
 
-            Dim FilePC01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Playoff.txt", IO.FileMode.Open)
+            Dim FilePC01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Playoff.txt", IO.FileMode.Open, IO.FileAccess.Read)
             Dim StreamPC01 As New System.IO.StreamReader(FilePC01)
 
             With glPlayoff
@@ -424,7 +427,7 @@ Partial Module Legacy_ConvertV3
 
         If IO.File.Exists(glUserPath & "Seasons\" & glYear & "\Export_V4\Div.txt") Then
 
-            Dim FileD01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Div.txt", IO.FileMode.Open)
+            Dim FileD01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Div.txt", IO.FileMode.Open, IO.FileAccess.Read)
             Dim StreamD01 As New System.IO.StreamReader(FileD01)
 
             For X As Integer = 1 To Val(StreamD01.ReadLine())
@@ -454,7 +457,7 @@ Partial Module Legacy_ConvertV3
 
         If IO.File.Exists(glUserPath & "Seasons\" & glYear & "\Export_V4\ODR.txt") Then
 
-            Dim FileO01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\ODR.txt", IO.FileMode.Open)
+            Dim FileO01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\ODR.txt", IO.FileMode.Open, IO.FileAccess.Read)
 
             Dim StreamO01 As New System.IO.StreamReader(FileO01)
 
@@ -487,7 +490,7 @@ Partial Module Legacy_ConvertV3
 
         If IO.File.Exists(glUserPath & "Seasons\" & glYear & "\Export_V4\LUR.txt") Then
 
-            Dim FileU01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\LUR.txt", IO.FileMode.Open)
+            Dim FileU01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\LUR.txt", IO.FileMode.Open, IO.FileAccess.Read)
             Dim StreamU01 As New System.IO.StreamReader(FileU01)
 
             ' Each lineup takes 24 lines: DH, ten Field values, GameNo, ten POS values, StartP,
@@ -532,9 +535,10 @@ Partial Module Legacy_ConvertV3
 
         If IO.File.Exists(glUserPath & "Seasons\" & glYear & "\Export_V4\Transactions.txt") Then
 
-            Dim FileT01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Transactions.txt", IO.FileMode.Open)
+            Dim FileT01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Transactions.txt", IO.FileMode.Open, IO.FileAccess.Read)
             Dim StreamT01 As New System.IO.StreamReader(FileT01)
 
+            Try
             For X As Integer = 1 To Val(StreamT01.ReadLine())
                 Dim tTrans As New c_TransactionsDB
                 Dim tLine() As String
@@ -559,11 +563,13 @@ Partial Module Legacy_ConvertV3
                 glTransactionsDB.Add(tTrans)
             Next
 
+            Finally
             StreamT01.Close()
             FileT01.Close()
 
             StreamT01.Dispose()
             FileT01.Dispose()
+            End Try
 
         End If
 
@@ -603,7 +609,7 @@ Partial Module Legacy_ConvertV3
 
         If IO.File.Exists(glUserPath & "Seasons\" & glYear & "\Export_V4\Trades.txt") Then
 
-            Dim FileT01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Trades.txt", IO.FileMode.Open)
+            Dim FileT01 As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Trades.txt", IO.FileMode.Open, IO.FileAccess.Read)
             Dim StreamT01 As New System.IO.StreamReader(FileT01)
 
             For X As Integer = 1 To Val(StreamT01.ReadLine())
