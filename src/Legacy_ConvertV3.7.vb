@@ -17,10 +17,10 @@ Partial Module Legacy_ConvertV3
         glBatCardsDB.Clear()
         glBatCardsDB.Add(New c_BattersDB)
 
-        If File.Exists(glPath & "Data\Fix\Fix_Cards_B_2021.txt") Then
+        If File.Exists(glPath & "Data\Fix\Fix_Cards_B_2018.txt") Then
 
             'Fix Cards
-            Dim fs As New FileStream(glPath & "Data\Fix\Fix_Cards_B_2018.txt", FileMode.Open)
+            Dim fs As New FileStream(glPath & "Data\Fix\Fix_Cards_B_2018.txt", FileMode.Open, FileAccess.Read)
             glBatCardsDB.Clear()
             glBatCardsDB.Add(New c_BattersDB)
             Dim reader As New StreamReader(fs)
@@ -154,7 +154,7 @@ Partial Module Legacy_ConvertV3
         If File.Exists(glUserPath & "Seasons\" & glYear & "\Export_V4\batcards.txt") Then
 
             'Home batters cards
-            Dim fs As New FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\batcards.txt", FileMode.Open)
+            Dim fs As New FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\batcards.txt", FileMode.Open, FileAccess.Read)
             glBatCardsDB.Clear()
             glBatCardsDB.Add(New c_BattersDB)
             Dim reader As New StreamReader(fs)
@@ -273,7 +273,7 @@ Partial Module Legacy_ConvertV3
         If File.Exists(glPath & "Data\Fix\Webb_Cards_Fix_P.txt") Then
             'Fix Cards
 
-            Dim fs As New FileStream(glPath & "Data\Fix\Webb_Cards_Fix_P.txt", FileMode.Open)
+            Dim fs As New FileStream(glPath & "Data\Fix\Webb_Cards_Fix_P.txt", FileMode.Open, FileAccess.Read)
             Dim reader As New StreamReader(fs)
             Dim Records As Integer
             Dim Filler As String
@@ -379,7 +379,7 @@ Partial Module Legacy_ConvertV3
         If File.Exists(glUserPath & "Seasons\" & glYear & "\Export_V4\pitchcards.txt") Then
 
             'Pitcher Cards
-            Dim fs As New FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\pitchcards.txt", FileMode.Open)
+            Dim fs As New FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\pitchcards.txt", FileMode.Open, FileAccess.Read)
             Dim reader As New StreamReader(fs)
             Dim Records As Integer
             Dim Filler As String
