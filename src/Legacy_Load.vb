@@ -30,8 +30,8 @@ Module Legacy_Load
         File = Dir(glPath & "data\bio\*.net")
 
         ' Dir with a pattern starts the listing, and Dir() with no argument moves to the next
-        ' match. The body runs before the "" end marker is checked.
-        Do
+        ' match. The "" end marker is checked before the body runs.
+        Do While File <> ""
             fs = New FileStream(glPath & "Data\bio\" & File, FileMode.OpenOrCreate, FileAccess.Read)
             sr = New StreamReader(fs)
             x = New ObservableCollection(Of c_Bio)
@@ -72,7 +72,7 @@ Module Legacy_Load
 
 
             File = Dir()
-        Loop Until File = ""
+        Loop
     End Sub
 
     Public Sub LoadBunt()
@@ -256,6 +256,7 @@ Module Legacy_Load
             ' With HiddenGE set, the source is Descriptions_Hidden, but the XML is still written
             ' under Descriptions.
             If glUserOptions.HiddenGE = True Then
+                fs.Close()
                 fs = New FileStream(glPath & "Descriptions_Hidden\" & name & ".dat", FileMode.OpenOrCreate, FileAccess.Read)
             End If
             sr = New StreamReader(fs)
@@ -266,6 +267,8 @@ Module Legacy_Load
                     x.Add(datax)
                 End If
             End While
+            sr.Close()
+            fs.Close()
             SerializeXml(x, glPath & "Descriptions\" & name & ".xml")
         Next
     End Sub
