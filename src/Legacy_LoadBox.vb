@@ -7,10 +7,11 @@ Module Legacy_LoadBox
     ''' </summary>
     Public Sub ConvertBoxScore(FileN As String)
 
-        ' FileMode.Open throws if the file is missing. This FileStream overload also asks for
-        ' write access, so a read-only export file fails to open. glUserPath must end with a path
+        ' FileMode.Open throws if the file is missing. The stream asks for read access only, so
+        ' a read-only export file still opens. glUserPath must end with a path
         ' separator, and FileN must be a bare file name inside Export_v4.
-        Dim fs As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\" & "Export_v4\" & FileN, IO.FileMode.Open)
+        Dim fs As New System.IO.FileStream(glUserPath & "Seasons\" & glYear & "\" & "Export_v4\" & FileN, IO.FileMode.Open, IO.FileAccess.Read)
+        Try
 
         glGA.Clear()
 
@@ -1143,7 +1144,9 @@ Module Legacy_LoadBox
 
         'Release the rs
         r.Dispose()
-        fs.Dispose()
+        Finally
+            fs.Dispose()
+        End Try
 
         ' ReDoRest runs only when archiving reports success. The box score is saved either way.
         If Archive_Game.fArchiveGame(False) Then
