@@ -26,7 +26,7 @@ Module Library_AllProjects
     End Function
     Function fGetS1(sS As Integer) As String
         fGetS1 = ""
-        If sS > 1 Then fGetS1 = "s"
+        If sS <> 1 Then fGetS1 = "s"
     End Function
     Function fGetDayString(sSched As c_ScheduleDB) As String
         fGetDayString = ""
@@ -586,7 +586,7 @@ Module Library_AllProjects
             Case Else
                 fGetTH = Format(sTH) & "th"
         End Select
-        If sTH = 11 Or sTH = 12 Or sTH = 13 Then
+        If sTH Mod 100 = 11 Or sTH Mod 100 = 12 Or sTH Mod 100 = 13 Then
             fGetTH = Format(sTH) & "th"
         End If
     End Function
