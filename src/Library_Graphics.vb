@@ -181,7 +181,7 @@ Module Library_Graphics
               ST2 = Left$(ST, Len(ST) - 4)
               S = Right$(ST2, 9)
               First = Val(Left$(S, 4)) : Last = Val(Right$(S, 4))
-              If GYear >= First And GYear <= Last Then sN2 = glUserPath & "pictures\players\" & ST
+              If First <> 0 And GYear >= First And GYear <= Last Then sN2 = glUserPath & "pictures\players\" & ST
             End If
             ST = Dir()
           Loop While ST <> ""
@@ -359,7 +359,7 @@ Module Library_Graphics
             ST2 = Left$(ST, Len(ST) - 4)
             S = Right$(ST2, 9)
             First = Val(Left$(S, 4)) : Last = Val(Right$(S, 4))
-            If GYear >= First And GYear <= Last Then sN2 = glUserPath & "pictures\players\" & ST
+            If First <> 0 And GYear >= First And GYear <= Last Then sN2 = glUserPath & "pictures\players\" & ST
           End If
           ST = Dir()
         Loop While ST <> ""
@@ -442,7 +442,7 @@ Module Library_Graphics
             ST2 = Left$(ST, Len(ST) - 4)
             S = Right$(ST2, 9)
             First = Val(Left$(S, 4)) : Last = Val(Right$(S, 4))
-            If Year >= First And Year <= Last Then sN2 = glUserPath & "pictures\players\" & ST
+            If First <> 0 And Year >= First And Year <= Last Then sN2 = glUserPath & "pictures\players\" & ST
           End If
           ST = Dir()
         Loop While ST <> ""
@@ -521,7 +521,7 @@ Module Library_Graphics
             ST2 = Left$(ST, Len(ST) - 4)
             S = Right$(ST2, 9)
             First = Val(Left$(S, 4)) : Last = Val(Right$(S, 4))
-            If GYear >= First And GYear <= Last Then sN2 = glUserPath & "pictures\players\" & ST
+            If First <> 0 And GYear >= First And GYear <= Last Then sN2 = glUserPath & "pictures\players\" & ST
           End If
           ST = Dir()
         Loop While ST <> ""
@@ -590,7 +590,7 @@ Module Library_Graphics
     ' picks a file whose path contains "2021", the loop stops; otherwise the 2020 pass replaces
     ' the result.
     For ixx As Integer = 1 To Era
-      If ixx = 2 Then iYear = 2020
+      If ixx = 2 Then iYear = 2020 : fGetBallParkPic = ""
       ' Type 2 reads the entrances folder and Type 3 the cards folder; Type 3 never checks the
       ' park's stored default file.
       If Type < 3 Then
