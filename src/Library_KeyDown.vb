@@ -172,7 +172,12 @@ Module Library_KeyDown
                         Case 1 '1
                             ' These conditions must match the ones in the digit branch, so that
                             ' Backspace clears the same slots the digits fill.
-                            If glGame(glData.RTSGame).ReRoll_Col5 And glSeasonOptions.Col5New Then
+                            If glGame(glData.RTSGame).ThisPBP.Bunt Then
+                                If glGame(glData.RTSGame).Dice.FielderDie > 0 Then
+                                    glGame(glData.RTSGame).Dice.FielderDie = 0
+                                End If
+                                SetFinalDice(glGame(glData.RTSGame).Dice.FielderDie)
+                            ElseIf glGame(glData.RTSGame).ReRoll_Col5 And glSeasonOptions.Col5New Then
                                 If glGame(glData.RTSGame).Dice.Dice(2) > 0 Then
                                     glGame(glData.RTSGame).Dice.Dice(2) = 0
                                 ElseIf glGame(glData.RTSGame).Dice.Dice(1) > 0 Then
@@ -195,7 +200,7 @@ Module Library_KeyDown
                                 End If
                                 SetFinalDice(glGame(glData.RTSGame).Dice.Dice(3))
                             End If
-                        Case 17, 22, 25, 26, 33, 34, 45 '17, 22, 25, 26, 33, 34, 45
+                        Case 17, 22, 25, 26, 33, 34, 39, 45 '17, 22, 25, 26, 33, 34, 39, 45
                             If glGame(glData.RTSGame).Dice.Dice_Other(2) > 0 Then
                                 glGame(glData.RTSGame).Dice.Dice_Other(2) = 0
                             ElseIf glGame(glData.RTSGame).Dice.Dice_Other(1) > 0 Then
@@ -336,8 +341,8 @@ Module Library_KeyDown
                                     End If
                                 End If
                             End If
-                        ' Digits accept 39 here, but Backspace has no case for 39, so for 39
-                        ' Backspace takes the Case Else path and clears the fielder die.
+                        ' Digits accept 39 here, and Backspace clears these same two slots for
+                        ' 39 in reverse order.
                         Case 17, 22, 25, 26, 33, 34, 39, 45 '17, 22, 25, 26, 33, 34, 39, 45
                             If glGame(glData.RTSGame).Dice.Dice_Other(1) = 0 Then
                                 glGame(glData.RTSGame).Dice.Dice_Other(1) = rollNr
