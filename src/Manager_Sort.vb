@@ -66,7 +66,7 @@ Module Manager_Sort
 
         For b = 1 To glBattersDB.Count - 1
 
-            If glPitchersDB(b).Team = glData.Team Then
+            If glBattersDB(b).Team = glData.Team Then
                 If (fIsPitcher(b, False, False) = False Or fIsBoth(b)) And fPosOK(iWhich, b) Then
                     glData.ManagerP += 1
                     glData.PList.Add(b)
