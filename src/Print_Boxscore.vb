@@ -175,7 +175,7 @@ Module Print_Boxscore
 				If .Column <> 0 Then PrintTextC(e, sTemp, mLMargin + mCols(4) + (mCols(1) / 2), mTMargin + (mRowH * mThisRow), False, False, False, mFont, mRowH)
 				Dim ft As New Font("Arial", mFont)
 
-				Dim tSize = e.Graphics.MeasureString(sTemp, ft)
+				Dim tSize = e.Graphics.MeasureString(fGetScoring_Long(c, False), ft)
 				Dim lW As Int32 = tSize.Width
 
 				Dim sRPL() As String = Split(fGetScoring_Long(c, False), " ")
@@ -205,6 +205,7 @@ Module Print_Boxscore
 						mThisRow += 1
 					End If
 				End If
+				ft.Dispose()
 				' Slot 1 is filled whenever anyone is ejected, so at least one name is added
 				' before the last ", " is trimmed. Column 1 equal to 0 picks the batter table,
 				' otherwise the pitcher table.
@@ -245,7 +246,7 @@ Module Print_Boxscore
 
 			sTemp = ""
 			' An empty log gets no closing summary, since there is no last entry to take LOB from.
-			If glGA(glData.RTSGame).PBP.Count > 0 Then
+			If glGA(glData.RTSGame).PBP.Count > 1 Then
 				If mRuns = 1 Then
 					sTemp = Format(mRuns, "") & " run, "
 				Else
@@ -389,11 +390,12 @@ Module Print_Boxscore
 								sOV = sOV & glUIDDB(glBattersDB(glGA(glData.RTSGame).Team(t).BatRosterID(sub_bat)).UID).sNameF
 								sOV = sOV & " playing " & fGetFPosLong(pos)
 							End If
-						' Type 9 assigns instead of appending, so earlier notes for this side in
-						' the same entry are dropped. Type 3 adds nothing, and type 5 with pos 1
-						' is left out.
+						' Type 3 adds nothing, and type 5 with pos 1 is left out.
 						Case 9
-							sOV = glUIDDB(glBattersDB(glGA(glData.RTSGame).Team(t).BatRosterID(sub_bat)).UID).sNameF
+							If sOV <> "" Then
+								sOV = sOV & ", "
+							End If
+							sOV = sOV & glUIDDB(glBattersDB(glGA(glData.RTSGame).Team(t).BatRosterID(sub_bat)).UID).sNameF
 							sOV = sOV & " batting in DH spot"
 					End Select
 				Next
@@ -486,6 +488,7 @@ Module Print_Boxscore
 							mThisRow += 1
 						End If
 					End If
+					ft.Dispose()
 				End If
 			Next
 			If mThisRow > maxrow Then maxrow = mThisRow
@@ -553,6 +556,7 @@ Module Print_Boxscore
 							mThisRow += 1
 						End If
 					End If
+					ft.Dispose()
 				End If
 			Next
 			If mThisRow > maxrow Then maxrow = mThisRow
@@ -619,6 +623,7 @@ Module Print_Boxscore
 							mThisRow += 1
 						End If
 					End If
+					ft.Dispose()
 				End If
 			Next
 			If mThisRow > maxrow Then maxrow = mThisRow
@@ -923,6 +928,7 @@ Module Print_Boxscore
 
 
 		End If
+		ft.Dispose()
 
 
 	End Sub
@@ -1135,10 +1141,10 @@ Module Print_Boxscore
 			With DefaultPageSettings.Margins
 				' Margins are in hundredths of an inch: 40 less the hard margin, or the hard
 				' margin itself when that goes negative. A hard margin of 25 gives Left 15.
-				.Left = 40 - x                'CM Page
+				.Left = If(40 - x < 0, x, 40 - x)                'CM Page
 				If .Left < 0 Then .Left = x
 				.Right = .Left
-				.Top = 40 - (y)                 'CM Page
+				.Top = If(40 - y < 0, y, 40 - y)                 'CM Page
 				If .Top < 0 Then .Top = y
 				.Bottom = .Top
 
