@@ -205,7 +205,7 @@ Module Print_CSV
                     txtLine = txtLine & Format(.Stats.Real_T(26), "") & "," 'GS
                     ' Innings are kept as outs, so dividing by three gives innings: 200 outs is
                     ' 66.7.
-                    txtLine = txtLine & Format(.Stats.Real_T(8) / 3, "#,000.0") & "," 'IP
+                    txtLine = txtLine & Format(.Stats.Real_T(8) / 3, "#0.0") & "," 'IP
                     txtLine = txtLine & Format(.Stats.Real_T(1), "") & "," 'W
                     txtLine = txtLine & Format(.Stats.Real_T(2), "") & "," 'L
                     txtLine = txtLine & Format(.Stats.Real_T(7), "") & "," 'SV
@@ -305,6 +305,15 @@ Module Print_CSV
                                 batid = glUIDDB(id).ReverseID_BID(k)
                             End If
                         Next
+
+                        If batid = 0 Then
+                            For k = 1 To glBattersDB.Count - 1
+                                If glBattersDB(k).UID = id Then
+                                    batid = k
+                                    Exit For
+                                End If
+                            Next
+                        End If
 
                         n1 = n1 & tname
                         ' Data rows 3 to 29 map to the 27 Rep columns G through SB%. 15 to 17 and
