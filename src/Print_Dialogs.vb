@@ -32,11 +32,11 @@ Module Print_Dialogs
 
         With msg
             ' This size is six row heights of one thirtieth of the window. For example, a 900 x
-            ' 1500 window gives a 180 x 300 dialog centred at 600, 300.
+            ' 1500 window gives a 180 x 300 dialog centred at 600, 300 within the window.
+            .Owner = glSeasonW
             .Height = glSeasonW.ActualHeight / 30 * 6
             .Width = glSeasonW.ActualWidth / 5
-            .Left = glSeasonW.ActualWidth / 2 - .Width / 2
-            .Top = glSeasonW.ActualHeight / 2 - .Height / 2
+            .WindowStartupLocation = WindowStartupLocation.CenterOwner
 
             Dim grd As New Grid
             .bdr_message.Child = grd
@@ -233,6 +233,7 @@ Module Print_Dialogs
                 t.TextAlignment = TextAlignment.Center
                 chk.Content = t
                 ' This box toggles glData.PrintPBP directly rather than a module flag.
+                glData.PrintPBP = False
                 AddHandler chk.Checked, AddressOf BoxPBP_Click
                 AddHandler chk.Unchecked, AddressOf BoxPBP_Click
                 grd.Children.Add(chk)
