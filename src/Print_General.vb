@@ -47,6 +47,7 @@ Module Print_General
         e.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
 
         e.Graphics.DrawString(Text, oFont, System.Drawing.Brushes.Black, X1, Y1)
+        oFont.Dispose()
     End Sub
     Public Sub PrintTextC(ByRef e As System.Drawing.Printing.PrintPageEventArgs, ByVal Text As String, ByVal X1 As Single, ByVal Y1 As Single, ByVal bBold As Boolean, ByVal bItalic As Boolean, ByVal bUnderline As Boolean, ByVal FS As Integer, ByVal RowH As Single)
         Dim oFont As Font
@@ -67,6 +68,7 @@ Module Print_General
         e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
 
         e.Graphics.DrawString(Text, oFont, System.Drawing.Brushes.Black, X1, Y1)
+        oFont.Dispose()
     End Sub
     Public Sub PrintTextR(ByRef e As System.Drawing.Printing.PrintPageEventArgs, ByVal Text As String, ByVal X1 As Single, ByVal Y1 As Single, ByVal bBold As Boolean, ByVal bItalic As Boolean, ByVal bUnderline As Boolean, ByVal FS As Integer, ByVal RowH As Single)
         Dim oFont As Font
@@ -87,6 +89,7 @@ Module Print_General
         e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
 
         e.Graphics.DrawString(Text, oFont, System.Drawing.Brushes.Black, X1, Y1)
+        oFont.Dispose()
     End Sub
 
 End Module
