@@ -63,12 +63,12 @@ Module Print_Highlights
                     ' Margins are in hundredths of an inch. Subtracting the hard margin makes text
                     ' start 40 units from the paper edge. When the hard margin is over 40, the
                     ' hard margin itself is used instead.
-                    .Left = 40 - xMarginV
+                    .Left = If(40 - xMarginV < 0, xMarginV, 40 - xMarginV)
                     If .Left < 0 Then
                         .Left = xMarginV
                     End If
                     .Right = .Left
-                    .Top = 40 - yMarginV
+                    .Top = If(40 - yMarginV < 0, yMarginV, 40 - yMarginV)
                     If .Top < 0 Then
                         .Top = yMarginV
                     End If
@@ -110,7 +110,7 @@ Module Print_Highlights
                             Case 1, 2, 3, 4, 5, 6, 10
                                 mContinue = PrintBatHighLights(e, I)
                             Case 8
-                                mContinue = PrintStreakHighLights(e, I)
+                                mContinue = PrintBatHighLights(e, I)
                             Case 21, 22, 23, 25
                                 mContinue = PrintPitchHighLights(e, I)
                             Case 31 To 36
@@ -118,6 +118,11 @@ Module Print_Highlights
                             Case 51 To 65
                                 mContinue = PrintGameHighLights(e, I)
                         End Select
+                    End If
+                    ' A section that does not fit even on an empty page is skipped, so the
+                    ' document can still end.
+                    If mContinue And mThisRow = 0 Then
+                        mContinue = False
                     End If
                     If mContinue Then
                         ' Remember the section that did not fit so the next PrintPage call starts
