@@ -25,10 +25,10 @@ Module Print_PlayerP
             With DefaultPageSettings.Margins
                 ' The margin is 40 units less the printer's hard margin. If that goes negative,
                 ' the hard margin itself is used.
-                .Left = 40 - HardX
+                .Left = If(40 - HardX < 0, HardX, 40 - HardX)
                 If .Left < 0 Then .Left = HardX
                 .Right = .Left
-                .Top = 40 - HardY
+                .Top = If(40 - HardY < 0, HardY, 40 - HardY)
                 If .Top < 0 Then .Top = HardY
                 .Bottom = .Top
                 mLMargin = .Left : rMargin = .Right : mTMargin = .Top : bMargin = .Bottom
@@ -183,7 +183,7 @@ Module Print_PlayerP
                 For x = 1 To UBound(mSort) - 1
                     t1 = glPTStatsB(mSort(x)).Data(1, 0, 0)
                     t2 = glPTStatsB(mSort(x + 1)).Data(1, 0, 0)
-                    s1 = Trim(glUIDDB(t1).sName) & Trim(glUIDDB(t1).sName) : s2 = Trim(glUIDDB(t2).sName) & Trim(glUIDDB(t2).sName)
+                    s1 = Trim(glUIDDB(t1).sName) & Trim(glUIDDB(t1).cName) : s2 = Trim(glUIDDB(t2).sName) & Trim(glUIDDB(t2).cName)
                     If s1 > s2 Then
                         t = mSort(x) : mSort(x) = mSort(x + 1) : mSort(x + 1) = t
                         ok = False
@@ -214,7 +214,7 @@ Module Print_PlayerP
                 For x = 1 To UBound(mSort) - 1
                     t1 = glPTStatsF(mSort(x)).Data(1, 0)
                     t2 = glPTStatsF(mSort(x + 1)).Data(1, 0)
-                    s1 = Trim(glUIDDB(t1).sName) & Trim(glUIDDB(t1).sName) : s2 = Trim(glUIDDB(t2).sName) & Trim(glUIDDB(t2).sName)
+                    s1 = Trim(glUIDDB(t1).sName) & Trim(glUIDDB(t1).cName) : s2 = Trim(glUIDDB(t2).sName) & Trim(glUIDDB(t2).cName)
                     If s1 > s2 Then
                         t = mSort(x) : mSort(x) = mSort(x + 1) : mSort(x + 1) = t
                         ok = False
@@ -251,7 +251,7 @@ Module Print_PlayerP
                 For x = 1 To UBound(mSort) - 1
                     t1 = glPTStatsP(mSort(x)).Data(1, 0, 0)
                     t2 = glPTStatsP(mSort(x + 1)).Data(1, 0, 0)
-                    s1 = Trim(glUIDDB(t1).sName) & Trim(glUIDDB(t1).sName) : s2 = Trim(glUIDDB(t2).sName) & Trim(glUIDDB(t2).sName)
+                    s1 = Trim(glUIDDB(t1).sName) & Trim(glUIDDB(t1).cName) : s2 = Trim(glUIDDB(t2).sName) & Trim(glUIDDB(t2).cName)
                     If s1 > s2 Then
                         t = mSort(x) : mSort(x) = mSort(x + 1) : mSort(x + 1) = t
                         ok = False
