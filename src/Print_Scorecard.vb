@@ -79,10 +79,10 @@ Module Print_Scorecard
 			' Each margin tops the hard margin up to 40 in total: a hard margin of 25 gives 15,
 			' and a hard margin above 40 would go negative, so the hard margin itself is used
 			' instead.
-			Margins.Left = 40 - hpad_margin
+			Margins.Left = If(40 - hpad_margin < 0, hpad_margin, 40 - hpad_margin)
 			If Margins.Left < 0 Then Margins.Left = hpad_margin
 			Margins.Right = Margins.Left
-			Margins.Top = 40 - vpad_margin
+			Margins.Top = If(40 - vpad_margin < 0, vpad_margin, 40 - vpad_margin)
 			If Margins.Top < 0 Then Margins.Top = vpad_margin
 			Margins.Bottom = Margins.Top
 
