@@ -310,9 +310,9 @@ Module Archive_Pitchers
         ' ids are below 10000.
         Dim CompID As Long = glGA(glData.RTSGame).Team(iT).id * 10000L + glGA(glData.RTSGame).id
 
-        ' If the next slot is already taken, nothing further is saved here: no career totals and
-        ' no workload for this game.
-        If glGameLog_P(UID).Games(GN) > 0 Then Exit Sub
+        ' If the prior slot holds this game, it was already archived, and nothing further is saved
+        ' here: no career totals and no workload for this game.
+        If GN > 1 AndAlso glGameLog_P(UID).Games(GN - 1) = CompID Then Exit Sub
         glGameLog_P(UID).Games(GN) = CompID
         glGameLog_P(UID).Games(0) = GN
 
