@@ -450,10 +450,11 @@ Module Web_Boxscore_PBP
                                 tstring = tstring & Trim(glBattersDB(glGA(glData.RTSGame).Team(w).BatRosterID(rText)).sName)
                                 tstring = tstring & " playing " & fGetFPosLong(sSubN2)
                             End If
-                        ' Unlike the other cases, this one replaces the collected text, so any
-                        ' earlier substitution text for this team in the same play is dropped.
                         Case 9
-                            tstring = Trim(glBattersDB(glGA(glData.RTSGame).Team(w).BatRosterID(rText)).sName)
+                            If tstring <> "" Then
+                                tstring = tstring & ", "
+                            End If
+                            tstring = tstring & Trim(glBattersDB(glGA(glData.RTSGame).Team(w).BatRosterID(rText)).sName)
                             tstring = tstring & " batting in DH spot"
                     End Select
                 Next
