@@ -76,13 +76,13 @@ Module Enc_HTML_Awards
                 Case 1
                     ' The width is 250/22 at one decimal, 11.4. Team gets 250/33, 7.6, and every
                     ' other column gets 250/66, 3.8.
-                    s = "<td align=left width=""" & Format(250 / 22, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=left width=""" & Format(250 / 22, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
                 Case 4
-                    s = "<td align=left width=""" & Format(250 / 33, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=left width=""" & Format(250 / 33, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
                 Case 2, 3
-                    s = "<td align=center width=""" & Format(250 / 66, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=center width=""" & Format(250 / 66, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
                 Case Else
-                    s = "<td align=right width=""" & Format(250 / 66, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=right width=""" & Format(250 / 66, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
             End Select
             glWebSR.Write(s)
         Next a
@@ -102,13 +102,13 @@ Module Enc_HTML_Awards
         For a = 0 To UBound(sT)
             Select Case a
                 Case 1
-                    s = "<td align=left width=""" & Format(250 / 22, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=left width=""" & Format(250 / 22, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
                 Case 4
-                    s = "<td align=left width=""" & Format(250 / 33, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=left width=""" & Format(250 / 33, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
                 Case 2, 3
-                    s = "<td align=center width=""" & Format(250 / 66, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=center width=""" & Format(250 / 66, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
                 Case Else
-                    s = "<td align=right width=""" & Format(250 / 66, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=right width=""" & Format(250 / 66, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
             End Select
             glWebSR.Write(s)
         Next a
@@ -127,13 +127,13 @@ Module Enc_HTML_Awards
         For a = 0 To UBound(sT)
             Select Case a
                 Case 1
-                    s = "<td align=left width=""" & Format(250 / 22, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=left width=""" & Format(250 / 22, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
                 Case 4
-                    s = "<td align=left width=""" & Format(250 / 33, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=left width=""" & Format(250 / 33, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
                 Case 2, 3
-                    s = "<td align=center width=""" & Format(250 / 66, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=center width=""" & Format(250 / 66, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
                 Case Else
-                    s = "<td align=right width=""" & Format(250 / 66, "###.0") & """%><strong>" & sT(a) & "</strong></td>" & vbCr
+                    s = "<td align=right width=""" & Format(250 / 66, "###.0") & "%""><strong>" & sT(a) & "</strong></td>" & vbCr
             End Select
             glWebSR.Write(s)
         Next a
@@ -187,7 +187,7 @@ Module Enc_HTML_Awards
 
                 glWebSR.Write("<td align=right>" & a & ". </td>" & vbCr)
                 ' Report pages sit in a sibling folder of players, hence the ../ prefix.
-                Dim sA As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                Dim sA As String = "<a href=""../players/" & GetEncPLink(.UID) & ".htm"">"
                 glWebSR.Write("<td align=left>" & sA & sT & "</a></td>" & vbCr)
                 glWebSR.Write("<td align=center>" & .Year & "</td>" & vbCr)
                 glWebSR.Write("<td align=center>" & sArad & "</td>" & vbCr)
@@ -306,7 +306,7 @@ Module Enc_HTML_Awards
                 End If
 
                 glWebSR.Write("<td align=right>" & a & ". </td>" & vbCr)
-                Dim sA As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                Dim sA As String = "<a href=""../players/" & GetEncPLink(.UID) & ".htm"">"
                 glWebSR.Write("<td align=left>" & sA & sT & "</a></td>" & vbCr)
                 glWebSR.Write("<td align=center>" & .Year & "</td>" & vbCr)
                 glWebSR.Write("<td align=center>" & sArad & "</td>" & vbCr)
@@ -460,7 +460,7 @@ Module Enc_HTML_Awards
                 End If
 
                 glWebSR.Write("<td align=right>" & a & ". </td>" & vbCr)
-                Dim sA As String = "<a href=../players/" & GetEncPLink(.UID) & ".htm>"
+                Dim sA As String = "<a href=""../players/" & GetEncPLink(.UID) & ".htm"">"
                 glWebSR.Write("<td align=left>" & sA & sT & "</a></td>" & vbCr)
                 glWebSR.Write("<td align=center>" & .Year & "</td>" & vbCr)
                 glWebSR.Write("<td align=center>" & sArad & "</td>" & vbCr)
