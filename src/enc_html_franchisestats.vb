@@ -10,11 +10,11 @@ Module Enc_HTML_FranchiseStats
         sTitle = Split("*Franchise*W*L*R/G*G*PA*AB*R*H*2B*3B*HR*RBI*SB*CS*BB*SO*BA*OBP*SLG*OPS*E*DP*Fld%", "*")
         For i = 0 To UBound(sTitle)
             If i = 1 Then
-                glWebSR.Write("<td align=left width=""" & Format(13.392857142857142, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=left width=""" & Format(13.392857142857142, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
             Else
                 ' Each stat header cell must correspond to exactly one data cell in the rows
                 ' below, or columns shift.
-                glWebSR.Write("<td align=right width=""" & Format(4.464285714285714, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=right width=""" & Format(4.464285714285714, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
             End If
         Next
         glWebSR.Write("</tr>")
@@ -123,9 +123,9 @@ Module Enc_HTML_FranchiseStats
         sTitle = Split("*Franchise*W*L*RA/G*ERA*G*CG*SHO*SV*IP*H*R*ER*HR*BB*SO*WHIP*SO9*HR9*E*DP*Fld%", "*")
         For i = 0 To UBound(sTitle)
             If i = 1 Then
-                glWebSR.Write("<td align=left width=""" & Format(13.392857142857142, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=left width=""" & Format(13.392857142857142, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
             Else
-                glWebSR.Write("<td align=right width=""" & Format(4.464285714285714, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                glWebSR.Write("<td align=right width=""" & Format(4.464285714285714, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
             End If
         Next
         glWebSR.Write("</tr>")
@@ -231,11 +231,11 @@ Module Enc_HTML_FranchiseStats
         For i = 0 To UBound(sTitle)
             Select Case i
                 Case 1
-                    glWebSR.Write("<td align=left width=""" & Format(13.392857142857142, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=""" & Format(13.392857142857142, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case 2
-                    glWebSR.Write("<td align=center width=""" & Format(4.464285714285714, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=center width=""" & Format(4.464285714285714, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case Else
-                    glWebSR.Write("<td align=right width=""" & Format(4.464285714285714, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=right width=""" & Format(4.464285714285714, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
             End Select
         Next
         glWebSR.Write("</tr>")
@@ -337,11 +337,11 @@ Module Enc_HTML_FranchiseStats
         For i = 0 To UBound(sTitle)
             Select Case i
                 Case 1
-                    glWebSR.Write("<td align=left width=""" & Format(13.392857142857142, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=""" & Format(13.392857142857142, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case 2, 3, 4
-                    glWebSR.Write("<td align=center width=""" & Format(4.464285714285714, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=center width=""" & Format(4.464285714285714, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case Else
-                    glWebSR.Write("<td align=right width=""" & Format(4.464285714285714, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=right width=""" & Format(4.464285714285714, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
             End Select
         Next
         glWebSR.Write("</tr>")
@@ -359,19 +359,19 @@ Module Enc_HTML_FranchiseStats
         For i = 0 To UBound(sTitle)
             Select Case i
                 Case 2
-                    glWebSR.Write("<td align=left width=""" & Format(10.204081632653061, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=""" & Format(10.204081632653061, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case 1
-                    glWebSR.Write("<td align=center width=""" & Format(3.4013605442176873, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=center width=""" & Format(3.4013605442176873, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case 3
-                    glWebSR.Write("<td align=left width=""" & Format(6.802721088435375, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=""" & Format(6.802721088435375, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case 8
-                    glWebSR.Write("<td align=center width=""" & Format(6.802721088435375, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=center width=""" & Format(6.802721088435375, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case 10
-                    glWebSR.Write("<td align=center width=""" & Format(8.503401360544217, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=center width=""" & Format(8.503401360544217, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case 18 'managers
-                    glWebSR.Write("<td align=left width=""" & Format(17.006802721088434, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=""" & Format(17.006802721088434, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case Else
-                    glWebSR.Write("<td align=right width=""" & Format(3.4013605442176873, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=right width=""" & Format(3.4013605442176873, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
             End Select
         Next
         glWebSR.Write("</tr>")
@@ -634,11 +634,11 @@ Module Enc_HTML_FranchiseStats
         For i = 0 To UBound(sTitle)
             Select Case i
                 Case 1
-                    glWebSR.Write("<td align=left width=""" & Format(13.392857142857142, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=left width=""" & Format(13.392857142857142, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case 2
-                    glWebSR.Write("<td align=center width=""" & Format(4.464285714285714, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=center width=""" & Format(4.464285714285714, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
                 Case Else
-                    glWebSR.Write("<td align=right width=""" & Format(4.464285714285714, "###.0") & """%><strong>" & sTitle(i) & "</strong></td>" & vbCr)
+                    glWebSR.Write("<td align=right width=""" & Format(4.464285714285714, "###.0") & "%""><strong>" & sTitle(i) & "</strong></td>" & vbCr)
             End Select
         Next
         glWebSR.Write("</tr>")
