@@ -400,12 +400,12 @@ Module Print_Boxscore_Series
             PrinterMargin = Me.DefaultPageSettings.Margins
             ' The aim is an edge of 40 units counted from the hard margin. If the hard margin is
             ' already wider than 40, the hard margin value is used instead.
-            PrinterMargin.Left = 40 - HMX
+            PrinterMargin.Left = If(40 - HMX < 0, HMX, 40 - HMX)
             If PrinterMargin.Left < 0 Then
                 PrinterMargin.Left = HMX
             End If
             PrinterMargin.Right = PrinterMargin.Left
-            PrinterMargin.Top = 40 - HMY
+            PrinterMargin.Top = If(40 - HMY < 0, HMY, 40 - HMY)
             If PrinterMargin.Top < 0 Then
                 PrinterMargin.Top = HMY
             End If
