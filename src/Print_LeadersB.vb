@@ -49,10 +49,10 @@ Module Print_LeadersB
             ' exceeds that, use the hard margin itself. A hard margin of 25 gives 15; a hard
             ' margin of 50 gives 50.
             With pth.Margins
-                .Left = 40 - mMarginX
+                .Left = If(40 - mMarginX < 0, mMarginX, 40 - mMarginX)
                 If .Left < 0 Then .Left = mMarginX
                 .Right = .Left
-                .Top = 40 - mMarginY
+                .Top = If(40 - mMarginY < 0, mMarginY, 40 - mMarginY)
                 If .Top < 0 Then .Top = mMarginY
                 .Bottom = .Top
                 mLeft = .Left
