@@ -61,10 +61,10 @@ Module Print_Scorecard_Additional
                 ' Margins are in hundredths of an inch. The target is 40 from the paper edge less
                 ' the hard margin, so a hard margin of 25 gives Left 15. When the hard margin is
                 ' over 40, the margin is set to the hard margin itself instead.
-                .Left = 40 - xPosMargin
+                .Left = If(40 - xPosMargin < 0, xPosMargin, 40 - xPosMargin)
                 If .Left < 0 Then .Left = xPosMargin
                 .Right = .Left
-                .Top = 40 - yPosMargin
+                .Top = If(40 - yPosMargin < 0, yPosMargin, 40 - yPosMargin)
                 If .Top < 0 Then .Top = yPosMargin
                 .Bottom = .Top
                 '
