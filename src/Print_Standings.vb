@@ -40,10 +40,10 @@ Module Print_Standings
             With DefaultPageSettings.Margins
                 ' Margins are in hundredths of an inch and aim for 40 from the paper edge after
                 ' the hard margin; e.g. a hard margin of 25 gives 15.
-                .Left = 40 - HMarginX
+                .Left = If(40 - HMarginX < 0, HMarginX, 40 - HMarginX)
                 If .Left < 0 Then .Left = HMarginX
                 .Right = .Left
-                .Top = 40 - HMarginY
+                .Top = If(40 - HMarginY < 0, HMarginY, 40 - HMarginY)
                 If .Top < 0 Then .Top = HMarginY
                 .Bottom = .Top
 
