@@ -43,10 +43,10 @@ Module Print_Stats
             ' Same rule as the leaders report: 40 hundredths from the paper edge, or the hard
             ' margin when that is larger.
             With pth.Margins
-                .Left = 40 - mMarginX
+                .Left = If(40 - mMarginX < 0, mMarginX, 40 - mMarginX)
                 If .Left < 0 Then .Left = mMarginX
                 .Right = .Left
-                .Top = 40 - mMarginY
+                .Top = If(40 - mMarginY < 0, mMarginY, 40 - mMarginY)
                 If .Top < 0 Then .Top = mMarginY
                 .Bottom = .Top
                 mLeft = .Left
