@@ -33,10 +33,10 @@ Module Print_Team
                 ' Aims for a 40-hundredths-of-an-inch margin measured from the paper edge. For
                 ' example, a hard margin of 25 gives Left = 15. If the hard margin exceeds 40, the
                 ' hard margin itself is used.
-                .Left = 40 - HardMarginX
+                .Left = If(40 - HardMarginX < 0, HardMarginX, 40 - HardMarginX)
                 If .Left < 0 Then .Left = HardMarginX
                 .Right = .Left
-                .Top = 40 - HardMarginY
+                .Top = If(40 - HardMarginY < 0, HardMarginY, 40 - HardMarginY)
                 If .Top < 0 Then .Top = HardMarginY
                 .Bottom = .Top
 
