@@ -37,10 +37,10 @@ Module Print_WildCard
             With DefaultPageSettings.Margins
                 ' Same margin rule as the standings print: 40 hundredths of an inch less the hard
                 ' margin.
-                .Left = 40 - HMarginX
+                .Left = If(40 - HMarginX < 0, HMarginX, 40 - HMarginX)
                 If .Left < 0 Then .Left = HMarginX
                 .Right = .Left
-                .Top = 40 - HMarginY
+                .Top = If(40 - HMarginY < 0, HMarginY, 40 - HMarginY)
                 If .Top < 0 Then .Top = HMarginY
                 .Bottom = .Top
 
