@@ -5,7 +5,7 @@ Partial Module Legacy_ConvertV3
     Public Sub LegacyConvert()
 
         ' Throws if UID.txt is missing. Only the export path is checked, with no existence test.
-        Dim fs As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\UID.txt", IO.FileMode.Open)
+        Dim fs As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\UID.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim sr As IO.StreamReader
         Dim i As Integer
         Dim j As Integer
@@ -32,7 +32,7 @@ Partial Module Legacy_ConvertV3
     End Sub
     Public Sub LegacyConvertUID()
 
-        Dim fs As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\UID.txt", IO.FileMode.Open)
+        Dim fs As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\UID.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim sr As IO.StreamReader
         Dim i As Integer
         Dim j As Integer
@@ -123,7 +123,7 @@ Partial Module Legacy_ConvertV3
     End Sub
     Public Sub LegacyConvert_Misc()
 
-        Dim fs As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\misc.txt", IO.FileMode.Open)
+        Dim fs As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\misc.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim sr As IO.StreamReader
         Dim tempDB As c_MiscDB
 
@@ -159,7 +159,7 @@ Partial Module Legacy_ConvertV3
         ' Without the correction file, the schedule is left unchanged.
         If Not IO.File.Exists(glPath & "Data\2020_fix.txt") Then Exit Sub
 
-        Dim fs As New IO.FileStream(glPath & "Data\2020_fix.txt", IO.FileMode.Open)
+        Dim fs As New IO.FileStream(glPath & "Data\2020_fix.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim sr As IO.StreamReader
         Dim lDB As c_ScheduleDB
         Dim s() As String
@@ -199,7 +199,7 @@ Partial Module Legacy_ConvertV3
         ' Without the file, the player keeps the stats read from the export.
         If Not IO.File.Exists(glPath & "Data\fix\de jesus.txt") Then Exit Sub
 
-        Dim fs As New IO.FileStream(glPath & "Data\fix\de jesus.txt", IO.FileMode.Open)
+        Dim fs As New IO.FileStream(glPath & "Data\fix\de jesus.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim sr As IO.StreamReader
         Dim i = 0
         Dim s = ""
@@ -253,7 +253,7 @@ Partial Module Legacy_ConvertV3
     Public Sub LegacyConvertBatters(Optional ByVal bNew As Boolean = False)
 
         ' Throws if batters.txt is missing.
-        Dim fs As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\batters.txt", IO.FileMode.Open)
+        Dim fs As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\batters.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim sr As IO.StreamReader
         Dim i As Integer
         Dim j As Integer
