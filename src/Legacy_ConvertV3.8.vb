@@ -7,7 +7,7 @@ Partial Module Legacy_ConvertV3
     ''' the 13 profile lines are then absent. A wrong bNew shifts every later record.
     ''' </summary>
     Public Sub LegacyConvertPitchers(Optional bNew As Boolean = False)
-        Dim oFS As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\pitchers.txt", IO.FileMode.Open)
+        Dim oFS As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\pitchers.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim oSR As IO.StreamReader
         Dim iCount As Integer
         Dim iInner As Integer
@@ -132,7 +132,7 @@ Partial Module Legacy_ConvertV3
     ''' placeholder.
     ''' </summary>
     Public Sub LegacyConvertTeams()
-        Dim oFS As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Teams.txt", IO.FileMode.Open)
+        Dim oFS As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Teams.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim oSR As IO.StreamReader
         Dim iCount As Integer, iInner As Integer
         Dim zP As c_TeamsDB, zNew As c_TeamsDB
@@ -308,7 +308,7 @@ Partial Module Legacy_ConvertV3
     ''' file is written.
     ''' </summary>
     Public Sub LegacyConvertBallparks(Optional bNew As Boolean = False)
-        Dim oFS As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Parks.txt", IO.FileMode.Open)
+        Dim oFS As New IO.FileStream(glUserPath & "Seasons\" & glYear & "\Export_V4\Parks.txt", IO.FileMode.Open, IO.FileAccess.Read)
         Dim oSR As IO.StreamReader
         Dim iCount As Integer, j As Integer
         Dim zP As c_BallParkDB
