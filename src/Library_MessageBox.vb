@@ -18,8 +18,7 @@ Module Library_MessageBox
             ' large box leaves Height unset and sizes to its content instead.
             If Not bLarge Then .Height = glSeasonW.ActualHeight / 30 * 5.5
             .Width = glSeasonW.ActualWidth / 5
-            .Left = (glSeasonW.ActualWidth / 2) - (.Width / 2)
-            .Top = (glSeasonW.ActualHeight / 2) - (.Height / 2)
+            .WindowStartupLocation = WindowStartupLocation.CenterOwner
             Dim g As New Grid()
             .bdr_message.Child = g
             .bdr_message.BorderThickness = New Thickness(5)
@@ -96,8 +95,7 @@ Module Library_MessageBox
         With msg
             .Height = glSeasonW.ActualHeight / 30 * (i + 0.5)
             .Width = glSeasonW.ActualWidth / 3.5
-            .Left = (glSeasonW.ActualWidth / 2) - (.Width / 2)
-            .Top = (glSeasonW.ActualHeight / 2) - (.Height / 2)
+            .WindowStartupLocation = WindowStartupLocation.CenterOwner
             Dim g As New Grid()
             .bdr_message.Child = g
             .bdr_message.BorderThickness = New Thickness(5)
