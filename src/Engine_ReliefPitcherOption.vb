@@ -100,8 +100,7 @@ Module Engine_ReliefPitcherOption
         ' iRow is 4 here and the rows total 1 + 5 + 1 + 1 + 1 + 1 = 10 RowHt2, which matches 6 +
         ' iRow.
         msg.Height = (6 + iRow) * RowHt2
-        msg.Left = (glSeasonW.ActualWidth / 2) - (msg.Width / 2)
-        msg.Top = (glSeasonW.ActualHeight / 2) - (msg.Height / 2)
+        msg.WindowStartupLocation = WindowStartupLocation.CenterOwner
         msg.ShowDialog()
 
     End Sub
@@ -236,8 +235,7 @@ Module Engine_ReliefPitcherOption
         msg.Width = RowHt * 5.5
         msg.Height = (6 + iRow) * RowHt2
 
-        msg.Left = (glSeasonW.ActualWidth / 2) - (msg.Width / 2)
-        msg.Top = (glSeasonW.ActualHeight / 2) - (msg.Height / 2)
+        msg.WindowStartupLocation = WindowStartupLocation.CenterOwner
         msg.ShowDialog()
         Exit Sub
 
