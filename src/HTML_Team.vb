@@ -27,8 +27,8 @@ Module HTML_Team
             ' dialog 180 high and 300 wide.
             .Height = glSeasonW.ActualHeight / 30 * 6
             .Width = glSeasonW.ActualWidth / 5
-            .Left = glSeasonW.ActualWidth / 2 - .Width / 2
-            .Top = glSeasonW.ActualHeight / 2 - .Height / 2
+            .Owner = glSeasonW
+            .WindowStartupLocation = WindowStartupLocation.CenterOwner
 
             Dim grd As New Grid
             .bdr_message.Child = grd
