@@ -1,3 +1,4 @@
+Imports System.IO
 Imports PC_Replay_Baseball
 Imports Xunit
 
@@ -12,5 +13,18 @@ Public Class CountWordingTests
     Public Sub ZeroTakesThePlural()
         Assert.Equal("s", fGetS1(0))
         Assert.Equal("", fGetS1(1))
+    End Sub
+End Class
+
+' The start-up conversion of the bio tables (Legacy_Load.vb).
+Public Class BioConversionTests
+    Inherits TempFolderTest
+
+    <Fact>
+    Public Sub AnEmptyBioFolderConvertsNothing()
+        glPath = mDir
+        Directory.CreateDirectory(Path.Combine(mDir, "data", "bio"))
+        LegacyLoadBio()
+        Assert.Empty(Directory.GetFiles(mDir))
     End Sub
 End Class
