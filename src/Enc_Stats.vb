@@ -490,7 +490,7 @@ Module Enc_Stats
             Next id
         Loop Until done = True
 
-        SetStartStop()
+        SetStartStopM()
 
     End Sub
 
