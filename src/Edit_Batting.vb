@@ -86,7 +86,7 @@ Module Edit_Batting
         Else
             'Determine Bat Stat Record for PID
             Dim iBT As Integer = 0
-            ' If no slot holds the current team, iBT stays 0 and record 0 is shown.
+            ' If no slot holds the current team, iBT stays 0 and the totals start at zero.
             For x As Integer = 0 To 5
                 If glUIDDB(glData.PID).TeamBT(x) = glData.PlayerTeam Then
                     iBT = glUIDDB(glData.PID).TeamBS(x)
@@ -98,12 +98,14 @@ Module Edit_Batting
             ' Example: z=1 gives 03 (G) and z=13 gives 19 (SH). Indices 15 to 18 and 24 to 29 hold
             ' derived figures and are not taken from input.
             Dim zc As String = "0304050607080910111213141920212223"
-            For z As Integer = 1 To 17
-                ' Season edits read split 0 and conference 0 only, and mLR stays 0, so this path
-                ' always shows the top-level layout.
-                mTopLevel(z, 0) = glPTStatsB(iBT).Data(Val(Mid(zc, 1 + ((z - 1) * 2), 2)), 0, 0)
-                mTopLevel(z, 2) = glPTStatsB(iBT).Data(Val(Mid(zc, 1 + ((z - 1) * 2), 2)), 0, 0)
-            Next
+            If iBT > 0 Then
+                For z As Integer = 1 To 17
+                    ' Season edits read split 0 and conference 0 only, and mLR stays 0, so this path
+                    ' always shows the top-level layout.
+                    mTopLevel(z, 0) = glPTStatsB(iBT).Data(Val(Mid(zc, 1 + ((z - 1) * 2), 2)), 0, 0)
+                    mTopLevel(z, 2) = glPTStatsB(iBT).Data(Val(Mid(zc, 1 + ((z - 1) * 2), 2)), 0, 0)
+                Next
+            End If
         End If
     End Sub
     Public Sub ShowBatEdit()
