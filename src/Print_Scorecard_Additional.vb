@@ -373,7 +373,7 @@ Module Print_Scorecard_Additional
                         With glGame(glData.RTSGame).glTeam(i).BatRoster(ipitches(ic))
                             TempOut = fGetName1(.UID)
                             If iii > 0 And iii <> iLineFont Then TempOut &= " [" & fGetFieldPosShort(iii, False) & "]"
-                            If Len(TempOut) > 15 Then
+                            If Len(TempOut) <= 15 Then
                                 PrintText(e, TempOut, xPos - (0.09 * iHeight), yPos + (TextHeight * ii) + iPMTop, bs, False, False, FontSizeP, TextHeight)
                             Else
                                 PrintText(e, TempOut, xPos - (0.09 * iHeight), yPos + (TextHeight * ii) + iPMTop, bs, False, False, FontSizeP - 2, TextHeight)
@@ -470,7 +470,7 @@ Module Print_Scorecard_Additional
                         With glGame(glData.RTSGame).glTeam(i).BatRoster(ipitches(ic))
                             TempOut = fGetName1(.UID)
                             If iii > 0 And iii <> sc Then TempOut &= " [" & fGetFieldPosShort(iii, False) & "]"
-                            If Len(TempOut) > 15 Then
+                            If Len(TempOut) <= 15 Then
                                 PrintText(e, TempOut, xPos - (0.09 * iHeight), yPos + (TextHeight * ii) + iPMTop, bs, False, False, FontSizeP, TextHeight)
                             Else
                                 PrintText(e, TempOut, xPos - (0.09 * iHeight), yPos + (TextHeight * ii) + iPMTop, bs, False, False, FontSizeP - 2, TextHeight)
@@ -564,7 +564,7 @@ Module Print_Scorecard_Additional
                         With glGame(glData.RTSGame).glTeam(i).BatRoster(ipitches(ic))
                             TempOut = fGetName1(.UID)
                             If iii > 0 And iii <> sc Then TempOut &= " [" & fGetFieldPosShort(iii, False) & "]"
-                            If Len(TempOut) > 15 Then
+                            If Len(TempOut) <= 15 Then
                                 PrintText(e, TempOut, xPos - (0.09 * iHeight), yPos + (TextHeight * ii) + iPMTop, bs, False, False, FontSizeP, TextHeight)
                             Else
                                 PrintText(e, TempOut, xPos - (0.09 * iHeight), yPos + (TextHeight * ii) + iPMTop, bs, False, False, FontSizeP - 2, TextHeight)
@@ -654,7 +654,7 @@ Module Print_Scorecard_Additional
                         With glGame(glData.RTSGame).glTeam(i).BatRoster(ipitches(ic))
                             TempOut = fGetName1(.UID)
                             If iii > 0 And iii <> sc Then TempOut &= " [" & fGetFieldPosShort(iii, False) & "]"
-                            If Len(TempOut) > 15 Then
+                            If Len(TempOut) <= 15 Then
                                 PrintText(e, TempOut, xPos - (0.09 * iHeight), yPos + (TextHeight * ii) + iPMTop, bs, False, False, FontSizeP, TextHeight)
                             Else
                                 PrintText(e, TempOut, xPos - (0.09 * iHeight), yPos + (TextHeight * ii) + iPMTop, bs, False, False, FontSizeP - 2, TextHeight)
