@@ -229,8 +229,8 @@ Module Print_Team
                 For X = 1 To UBound(mSort) - 1
                     PID1 = glPTStatsB(mSort(X)).Data(1, 0, 0)
                     PID2 = glPTStatsB(mSort(X + 1)).Data(1, 0, 0)
-                    PName1 = Trim(glUIDDB(PID1).sName) & Trim(glUIDDB(PID1).sName)
-                    PName2 = Trim(glUIDDB(PID2).sName) & Trim(glUIDDB(PID2).sName)
+                    PName1 = Trim(glUIDDB(PID1).sName) & Trim(glUIDDB(PID1).cName)
+                    PName2 = Trim(glUIDDB(PID2).sName) & Trim(glUIDDB(PID2).cName)
                     If PName1 > PName2 Then
                         sT = mSort(X)
                         mSort(X) = mSort(X + 1)
@@ -261,8 +261,8 @@ Module Print_Team
                 For X = 1 To UBound(mSort) - 1
                     PID1 = glPTStatsF(mSort(X)).Data(1, 0)
                     PID2 = glPTStatsF(mSort(X + 1)).Data(1, 0)
-                    PName1 = Trim(glUIDDB(PID1).sName) & Trim(glUIDDB(PID1).sName)
-                    PName2 = Trim(glUIDDB(PID2).sName) & Trim(glUIDDB(PID2).sName)
+                    PName1 = Trim(glUIDDB(PID1).sName) & Trim(glUIDDB(PID1).cName)
+                    PName2 = Trim(glUIDDB(PID2).sName) & Trim(glUIDDB(PID2).cName)
                     If PName1 > PName2 Then
                         sT = mSort(X)
                         mSort(X) = mSort(X + 1)
@@ -300,8 +300,8 @@ Module Print_Team
                 For X = 1 To UBound(mSort) - 1
                     PID1 = glPTStatsP(mSort(X)).Data(1, 0, 0)
                     PID2 = glPTStatsP(mSort(X + 1)).Data(1, 0, 0)
-                    PName1 = Trim(glUIDDB(PID1).sName) & Trim(glUIDDB(PID1).sName)
-                    PName2 = Trim(glUIDDB(PID2).sName) & Trim(glUIDDB(PID2).sName)
+                    PName1 = Trim(glUIDDB(PID1).sName) & Trim(glUIDDB(PID1).cName)
+                    PName2 = Trim(glUIDDB(PID2).sName) & Trim(glUIDDB(PID2).cName)
                     If PName1 > PName2 Then
                         sT = mSort(X)
                         mSort(X) = mSort(X + 1)
@@ -358,6 +358,7 @@ Module Print_Team
                         End If
                     End If
                 Next i
+                If PR = 0 Then PR = glUIDDB(Tm).BatID
                 sD = Trim(glUIDDB(glPTStatsB(mSort(X)).Data(1, 0, 0)).sName) & ", " & Trim(glUIDDB(glPTStatsB(mSort(X)).Data(1, 0, 0)).cName)
                 PrintText(e, sD, mLMargin, mTMargin + (mRowH * mThisRow), False, False, False, mFont, mRowH)
                 For B = 1 To UBound(aHead) + 1
