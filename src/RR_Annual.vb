@@ -440,6 +440,7 @@ Module RR_Annual
                     End If
                 Next DFin
                 ShowDivWinner(CFin, "")
+                Div_Footer()
             Else
 
                 For DFin = 1 To glDivDB.Count - 1
@@ -515,6 +516,7 @@ Module RR_Annual
         Div_Footer()
         Box_Header("Winners")
         ShowDivWinner(OGame, "")
+        Div_Footer()
 
     End Sub
 
