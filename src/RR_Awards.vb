@@ -267,6 +267,7 @@ Module RR_Awards
             'Clear values
             lLast = 0
             lValue = 0
+            lPlayer = 0
 
             ' Most points wins. Equal points go to the larger tiebreak, and a full tie keeps
             ' the lower UID.
@@ -416,6 +417,7 @@ Module RR_Awards
             'Clear values
             lLast = 0
             lValue = 0
+            lPlayer = 0
 
             'Now loop through all players to find the best record.
             For lCount = 1 To glUIDDB.Count - 1
