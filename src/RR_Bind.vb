@@ -88,7 +88,7 @@ Module RR_Bind
         End If
 
         'Need to create annual ?
-        If bAnnual And (glMiscDB.Playoff = False) Then
+        If bAnnual Then
             lCount = lCount + 1
 
             If File.Exists(glUserPath & "HTML\" & Trim(glYear) & "\reports\rr-season.html") = False Then
@@ -174,7 +174,7 @@ Module RR_Bind
             glWebSR.WriteLine("<p " & fClassName("jc") & "><a href=""highlights.html"">Highlights</a></p>")
 
         Else
-            glWebSR.WriteLine("<p" & fClassName("jc") & ">Highlights</H3></p>")
+            glWebSR.WriteLine("<p " & fClassName("jc") & ">Highlights</p>")
 
         End If
 
@@ -186,7 +186,7 @@ Module RR_Bind
             glWebSR.WriteLine("<p " & fClassName("jc") & "><a href=""standings.html"">Full Standings</a></p>")
 
         Else
-            glWebSR.WriteLine("<p" & fClassName("jc") & ">Full Standings</H3></p>")
+            glWebSR.WriteLine("<p " & fClassName("jc") & ">Full Standings</p>")
 
         End If
 
