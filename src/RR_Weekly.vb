@@ -88,9 +88,9 @@ Module RR_Weekly
             Box_Header("Individual Highlights")
 
             For mDaily = 1 To mNoHigh
-                ' The top entry is left out when its rank is below 7. Ranks below 5 already appear
-                ' as the headline.
-                If mDaily = 1 And mHigh(mHighSort(1)).DayNumber < 7 Then
+                ' The top entry is left out when its rank is below 5, as it already appears as the
+                ' headline.
+                If mDaily = 1 And mHigh(mHighSort(1)).DayNumber < 5 Then
 
                 Else
                     Show_Highlights(mHighSort(mDaily))
@@ -268,7 +268,7 @@ Module RR_Weekly
                     mFile = ""
                     If sLink = True Then mFile = fGetTeamFile(w1, True)
                     If mFile <> "" Then
-                        glWebSR.Write("<td " & fClassName("pol") & "><a href=" & Chr(34) & mFile & Chr(34) & ">" & mTName & "</td>")
+                        glWebSR.Write("<td " & fClassName("pol") & "><a href=" & Chr(34) & mFile & Chr(34) & ">" & mTName & "</a></td>")
                     Else
                         glWebSR.Write("<td " & fClassName("pol") & ">" & mTName & "</td>")
                     End If
@@ -278,7 +278,7 @@ Module RR_Weekly
                     mFile = ""
                     If sLink = True Then mFile = fGetTeamFile(w2, True)
                     If mFile <> "" Then
-                        glWebSR.Write("<td " & fClassName("pol") & "><a href=" & Chr(34) & mFile & Chr(34) & ">" & mTName & "</td>")
+                        glWebSR.Write("<td " & fClassName("pol") & "><a href=" & Chr(34) & mFile & Chr(34) & ">" & mTName & "</a></td>")
                     Else
                         glWebSR.Write("<td " & fClassName("pol") & ">" & mTName & "</td>")
                     End If
@@ -371,7 +371,7 @@ Module RR_Weekly
                     mFile = ""
                     If sLink = True Then mFile = fGetTeamFile(i, True)
                     If mFile <> "" Then
-                        glWebSR.Write("<td " & fClassName("hotc1") & "><a href=" & Chr(34) & mFile & Chr(34) & ">" & Trim(fGetNameT(i)) & "</td>")
+                        glWebSR.Write("<td " & fClassName("hotc1") & "><a href=" & Chr(34) & mFile & Chr(34) & ">" & Trim(fGetNameT(i)) & "</a></td>")
                     Else
                         glWebSR.Write("<td " & fClassName("hotc1") & ">" & Trim(fGetNameT(i)) & "</td>")
 
@@ -442,9 +442,10 @@ Module RR_Weekly
             Do Until mS.EndOfStream
                 h = mS.ReadLine
                 ' Each line holds month, day, a third field, then the text. The text is field 3
-                ' only, so a comma inside it cuts it there, and a line with fewer than four fields
-                ' throws.
+                ' only, so a comma inside it cuts it there. A line with fewer than four fields is
+                ' skipped.
                 mStrArray = Split(h, ",")
+                If UBound(mStrArray) < 3 Then Continue Do
 
                 sMonth = Val(mStrArray(0))
                 sDay = Val(mStrArray(1))
@@ -525,7 +526,6 @@ Module RR_Weekly
             End If
         Next
         If mBestPlayNo = 0 Then
-            Div_Footer()
             Exit Sub
         End If
 
@@ -704,9 +704,9 @@ Module RR_Weekly
                             mGame = mSched(glBattersDB(i).Team, 2)
                             If mGame > 1 Then
 
-                                If glBattersDB(i).Profile.INJ(mGame, 0) <> glBattersDB(i).Profile.INJ(mGame, 0) Then
-                                    mGame2 = mGame2 + 1
-                                    ReDim Preserve mTrans2(8, mNoTrans)
+                                If glBattersDB(i).Profile.INJ(mGame, 0) <> glBattersDB(i).Profile.INJ(mGame - 1, 0) Then
+                                    mNoTrans = mNoTrans + 1
+                                    ReDim Preserve mTrans(8, mNoTrans)
                                     mTrans(1, mNoTrans) = glBattersDB(i).Team
                                     mTrans(2, mNoTrans) = glBattersDB(i).UID
                                     mTrans(3, mNoTrans) = glBattersDB(i).Profile.INJ(mGame, 0)
@@ -1202,7 +1202,7 @@ Module RR_Weekly
                     If mER > 0 Then
                         mT = mT & " There is then a throwing error by " & mFielder2
 
-                        If mHR > 0 Then
+                        If mER > 0 Then
                             mT = mT & " allowing " & Format(mER, "") & " run" & fGetS1(mER)
                             If mLastPlay = True Then mT = mT & " and losing the game"
                         End If
@@ -1283,7 +1283,7 @@ Module RR_Weekly
         Dim mF2 As String
         Dim bn As Integer
         Dim mU As Integer
-        Dim GB As Integer
+        Dim GB As Single
 
         Dim mHTMLD As String
 
@@ -1410,7 +1410,6 @@ Module RR_Weekly
 
         GetGow(mG, mFR)
         If mG = 0 Then
-            Div_Footer()
             Exit Sub
         End If
         For m = 0 To 1
