@@ -37,6 +37,7 @@ Module Reports_Bracket
 
         ' The first game from index 1 that is not archived, cancelled or in progress names the
         ' candidate editable round.
+        iCanEditRound = 0
         For i = 1 To glScheduleDB.Count - 1
             With glScheduleDB(i)
                 If .Archived = False And .Cancelled = False And .inProgress = False Then
