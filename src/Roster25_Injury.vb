@@ -30,8 +30,10 @@ Module Roster25_Injury
                 If .Team = tID Then
                     If .Profile.INJ(1, 0) < 1 Then
                         ' Inside this test the assigned expression is always True. Players not
-                        ' marked for game 1 are made active, and no ODR flag is ever cleared here.
+                        ' marked for game 1 are made active, and players marked for it are cleared.
                         glBattersDB(i).ODR = CBool((.Profile.INJ(1, 0) < 1))
+                    Else
+                        glBattersDB(i).ODR = False
                     End If
                 End If
             End With
@@ -41,6 +43,8 @@ Module Roster25_Injury
                 If .Team = tID Then
                     If .Profile.INJ(1, 0) < 1 Then
                         glPitchersDB(i).ODR = CBool((.Profile.INJ(1, 0) < 1))
+                    Else
+                        glPitchersDB(i).ODR = False
                     End If
                 End If
             End With
@@ -222,7 +226,7 @@ Module Roster25_Injury
             'Check that this injury will not cause problems with the availability of any non emergencypitcher in the lineup
             Dim elig As Integer = -1
             For kt = 1 To 9
-                If glBattersDB(p).Fielding(kt).Def > 0 Then
+                If glBattersDB(GetPitcherBatID(p, t1)).Fielding(kt).Def > 0 Then
                     elig = fPitcher25OK(Game + count, t1)
                     If elig = 0 Then
                         l = 0
