@@ -459,6 +459,7 @@ Module Roster25_ODR
             If POsBest(J, 0) = 0 Then
 
                 BestF = -999
+                BestFp = 0
                 For i = 1 To RCount
                     With glBattersDB(PCount(i))
                         If Trim(.sName) = "Crisp" And J = 8 Then J = J
@@ -568,7 +569,7 @@ Module Roster25_ODR
                         Do
 
                             sFbest = glBattersDB(TBestFp(J)).Profile.ScaleFG(PosCount)
-                            StatID = GetStatIDFT(glBattersDB(TBestFp(J)).UID, iT, J)
+                            StatID = GetStatIDFT(glBattersDB(TBestFp(J)).UID, iT, PosCount)
                             If StatID > 0 Then
                                 If PosCount = 10 Then
 
@@ -687,7 +688,7 @@ Module Roster25_ODR
                                             End If
 
                                         End If
-                                        If glBattersDB(TBestFp(PosBestP)).TradeG > 0 Then sFbest = sFbest * ((glTeamGamesDB(iT).Games(0) / glBattersDB(TBestFp(PosBestP)).TradeG))
+                                        If .TradeG > 0 Then sFbest = sFbest * ((glTeamGamesDB(iT).Games(0) / .TradeG))
                                     End If
                                     If sFbest > BestRv Then
                                         BestRv = sFbest
