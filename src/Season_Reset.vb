@@ -224,7 +224,11 @@ Module Season_Reset
                     ' This scales the player's Real_T(18) from his own games to his team's
                     ' schedule length. For example, 500 over 150 games on a 162-game team gives
                     ' 500 / 150 * 162 = 540.
-                    glBattersDB(i).ADJ_AB = glBattersDB(i).Stats.Real_T(18) / sGames * sTGames
+                    If sGames > 0 Then
+                        glBattersDB(i).ADJ_AB = glBattersDB(i).Stats.Real_T(18) / sGames * sTGames
+                    Else
+                        glBattersDB(i).ADJ_AB = glBattersDB(i).Stats.Real_T(18)
+                    End If
                 End If
             Next
             For i = 1 To glPitchersDB.Count - 1
@@ -233,8 +237,13 @@ Module Season_Reset
                     Dim sGames As Integer = glPitchersDB(i).Games
                     ' Real_T(4) and Real_T(8) are scaled the same way as batters. For example, 30
                     ' over 150 games on a 162-game schedule gives 32.4.
-                    glPitchersDB(i).ADJ_GS = glPitchersDB(i).Stats.Real_T(4) / sGames * sTGames
-                    glPitchersDB(i).ADJ_IP = glPitchersDB(i).Stats.Real_T(8) / sGames * sTGames
+                    If sGames > 0 Then
+                        glPitchersDB(i).ADJ_GS = glPitchersDB(i).Stats.Real_T(4) / sGames * sTGames
+                        glPitchersDB(i).ADJ_IP = glPitchersDB(i).Stats.Real_T(8) / sGames * sTGames
+                    Else
+                        glPitchersDB(i).ADJ_GS = glPitchersDB(i).Stats.Real_T(4)
+                        glPitchersDB(i).ADJ_IP = glPitchersDB(i).Stats.Real_T(8)
+                    End If
                 End If
             Next
 
@@ -452,7 +461,7 @@ Module Season_Reset
                                 ' also becomes the player's ScaleFG(0) total.
                                 .Profile.ScaleFG(Val(sParse(1))) = Math.Round(.Stats.LineupG(0, 0) * 0.8, 0)
                                 .Profile.ScaleFG(0) = .Profile.ScaleFG(Val(sParse(1)))
-                                aTeamPos(.Team, Val(sParse(1))) = .Profile.ScaleFG(0) 'added for best of
+                                aTeamPos(.Team, Val(sParse(1))) += .Profile.ScaleFG(0) 'added for best of
                             End If
                             Exit For
                         End If
@@ -488,7 +497,7 @@ Module Season_Reset
                                     If eGames + .Profile.ScaleFG(0) > .Stats.LineupG(0, 0) Then eGames = .Stats.LineupG(0, 0) - .Profile.ScaleFG(0)
                                     .Profile.ScaleFG(Val(sParse(2))) = eGames
                                     .Profile.ScaleFG(0) += eGames
-                                    aTeamPos(.Team, Val(sParse(2))) += .Profile.ScaleFG(0) 'added for best of
+                                    aTeamPos(.Team, Val(sParse(2))) += eGames 'added for best of
                                 Else
                                     ' The first digit is the first position. For example, "37"
                                     ' gives positions 3 and 7.
@@ -497,7 +506,7 @@ Module Season_Reset
                                     If eGames + .Profile.ScaleFG(0) > .Stats.LineupG(0, 0) Then eGames = .Stats.LineupG(0, 0) - .Profile.ScaleFG(0)
                                     .Profile.ScaleFG(field1) = eGames
                                     .Profile.ScaleFG(0) += eGames
-                                    aTeamPos(.Team, field1) += .Profile.ScaleFG(0) 'added for best of
+                                    aTeamPos(.Team, field1) += eGames 'added for best of
 
                                     Dim field2 As Integer = Val(Microsoft.VisualBasic.Right(sParse(2), 1))
                                     ' A trailing 0 stands for position 10, so "30" gives positions
@@ -507,7 +516,7 @@ Module Season_Reset
                                     If eGames + .Profile.ScaleFG(0) > .Stats.LineupG(0, 0) Then eGames = .Stats.LineupG(0, 0) - .Profile.ScaleFG(0)
                                     .Profile.ScaleFG(field2) = eGames
                                     .Profile.ScaleFG(0) += eGames
-                                    aTeamPos(.Team, field2) += .Profile.ScaleFG(0) 'added for best of
+                                    aTeamPos(.Team, field2) += eGames 'added for best of
                                 End If
                             End If
                             Exit For
@@ -544,6 +553,7 @@ Module Season_Reset
                                         If FreePos > mGames Then FreePos = mGames
                                         .Profile.ScaleFG(x) += FreePos
                                         .Profile.ScaleFG(0) += FreePos
+                                        mGames -= FreePos
                                         Debug.Print(glTeamsDB(i).Name & " POS " & x & " " & .sName & " + " & FreePos & " to " & .Profile.ScaleFG(x))
                                     End If
                                 End If
