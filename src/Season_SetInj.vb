@@ -459,7 +459,7 @@ Module Season_SetInj
             If glBattersDB(z).Team > 0 Then
                 zString = Trim(CStr(glTeamsDB(glBattersDB(z).Team).Name))
 
-                If InStr(mTeamString, "*" & zString) Then
+                If InStr(mTeamString & "*", "*" & zString & "*") Then
                     If glBattersDB(z).UIDS = "alexado01" Then
                         z = z
                     End If
@@ -493,7 +493,7 @@ Module Season_SetInj
             If glPitchersDB(z).Team > 0 Then
                 zString = Trim(CStr(glTeamsDB(glPitchersDB(z).Team).Name))
 
-                If InStr(mTeamString, "*" & zString) Then
+                If InStr(mTeamString & "*", "*" & zString & "*") Then
 
                     If glPitchersDB(z).Active = 1 Then
                         glPitchersDB(z).Profile.INJ(mTeamG(glPitchersDB(z).Team), 0) = 0
