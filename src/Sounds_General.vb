@@ -266,9 +266,7 @@ Module Sounds_General
                                 PlayChartBookSound(C)
                             End If
                         End If
-                    End If
-
-                    If .Chart_Crowd = 0 Then
+                    Else
                         .SoundSequence = Microsoft.VisualBasic.Right$(.SoundSequence, Len(.SoundSequence) - 3)
 
                         If C > 99 Then
@@ -292,6 +290,13 @@ Module Sounds_General
                             If .SoundSequence = "" Then
                                 gltmr_Sound.Stop()
                             End If
+                        End If
+                    Else
+                        .SoundSequence = Microsoft.VisualBasic.Right$(.SoundSequence, Len(.SoundSequence) - 3)
+
+                        If C > 99 Then
+                        Else
+                            PlayChartBookSound(C)
                         End If
                     End If
 
