@@ -48,6 +48,7 @@ Module Team_Card_Stats
         sFileStr = New System.IO.FileStream(glUserPath & "Team_Card_Stats\" & glYear & "_List.txt", IO.FileMode.Open)
         sTextStream = New System.IO.StreamReader(sFileStr)
         Dim splits() As String
+        Try
         Do Until sTextStream.EndOfStream
             s = sTextStream.ReadLine
             splits = Split(s, ",")
@@ -57,8 +58,10 @@ Module Team_Card_Stats
                 End If
             Next
         Loop
-        sTextStream.Close()
-        sFileStr.Close()
+        Finally
+            sTextStream.Close()
+            sFileStr.Close()
+        End Try
 
         Dim sFSTrades As System.IO.FileStream
         Dim sWTrades As System.IO.StreamWriter
