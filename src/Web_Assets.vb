@@ -242,7 +242,7 @@ Module Web_Assets
     Public Function fGetTeamFile(ByVal sT As Integer, Optional sNoDot As Boolean = False) As String
 
         Dim sTeamNo As String
-        If glTeamsDB(glData.Team).Year = 3000 Then
+        If glTeamsDB(sT).Year = 3000 Then
             sTeamNo = "AF_"
         Else
             sTeamNo = Format(glTeamsDB(sT).Year, "") & "_"
