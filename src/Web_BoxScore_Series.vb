@@ -27,6 +27,7 @@ Module Web_BoxScore_Series
         sFileN = sFileD & fGetHTMLBoxScoreName_S() & ".html"
         OpenWebFile(mWebFS, sFileN)
         mWebSR = New System.IO.StreamWriter(mWebFS)
+        Try
 
         'For all reports 
         LoadBoxTxt(mWebSR)
@@ -120,11 +121,13 @@ Module Web_BoxScore_Series
 
         Web_Close_PBP(mWebSR)
 
+        Finally
         ' The writer is closed first so its buffered text is flushed to the file.
         mWebSR.Close()
         mWebFS.Close()
         mWebSR = Nothing
         mWebFS = Nothing
+        End Try
     End Sub
 
     ''' <summary>
