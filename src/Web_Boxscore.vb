@@ -20,6 +20,7 @@ Module Web_Boxscore
         sF = sFileD & sWebF_O & ".html"
         OpenWebFile(mWebFS, sF)
         mWebSR = New StreamWriter(mWebFS)
+        Try
         ' The template text is copied first, so it sits ahead of every div written after it.
         LoadBoxTxt(mWebSR)
         Team_Name = ""
@@ -98,10 +99,12 @@ Module Web_Boxscore
         ' Box_Detail, Box_Pitchers and Web_Box_Subs all write through mWebSR, so they must run
         ' before the writer is closed here.
         Web_Close_PBP(mWebSR)
+        Finally
         Call mWebSR.Close()
         Call mWebFS.Close()
         mWebSR = Nothing
         mWebFS = Nothing
+        End Try
         ' The linked pages are built only after this page's file is closed, and they receive the
         ' same folders and base name.
         Call WebBoxscore_PBP(sFileD, sAssetD, sWebF_O)
@@ -165,6 +168,7 @@ Module Web_Boxscore
                 NewP = CInt(Val(Mid(tS, 5, 2)))
                 vPID = CInt(Val(Mid(tS, 7, 2)))
                 POrd = CInt(Val(Mid(tS, 9, 2)))
+                sText = ""
 
                 Select Case VT
                     Case 1
@@ -176,8 +180,7 @@ Module Web_Boxscore
                         sText = sText & " ran for "
                         sText = sText & fGetSubbed(NewP, sT)
                     Case 3
-                        If vPID > 0 Then sText = Trim(glPitchersDB(glGA(glData.RTSGame).Team(sT).PitchRosterID(vPID)).sName)
-                        sText = sText & " pitching"
+                        If vPID > 0 Then sText = Trim(glPitchersDB(glGA(glData.RTSGame).Team(sT).PitchRosterID(vPID)).sName) & " pitching"
                     Case 4
                         sText = Trim(glBattersDB(glGA(glData.RTSGame).Team(sT).BatRosterID(NewP)).sName)
                         sText = sText & " inserted at " & fGetFPosLong(POrd)
@@ -191,9 +194,8 @@ Module Web_Boxscore
                         sText = sText & " batting in DH spot"
 
                 End Select
-                ' Every record, whatever its type, ends with the inning as an ordinal.
-                sText = sText & " in the " & fGetTH(Pos)
-                mWebSR.Write("<p " & fClassName("title1") & ">" & sText & "</p>")
+                ' A record naming no player writes nothing; the rest end with the inning as an ordinal.
+                If sText <> "" Then mWebSR.Write("<p " & fClassName("title1") & ">" & sText & " in the " & fGetTH(Pos) & "</p>")
             Next
         Next PBP
         Div_Footer_Box(mWebSR)
