@@ -229,7 +229,7 @@ Module Web_Leaderboard
 
 
                             If Pos <> "" Then
-                                glWebSR.Write("<td " & fClassName("highl10") & "><a href=" & vbCr & Pos & vbCr & ">" & fGetPN(tID) & "</td>")
+                                glWebSR.Write("<td " & fClassName("highl10") & "><a href=" & vbCr & Pos & vbCr & ">" & fGetPN(tID) & "</a></td>")
                             Else
                                 glWebSR.Write("<td " & fClassName("highl10") & ">" & fGetPN(tID) & "</td>")
                             End If
