@@ -98,6 +98,7 @@ Module Web_Player
 		' mWebSR is module-level. Web_Bio, Web_Highlights_P, Web_StatsB and Web_StatsP all write
 		' to it, so they must only run between here and the Close below.
 		mWebSR = New StreamWriter(mWebFS)
+		Try
 
 		Web_Boxscore.LoadBoxTxt(mWebSR)
 
@@ -186,12 +187,14 @@ Module Web_Player
 
 		Web_Boxscore_PBP.Web_Close_PBP(mWebSR)
 
+		Finally
 		' The page is closed and both streams are cleared before the game-log page named by sWL is
 		' built.
 		mWebSR.Close()
 		mWebFS.Close()
 		mWebSR = Nothing
 		mWebFS = Nothing
+		End Try
 
 		Web_PlayerLog.WebPlayerLog(sWhich)
 
@@ -452,7 +455,7 @@ Module Web_Player
 		Dim VData As Single
 		Dim b As Integer
 		Dim bDo As Boolean
-		Dim tWhich(5) As Integer
+		Dim tWhich(6) As Integer
 		mWebSR.WriteLine("&nbsp;")
 
 		mWebSR.WriteLine("<p " & Web_Assets.fClassName("header_player") & ">BATTING</p>")
@@ -685,7 +688,7 @@ Module Web_Player
 		Dim b As Integer
 		Dim VPData As Single
 
-		Dim tWhich(5) As Integer
+		Dim tWhich(6) As Integer
 		' Pitching rows come from TeamPT and TeamPS, while the fielding tables below still use
 		' TeamFT and TeamFS.
 		For a = 0 To 5
