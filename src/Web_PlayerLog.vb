@@ -514,7 +514,7 @@ Module Web_PlayerLog
 
                 POS2 = "1011121314151617181920"
                 ' Eleven two digit indexes, one per label. The index 11 column is IP and the index
-                ' 19 column is ERA, the tenth label.
+                ' 22 column is ERA, the tenth label.
                 POS2 = "4611121314161815192221"
                 Dim i1 As Integer
 
@@ -528,11 +528,11 @@ Module Web_PlayerLog
                             glWebSR.Write("<td " & fClassName("highr3") & ">" & Format$(.Data(i1)) & "</td>")
                         End If
                     ElseIf i1 = 11 Then
-                        ' Int drops the remainder, so the decimal always shows 0. For example, 20
-                        ' gives "6.0".
-                        lData = Format$(Int(.Data(i1) / 3), "##0.0")
+                        ' The remaining outs show after the decimal point. For example, 20
+                        ' gives "6.2".
+                        lData = Format$(Int(.Data(i1) / 3) + (.Data(i1) Mod 3) / 10, "##0.0")
                         glWebSR.Write("<td " & fClassName("highr3") & ">" & lData & "</td>")
-                    ElseIf i1 = 19 Then
+                    ElseIf i1 = 22 Then
                         glWebSR.Write("<td " & fClassName("highr3") & ">" & Format$(.Data(i1), "#0.00") & "</td>")
                     Else
                         glWebSR.Write("<td " & fClassName("highr3") & ">" & Format$(.Data(i1)) & "</td>")
