@@ -259,6 +259,8 @@ Module Web_Standings
                         glWebSR.Write("<td " & fClassName("hotr-4") & ">" & "W" & Format(S_T_data.Streak) & "</td>")
                     ElseIf S_T_data.Streak < 0 Then
                         glWebSR.Write("<td " & fClassName("hotr-4") & ">" & "L" & Format(-S_T_data.Streak) & "</td>")
+                    Else
+                        glWebSR.Write("<td " & fClassName("hotr-4") & ">" & "-" & "</td>")
                     End If
 
                     glWebSR.Write("<td " & fClassName("hotr-4") & ">" & Format(S_T_data.HW) & "-" & Format(S_T_data.HL) & "</td>")
@@ -351,9 +353,9 @@ Module Web_Standings
                         If ew_HL(0) > S_T_data.W + S_T_data.L + S_T_data.T Then ew_HL(0) = S_T_data.W + S_T_data.L + S_T_data.T
                         ew_HL(1) = S_T_data.W + S_T_data.L + S_T_data.T - ew_HL(0)
 
-                        glWebSR.Write("<td " & fClassName("hotr-4") & ">" & Format(ew_HL(0)) & "-" & Format(ew_HL(1)) & "</td>")
-
                     End If
+
+                    glWebSR.Write("<td " & fClassName("hotr-4") & ">" & Format(ew_HL(0)) & "-" & Format(ew_HL(1)) & "</td>")
 
                     glWebSR.Write("</tr>")
                 End If
