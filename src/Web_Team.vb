@@ -46,7 +46,7 @@ Module Web_Team
             Next
             Display_RR.WebUpdate("Creating Team " & Format(sT) & " of " & Format(glTeamsDB.Count - 1) & " - Pitchers")
             For pt = 1 To glPTStatsP.Count - 1
-                If glPTStatsP(pt).Data(2, 0, 0) = glData.Team Then
+                If glPTStatsP(pt).Data(2, 0, 0) = sT Then
                     glData.PID = glPTStatsP(pt).Data(1, 0, 0)
                     glData.Team = sT
                     GetPitcherSplits()
@@ -462,7 +462,7 @@ Module Web_Team
                     End If
                     'add team 2
                     If glTeamsDB(glData.PlayoffGames(pg, 3)).Year = 3000 Then
-                        Text = Text & Trim("AF ") & Trim(glTeamsDB(glData.PlayoffGames(pg, 3)).sName)
+                        Text = Text & "AF " & Trim(glTeamsDB(glData.PlayoffGames(pg, 3)).sName)
                     Else
                         ' Other years show only their last two digits, e.g. 1927 becomes "27".
                         Text = Text & Trim(Right(Format(glTeamsDB(glData.PlayoffGames(pg, 3)).Year), 2)) & " " & Trim(glTeamsDB(glData.PlayoffGames(pg, 3)).sName)
