@@ -415,7 +415,7 @@
             m_FieldOpacity = Value
         End Set
     End Property
-    Private m_ReplayFonts As Boolean
+    Private m_ReplayFonts As Single
     Public Property ReplayFonts() As Single
         Get
             Return m_ReplayFonts
@@ -425,7 +425,7 @@
         End Set
     End Property
 
-    Private m_PosNumber As Boolean
+    Private m_PosNumber As Single
     Public Property PosNumber() As Single
         Get
             Return m_PosNumber
