@@ -114,11 +114,11 @@ Partial Module file_LoadSaveSeason
                                 If .Profile.INJ(CInt(glTeamGamesDB(colS(iL).Team(i)).Games(0) - 1), 0) = 2 Then
                                     .Profile.INJ(CInt(glTeamGamesDB(colS(iL).Team(i)).Games(0)), 0) = .Profile.INJ(CInt(glTeamGamesDB(colS(iL).Team(i)).Games(0) - 1), 0)
                                 End If
-                            End If
 
-                            If glTeamGamesDB(colS(iL).Team(i)).Games(0) = glStandingsDB(colS(iL).Team(i)).W + glStandingsDB(colS(iL).Team(i)).l + 1 Then
-                                If .Profile.INJ(CInt(glTeamGamesDB(colS(iL).Team(i)).Games(0) - 1), 0) = 3 Then
-                                    .Profile.INJ(CInt(glTeamGamesDB(colS(iL).Team(i)).Games(0)), 0) = .Profile.INJ(CInt(glTeamGamesDB(colS(iL).Team(i)).Games(0) - 1), 0)
+                                If glTeamGamesDB(colS(iL).Team(i)).Games(0) = glStandingsDB(colS(iL).Team(i)).W + glStandingsDB(colS(iL).Team(i)).l + 1 Then
+                                    If .Profile.INJ(CInt(glTeamGamesDB(colS(iL).Team(i)).Games(0) - 1), 0) = 3 Then
+                                        .Profile.INJ(CInt(glTeamGamesDB(colS(iL).Team(i)).Games(0)), 0) = .Profile.INJ(CInt(glTeamGamesDB(colS(iL).Team(i)).Games(0) - 1), 0)
+                                    End If
                                 End If
                             End If
                         End With
@@ -134,6 +134,7 @@ Partial Module file_LoadSaveSeason
         Dim file As FileStream = New FileStream(glUserPath & "Raft_Pitchers.txt", FileMode.Create)
         Dim objStreamWriter As StreamWriter
         objStreamWriter = New StreamWriter(file)
+        Try
         objStreamWriter.WriteLine("cName,sName,RealHits,ReplayBF,AdjReplay,BatAvg")
         For i = 1 To glPitchersDB.Count - 1
             With glPitchersDB(i)
@@ -144,7 +145,7 @@ Partial Module file_LoadSaveSeason
                     Dim iRealBF = CInt(.Stats.Real_T(18))
                     Dim iReplayHits = CInt(glPStatsP(PitchID).Data(12, 0, 0))
                     Dim ibf = CInt(glPStatsP(PitchID).Data(21, 0, 0))
-                    Dim fLine As Single = CSng(iReplayHits / ibf)
+                    Dim fLine As Single = If(ibf > 0, CSng(iReplayHits / ibf), 0)
                     ' Real batters faced are scaled by the replay hit rate. For example, 50 replay
                     ' hits over 200 batters faced is 0.25, and 600 real batters faced then gives
                     ' 150.
@@ -156,8 +157,10 @@ Partial Module file_LoadSaveSeason
             End With
         Next
 
-        objStreamWriter.Close()
-        file.Close()
+        Finally
+            objStreamWriter.Close()
+            file.Close()
+        End Try
     End Sub
 
     Public Sub SetCrossPlayers()
