@@ -62,7 +62,7 @@ Partial Module file_LoadSaveSeason
             ' Per nine of Real_P(8) / 3, e.g. 60 with 540 thirds gives 60 / 180 * 9 = 3.0.
             If .Real_P(8) > 0 Then .Real_P(28) = .Real_P(13) / (.Real_P(8) / 3) * 9
             If .Real_P(12) > 0 Then .Real_P(27) = .Real_P(13) / .Real_P(12)
-            If .Real_P(8) > 0 Then .Real_P(26) = (.Real_P(12) + .Real_P(9)) / (.Real_P(8) / 3)
+            If .Real_P(8) > 0 Then .Real_P(25) = (.Real_P(12) + .Real_P(9)) / (.Real_P(8) / 3)
             If .Real_P(8) > 0 Then .Real_P(24) = 9 * .Real_P(10) / (.Real_P(8) / 3)
         End With
 
@@ -89,7 +89,7 @@ Partial Module file_LoadSaveSeason
                 .Real_F(15, r) = .Real_F(3, r) + .Real_F(4, r) + .Real_F(5, r)
                 ' Example: 90 + 8 over 100 gives 0.98.
                 If .Real_F(15, r) > 0 Then .Real_F(8, r) = (.Real_F(3, r) + .Real_F(4, r)) / .Real_F(15, r)
-                If .Real_F(1, r) > 0 Then .Real_F(1, 9) = (.Real_F(3, r) + .Real_F(4, r)) / .Real_F(1, r)
+                If .Real_F(1, r) > 0 Then .Real_F(9, r) = (.Real_F(3, r) + .Real_F(4, r)) / .Real_F(1, r)
                 ' Per nine of column 2, e.g. 98 against 900 gives 0.98.
                 If .Real_F(2, r) > 0 Then .Real_F(10, r) = (.Real_F(3, r) + .Real_F(4, r)) / .Real_F(2, r) * 9
                 If .Real_F(1, r) > 0 Then .Real_F(16, r) = .Real_F(15, r) / .Real_F(1, r)
@@ -117,7 +117,7 @@ Partial Module file_LoadSaveSeason
                 If .Real_P(3) > 0 Then .Real_P(29) = .Real_P(8) / 3 / .Real_P(3)
                 If .Real_P(8) > 0 Then .Real_P(28) = .Real_P(13) / (.Real_P(8) / 3) * 9
                 If .Real_P(12) > 0 Then .Real_P(27) = .Real_P(13) / .Real_P(12)
-                If .Real_P(8) > 0 Then .Real_P(26) = (.Real_P(12) + .Real_P(9)) / (.Real_P(8) / 3)
+                If .Real_P(8) > 0 Then .Real_P(25) = (.Real_P(12) + .Real_P(9)) / (.Real_P(8) / 3)
                 If .Real_P(8) > 0 Then .Real_P(24) = 9 * .Real_P(10) / (.Real_P(8) / 3)
             End With
 
@@ -140,7 +140,7 @@ Partial Module file_LoadSaveSeason
                 For r = 0 To 9
                     .Real_F(15, r) = .Real_F(3, r) + .Real_F(4, r) + .Real_F(5, r)
                     If .Real_F(15, r) > 0 Then .Real_F(8, r) = (.Real_F(3, r) + .Real_F(4, r)) / .Real_F(15, r)
-                    If .Real_F(1, r) > 0 Then .Real_F(1, 9) = (.Real_F(3, r) + .Real_F(4, r)) / .Real_F(1, r)
+                    If .Real_F(1, r) > 0 Then .Real_F(9, r) = (.Real_F(3, r) + .Real_F(4, r)) / .Real_F(1, r)
                     If .Real_F(2, r) > 0 Then .Real_F(10, r) = (.Real_F(3, r) + .Real_F(4, r)) / .Real_F(2, r) * 9
                     If .Real_F(1, r) > 0 Then .Real_F(16, r) = .Real_F(15, r) / .Real_F(1, r)
                 Next
@@ -174,7 +174,7 @@ Partial Module file_LoadSaveSeason
                     If .Real_P(3) > 0 Then .Real_P(29) = .Real_P(8) / 3 / .Real_P(3)
                     If .Real_P(8) > 0 Then .Real_P(28) = .Real_P(13) / (.Real_P(8) / 3) * 9
                     If .Real_P(12) > 0 Then .Real_P(27) = .Real_P(13) / .Real_P(12)
-                    If .Real_P(8) > 0 Then .Real_P(26) = (.Real_P(12) + .Real_P(9)) / (.Real_P(8) / 3)
+                    If .Real_P(8) > 0 Then .Real_P(25) = (.Real_P(12) + .Real_P(9)) / (.Real_P(8) / 3)
                     If .Real_P(8) > 0 Then .Real_P(24) = 9 * .Real_P(10) / (.Real_P(8) / 3)
                 End With
             End If
@@ -349,8 +349,8 @@ Partial Module file_LoadSaveSeason
         Dim sOut As String
         Dim objWriter As StreamWriter
         sOut = glUserPath & "data\Closers1986.txt"
-        ' FileMode.Open needs the file to exist already; it is not created here.
-        Dim objFS As FileStream = New FileStream(sOut, FileMode.Open, FileAccess.Write)
+        ' FileMode.Truncate needs the file to exist already; it is not created here.
+        Dim objFS As FileStream = New FileStream(sOut, FileMode.Truncate, FileAccess.Write)
         objWriter = New StreamWriter(objFS)
         For p = 1 To glPitchersDB.Count - 1
             With glPitchersDB(p)
