@@ -161,7 +161,7 @@ Partial Module file_LoadSaveSeason
             If IF2 > 0 Then
                 BFCalc.Real_S(30) = ((HR * 13) + ((BB + K - HBP) * 3) - (IBB * 2)) / IF2 + lgFIP
                 BFCalc.Real_S(33) = BB / IF2 * 9
-                BFCalc.Real_S(34) = BFCalc.Real_T(9) / IF2 * 9
+                BFCalc.Real_S(34) = BFCalc.Real_S(9) / IF2 * 9
                 BFCalc.Real_S(35) = HR / IF2 * 9
             End If
             HR = CInt(BFCalc.Real_T(11))
@@ -478,9 +478,9 @@ Partial Module file_LoadSaveSeason
                 End While
                 Reader.Close() : File.Close()
             End If
-            ' Exit Sub ends the whole routine, not just this pass. The 1970 lineup file is never
-            ' read, and neither is any year that Years lists after 1970.
-            If Years(i) = 1970 Then Exit Sub
+            ' Continue For ends only this pass. The 1970 lineup file is never read, but later
+            ' years in Years still are.
+            If Years(i) = 1970 Then Continue For
             Path = glPath & "data\lineup\" & Years(i) & ".txt"
             If System.IO.File.Exists(Path) Then
                 File = New FileStream(Path, FileMode.Open, FileAccess.Read) : Reader = New StreamReader(File)
