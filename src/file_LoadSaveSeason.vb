@@ -245,7 +245,7 @@ Partial Module file_LoadSaveSeason
                 FixTrades()
                 glSeasonOptions.TradeFix = True
 
-                LSxml(glSeasonOptions, sDir & "SeasonOptions.xml", False)
+                LSxml(glSeasonOptions, glUserPath & "seasons\" & Trim(glYear) & "\" & "SeasonOptions.xml", False)
 
             End If
 
@@ -1350,7 +1350,7 @@ Partial Module file_LoadSaveSeason
 
                         glSeasonOptions.NewPitcher = True
 
-                        LSxml(glSeasonOptions, sDir & "SeasonOptions.xml", False)
+                        LSxml(glSeasonOptions, glUserPath & "seasons\" & Trim(glYear) & "\" & "SeasonOptions.xml", False)
 
                     End If
 
