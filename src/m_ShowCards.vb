@@ -388,7 +388,7 @@ Module m_ShowCards
                         AddTB(gPos, Format(mBatt.Stats.RealF_S(1, i), ""), kFS - 1, i - 3, 1, clBlack, "CI", 1, 1, 4)
                     End If
                     AddTB(gPos, kT, kFS, i - 3, 2, clBlack, "BC", 1, 1, 4)
-                    AddTB(gPos, Format(mBatt.Fielding(i).Def, ""), kFS, i - 3, 3, Colors.Black, "C", 1, 1, 4)
+                    AddTB(gPos, Format(mBatt.Fielding(i).Def, ""), kFS, i - 3, 3, clBlack, "C", 1, 1, 4)
                     AddTB(gPos, Format(mBatt.Fielding(i).FError, ""), kFS - 4, i - 3, 4, clBlack, "CT", 1, 1, 4)
                 End If
             Next i
