@@ -43,14 +43,17 @@ Partial Public Class w_Splash
         FILE_NAME = MyDocuments & "RBBUserDirectory.txt"
 
         step_Renamed = 5
-        ' If the file exists, its first line replaces the default user path. An empty file gives
-        ' Nothing from ReadLine.
+        ' If the file exists and has a first line, that line replaces the default user path. An
+        ' empty file gives Nothing from ReadLine.
         If System.IO.File.Exists(FILE_NAME) = True Then
 
             step_Renamed = 6
             Dim objFilereader As New System.IO.FileStream(FILE_NAME, System.IO.FileMode.Open)
             objIReader = New System.IO.StreamReader(objFilereader)
-            Library_AllProjects.glUserPath = objIReader.ReadLine
+            Dim firstLine As String = objIReader.ReadLine
+            If firstLine IsNot Nothing Then
+                Library_AllProjects.glUserPath = firstLine
+            End If
             objIReader.Close()
             objFilereader.Close()
 
