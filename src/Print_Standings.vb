@@ -251,12 +251,12 @@ Module Print_Standings
                                             End If
                                         Case 15
                                             If glSeasonOptions.ShowWC = False Then
-                                                tData$ = Format$(glTeamsDB(ValidList(zName)).W / (glTeamsDB(ValidList(zName)).W + glTeamsDB(ValidList(zName)).l), ".000")
+                                                tData$ = Format$(glTeamsDB(ValidList(zName)).W / Math.Max(1, glTeamsDB(ValidList(zName)).W + glTeamsDB(ValidList(zName)).l), ".000")
                                             Else
                                                 tData$ = Format$(glTeamsDB(ValidList(zName)).l, "")
                                             End If
                                         Case 16
-                                            tData$ = Format$(glTeamsDB(ValidList(zName)).W / (glTeamsDB(ValidList(zName)).W + glTeamsDB(ValidList(zName)).l), ".000")
+                                            tData$ = Format$(glTeamsDB(ValidList(zName)).W / Math.Max(1, glTeamsDB(ValidList(zName)).W + glTeamsDB(ValidList(zName)).l), ".000")
                                     End Select
                                 End With
                                 PrintTextR(e, tData$, PrintAreaLeft + Col2Width + (Length * (z + 1)), ((lRowHeight * lLineCount) + PrintAreaTop), False, False, False, Col1Width, lRowHeight)
