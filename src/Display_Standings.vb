@@ -597,9 +597,7 @@ Module Display_Standings
                                     End If
                                 Case 14 : If glSeasonOptions.RealStandings = True Then sText = Format(glTeamsDB(iTeams(x)).W)
                                 Case 15 : If glSeasonOptions.RealStandings = True Then sText = Format(glTeamsDB(iTeams(x)).l)
-                                ' W and l are Integers, but / yields a Double, so a 0-0 record
-                                ' gives NaN rather than an error.
-                                Case 16 : If glSeasonOptions.RealStandings = True Then sText = Format(glTeamsDB(iTeams(x)).W / (glTeamsDB(iTeams(x)).W + glTeamsDB(iTeams(x)).l), ".000")
+                                Case 16 : If glSeasonOptions.RealStandings = True Then sText = Format(glTeamsDB(iTeams(x)).W / Math.Max(1, glTeamsDB(iTeams(x)).W + glTeamsDB(iTeams(x)).l), ".000")
 
                             End Select
                         End With
