@@ -34,14 +34,15 @@ Module m_Startup_InitialLoad
                 Dim strFile As String = strPath & "RBBUserDirectory.txt"
                 Dim fs As FileStream, sr As StreamReader
                 iCount = 3
-                ' The first line of RBBUserDirectory.txt replaces the user folder, and master
-                ' files are copied there. Any error is swallowed, leaving glUserPath at whatever
-                ' it held when the error occurred. The folders made at step 5 go under this
-                ' redirected path.
+                ' The first line of RBBUserDirectory.txt, if it has one, replaces the user folder,
+                ' and master files are copied there. Any error is swallowed, leaving glUserPath at
+                ' whatever it held when the error occurred. The folders made at step 5 go under
+                ' this redirected path.
                 If File.Exists(strFile) Then
                     fs = New FileStream(strFile, FileMode.Open)
                     sr = New StreamReader(fs)
-                    Library_AllProjects.glUserPath = sr.ReadLine
+                    Dim sLine As String = sr.ReadLine
+                    If sLine IsNot Nothing Then Library_AllProjects.glUserPath = sLine
                     sr.Close() : fs.Close()
                     CreateUserDir.CopyMasterFilesMain()
                 End If
