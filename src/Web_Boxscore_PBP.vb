@@ -36,6 +36,7 @@ Module Web_Boxscore_PBP
 
         OpenWebFile(mWebFS, sDWebF)
         mWebSR = New System.IO.StreamWriter(mWebFS)
+        Try
 
         LoadBoxTxt(mWebSR)
 
@@ -132,11 +133,13 @@ Module Web_Boxscore_PBP
         Div_Footer_Box(mWebSR)
         Web_Close_PBP(mWebSR)
 
+        Finally
         ' The writer is closed before the stream so its buffered text is flushed into the file.
         mWebSR.Close()
         mWebFS.Close()
         mWebSR = Nothing
         mWebFS = Nothing
+        End Try
 
     End Sub
     Public Sub Web_Close_PBP(SR As System.IO.StreamWriter)
