@@ -930,7 +930,7 @@ Module Display_Stats_Calculate
                 If .Data(53) > 0 Then .Data(79) = .Data(58) / 3 / .Data(53)
                 If .Data(58) > 0 Then .Data(78) = .Data(63) / (.Data(58) / 3) * 9
                 If .Data(62) > 0 Then .Data(77) = .Data(63) / .Data(62)
-                If .Data(58) > 0 Then .Data(76) = (.Data(62) + .Data(59)) / (.Data(58) / 3)
+                If .Data(58) > 0 Then .Data(75) = (.Data(62) + .Data(59)) / (.Data(58) / 3)
                 If .Data(58) > 0 Then .Data(74) = 9 * .Data(60) / (.Data(58) / 3)
                 tot1 = 9 * .Data(62)
                 tot2 = .Data(58) / 3
