@@ -1041,13 +1041,13 @@ NextLine:
 
                     Case 6
                     Case 9
-                        ' Type 9 replaces the text gathered so far instead of appending to it.
-                        tPlayer = Trim(glBattersDB(glGA(glData.RTSGame).Team(t).BatRosterID(BID2)).sName)
+                        If tPlayer <> "" Then tPlayer = tPlayer & ", "
+                        tPlayer = tPlayer & Trim(glBattersDB(glGA(glData.RTSGame).Team(t).BatRosterID(BID2)).sName)
                         tPlayer = tPlayer & " batting in DH spot"
                 End Select
-                ' The gathered text is written after each record, not once per team.
-                If tPlayer <> "" Then Call glWebSR.WriteLine("           " & tPlayer)
             Next i
+            ' The gathered text is written once per team.
+            If tPlayer <> "" Then Call glWebSR.WriteLine("           " & tPlayer)
         Next t
 
     End Sub
