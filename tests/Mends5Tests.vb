@@ -1,7 +1,7 @@
 Imports PC_Replay_Baseball
 Imports Xunit
 
-' Encyclopedia team pitching totals (Enc_Create.4.vb), called as Create Encyclopedia calls them.
+' Encyclopedia team pitching totals (Enc_Create.TeamStats.vb), called as Create Encyclopedia calls them.
 Public Class EncyclopediaTotalsTests
     <Fact>
     Public Sub TeamWalksPerNineUseTheWalksSlot()
