@@ -1,4 +1,0 @@
-Partial Public Class w_Season
-    Inherits System.Windows.Window
-
-End Class
