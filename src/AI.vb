@@ -552,7 +552,7 @@ Module AI_PH_Selection
         x = CInt(glBattersDB(sBat).Profile.ScalePA)
         ' Scales to the games being played. Example: ScalePA 600 over 150 games gives 648 for 162.
         If iGamesToPlay > 0 Then x = CInt(Math.Round(x / glBattersDB(sBat).Games * iGamesToPlay, 0))
-        iPAexpected = CInt(x)
+        iPAexpected = x
 
         rGone = iGoneThrough / CSng(glTeamGamesDB(glGA(glData.RTSGame).Team(glGame(glData.RTSGame).Bat).id).Games(0))
 
