@@ -924,7 +924,7 @@ Module Archive_Game
         Next iPBP
         'Average Fan Rating
         If glGA(glData.RTSGame).PBP.Count - 1 > 0 Then
-            glScheduleDB(glGA(glData.RTSGame).id).FanRating = CInt(Math.Round(glScheduleDB(glGA(glData.RTSGame).id).FanRating / CInt((glGA(glData.RTSGame).PBP.Count - 1)) * 100, 0))
+            glScheduleDB(glGA(glData.RTSGame).id).FanRating = CInt(Math.Round(glScheduleDB(glGA(glData.RTSGame).id).FanRating / (glGA(glData.RTSGame).PBP.Count - 1) * 100, 0))
         End If
 
 
