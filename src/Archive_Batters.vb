@@ -156,8 +156,7 @@ Module Archive_Batters
     Public Function CalcTB(ByRef Stats As Def_Collections.c_Stats3_COL, Pitcher As Integer, Conf As Integer) As Single
         ' Example: 30 H with 6 2B, 1 3B and 4 HR gives 19 singles and 19 + 12 + 3 + 16 = 50 TB.
         Dim Singles As Integer = Stats.Data(6, Pitcher, Conf) - Stats.Data(7, Pitcher, Conf) - Stats.Data(8, Pitcher, Conf) - Stats.Data(9, Pitcher, Conf)
-        Dim TB As Single = Singles + Stats.Data(7, Pitcher, Conf) * 2 + Stats.Data(8, Pitcher, Conf) * 3 + Stats.Data(9, Pitcher, Conf) * 4
-        Return TB
+        Return Singles + Stats.Data(7, Pitcher, Conf) * 2 + Stats.Data(8, Pitcher, Conf) * 3 + Stats.Data(9, Pitcher, Conf) * 4
     End Function
     Public Function CalcSLG(ByRef Stats As Def_Collections.c_Stats3_COL, Pitcher As Integer, Conf As Integer) As Single
         Dim SLG As Single = 0
