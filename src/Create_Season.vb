@@ -809,8 +809,7 @@ Module Create_Season
         Dim di As New IO.DirectoryInfo(dir)
 
         mdiar1 = di.GetFiles("*.rst")
-        Dim MaxTeams As Integer = mdiar1.Count
-        Return MaxTeams
+        Return mdiar1.Count
 
     End Function
 
