@@ -397,7 +397,7 @@ Module AI_SubPitcher
 
         ' Setting 12 (cCloser) is what lets AddProfilePitcher accept the designated closer from
         ' the closer list.
-        mSituation = 12
+        mSituation = cCloser
         OutputSituation()
         FindProfilePitchers(cPull)
         Select Case mFound
