@@ -329,13 +329,13 @@ Module Display_Buttons
                     Case 81 : AddHandler B2.Click, AddressOf Display_SingleTeam.SingleTeamDraft
                     Case 82 : AddHandler B2.Click, AddressOf Display_SingleTeam.SingleTeamCancel
 
-                    Case 83 : AddHandler B2.Click, AddressOf Delete_Pool.Pool_Delete_OK
-                    Case 84 : AddHandler B2.Click, AddressOf Delete_Pool.Pool_Delete_Cancel
+                    Case PoolDeleteOK : AddHandler B2.Click, AddressOf Delete_Pool.Pool_Delete_OK
+                    Case PoolDeleteCancel : AddHandler B2.Click, AddressOf Delete_Pool.Pool_Delete_Cancel
                     Case 85 : AddHandler B2.Click, AddressOf Delete_Single_Team.DeleteST
                         ' Type 85 replaces the default margin with a wider one.
                         B1.Margin = New Thickness(GetThickness(5))
-                    Case 86 : AddHandler B2.Click, AddressOf Delete_Single_Team.ST_Delete_OK
-                    Case 87 : AddHandler B2.Click, AddressOf Delete_Single_Team.ST_Delete_Cancel
+                    Case STDeleteOK : AddHandler B2.Click, AddressOf Delete_Single_Team.ST_Delete_OK
+                    Case STDeleteCancel : AddHandler B2.Click, AddressOf Delete_Single_Team.ST_Delete_Cancel
 
                     Case 88 : AddHandler B2.Click, AddressOf Display_SubsNew.SubNewPosSel_Click
                         Try
