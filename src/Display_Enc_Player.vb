@@ -1744,8 +1744,8 @@ Module Display_Enc_Player
 
             'get all the years he won the award
             For i = 0 To .Awards.Count - 1
-                If sAwards(CInt(.Awards(iSort2(i)).Type)) <> "" Then sAwards(CInt(.Awards(iSort2(i)).Type)) = sAwards(CInt(.Awards(iSort2(i)).Type)) & ", "
-                sAwards(CInt(.Awards(iSort2(i)).Type)) = sAwards(CInt(.Awards(iSort2(i)).Type)) & CStr(.Awards(iSort2(i)).Year)
+                If sAwards(.Awards(iSort2(i)).Type) <> "" Then sAwards(.Awards(iSort2(i)).Type) = sAwards(.Awards(iSort2(i)).Type) & ", "
+                sAwards(.Awards(iSort2(i)).Type) = sAwards(.Awards(iSort2(i)).Type) & CStr(.Awards(iSort2(i)).Year)
 
             Next
             sText = ""
