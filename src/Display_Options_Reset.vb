@@ -1703,7 +1703,7 @@ Module Display_Options_Reset
 
         t(0) = y
 
-        y = (mSchedGames(2, 1) * CInt(mSchedTeams(2, 0) - 1))
+        y = (mSchedGames(2, 1) * (mSchedTeams(2, 0) - 1))
         y = y + (mSchedGames(5, 1) * mSchedTeams(1, 0))
         y = y + (mSchedGames(8, 1) * mSchedTeams(3, 0))
         y = y + (mSchedGames(9, 1) * mSchedTeams(4, 0))
@@ -1735,14 +1735,14 @@ Module Display_Options_Reset
         mSchedGames(9, 2) = mGames(16) 'ABA vs ADA
         mSchedGames(10, 2) = mGames(18) 'ACA vs ADA
 
-        y = (mSchedGames(1, 2) * CInt(mSchedTeams(5, 0) - 1))
+        y = (mSchedGames(1, 2) * (mSchedTeams(5, 0) - 1))
         y = y + (mSchedGames(5, 2) * mSchedTeams(6, 0))
         y = y + (mSchedGames(6, 2) * mSchedTeams(7, 0))
         y = y + (mSchedGames(7, 2) * mSchedTeams(8, 0))
 
         t(4) = y
 
-        y = (mSchedGames(2, 2) * CInt(mSchedTeams(6, 0) - 1))
+        y = (mSchedGames(2, 2) * (mSchedTeams(6, 0) - 1))
         y = y + (mSchedGames(5, 2) * mSchedTeams(5, 0))
         y = y + (mSchedGames(8, 2) * mSchedTeams(7, 0))
         y = y + (mSchedGames(9, 2) * mSchedTeams(8, 0))
