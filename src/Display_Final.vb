@@ -19,7 +19,7 @@ Module Display_Final
 			bdr.Height = glSeasonW.cnvField.ActualHeight * 0.9
 			bdr.VerticalAlignment = VerticalAlignment.Center
 			bdr.HorizontalAlignment = HorizontalAlignment.Center
-			bdr.BorderBrush = TryCast(Brushes.White, Brush)
+			bdr.BorderBrush = Brushes.White
 			bdr.BorderThickness = New Thickness(3)
 			bdr.CornerRadius = New CornerRadius(3)
 			bdr.Background = New SolidColorBrush(Colors.Black)
