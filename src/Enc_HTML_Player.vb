@@ -625,7 +625,7 @@ Module Enc_HTML_Player
                         If i > 1 Then If (glEncUID(glEncData.PlayerID).YearStatFNew(tIndex(i - 1))).YearID = iHRows Then iHRows = -1
 
 
-                        AddEncPlayerHTMLStatLineDetailF(glEncTeams(.TeamID).Name, CInt(iHRows), glSeasonW.g_EncPlayerDetail.RowDefinitions.Count - 1, glEncStatsPY_F(.StatID).ReplayStats, False, False, False)
+                        AddEncPlayerHTMLStatLineDetailF(glEncTeams(.TeamID).Name, iHRows, glSeasonW.g_EncPlayerDetail.RowDefinitions.Count - 1, glEncStatsPY_F(.StatID).ReplayStats, False, False, False)
                         Dim iYear As Boolean = False, iCurrentYear As Integer = CInt(.YearID)
 
                         ' A TOTAL row follows the last row of a season that had more than one
@@ -732,7 +732,7 @@ Module Enc_HTML_Player
                 If i > 1 Then If glEncUID(glEncData.PlayerID).YearStatBNew(tIndex(i - 1)).YearID = iHRows Then iHRows = -1
 
 
-                AddEncPlayerHTMLStatLineDetail(glEncTeams(CInt(.TeamID)).Name, CInt(iHRows), glSeasonW.g_EncPlayerDetail.RowDefinitions.Count - 1, glEncStatsPY_B(.StatID).ReplayStats, False, False)
+                AddEncPlayerHTMLStatLineDetail(glEncTeams(CInt(.TeamID)).Name, iHRows, glSeasonW.g_EncPlayerDetail.RowDefinitions.Count - 1, glEncStatsPY_B(.StatID).ReplayStats, False, False)
                 Dim iYear As Boolean = False, iCurrentYear As Integer = CInt(.YearID)
 
                 ' A TOTAL row follows the last row of a season with more than one team. For rows
@@ -856,7 +856,7 @@ Module Enc_HTML_Player
                 Dim iHRows As Integer = CInt(.YearID)
                 ' Repeated rows of the same season pass -1, so the year appears only once.
                 If i > 1 Then If glEncUID(glEncData.PlayerID).YearStatPNew(tIndex(i - 1)).YearID = iHRows Then iHRows = -1
-                AddEncPlayerHTMLStatLineDetailP(glEncTeams(.TeamID).Name, CInt(iHRows), glSeasonW.g_EncPlayerDetail.RowDefinitions.Count - 1, glEncStatsPY_P(.StatID).ReplayStats, False, False)
+                AddEncPlayerHTMLStatLineDetailP(glEncTeams(.TeamID).Name, iHRows, glSeasonW.g_EncPlayerDetail.RowDefinitions.Count - 1, glEncStatsPY_P(.StatID).ReplayStats, False, False)
                 Dim iYear As Boolean = False, iCurrentYear As Integer = CInt(.YearID)
 
                 ' A TOTAL row follows the last row of a season with more than one team. For rows
