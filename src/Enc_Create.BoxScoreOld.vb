@@ -63,7 +63,7 @@ Partial Module Enc_Create
                     Dim sStr As String = ""
 
                     ' The extra final pass reads BatStats(0), the team totals.
-                    If i = CDbl(Len(glGA(0).Team(t).BoxOrder) / 2) + 1 Then
+                    If i = Len(glGA(0).Team(t).BoxOrder) / 2 + 1 Then
                         iBatNo = 0
                     Else
                         iBatNo = CInt(Val(Mid$(glGA(0).Team(t).BoxOrder, 1 + (i - 1) * 2, 2)))
