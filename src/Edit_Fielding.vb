@@ -184,7 +184,7 @@ Module Edit_Fielding
                 If .Children(L).GetType().FullName = GetType(TextBlock).FullName Then
                     Dim ctlT As TextBlock
                     ctlT = CType(.Children(L), TextBlock)
-                    If DirectCast(ctlT.Tag, Object) = a Then
+                    If ctlT.Tag = a Then
                         ctlT.Text = Format(mTopLevel(D, 2, C), "")
                         Exit For
                     End If
