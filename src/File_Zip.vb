@@ -73,7 +73,7 @@ Module File_Zip
 		For iIndex = 1 To glScheduleDB.Count - 1
 			If glScheduleDB(iIndex).Team(0) = iT Or glScheduleDB(iIndex).Team(1) = iT Or iT = 0 Then
 				If Not glScheduleDB(iIndex).Archived Then
-					sTempDate = CStr(Format(glScheduleDB(iIndex).Month)) & "-" & CStr(Format(glScheduleDB(iIndex).Day))
+					sTempDate = Format(glScheduleDB(iIndex).Month) & "-" & Format(glScheduleDB(iIndex).Day)
 					Exit For
 				End If
 			End If
@@ -163,7 +163,7 @@ Module File_Zip
 		For iIndex = 1 To glScheduleDB.Count - 1
 			If glScheduleDB(iIndex).Team(0) = iT Or glScheduleDB(iIndex).Team(1) = iT Or iT = 0 Then
 				If Not glScheduleDB(iIndex).Archived Then
-					sTempDate = CStr(Format(glScheduleDB(iIndex).Month)) & "-" & CStr(Format(glScheduleDB(iIndex).Day))
+					sTempDate = Format(glScheduleDB(iIndex).Month) & "-" & Format(glScheduleDB(iIndex).Day)
 					If iT = 0 Then
 						glSeasonOptions.AdminFrom = CStr(glScheduleDB(iIndex).Month) & "-" & CStr(glScheduleDB(iIndex).Day)
 					Else
@@ -283,7 +283,7 @@ Module File_Zip
 						If iCount > 0 Then
 							glBattersDB(iStart).Profile.ScalePA = glBattersDB(iStart).Profile.ScalePA + CSng(glPTStatsB(iCP).Data(25, 0, 0) / (glBattersDB(iStart).Games * iCount))
 						Else
-							glBattersDB(iStart).Profile.ScalePA = glBattersDB(iStart).Profile.ScalePA + CSng(glPTStatsB(iCP).Data(25, 0, 0))
+							glBattersDB(iStart).Profile.ScalePA = glBattersDB(iStart).Profile.ScalePA + glPTStatsB(iCP).Data(25, 0, 0)
 						End If
 
 						iNewPct = 0
