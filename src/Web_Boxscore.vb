@@ -68,7 +68,7 @@ Module Web_Boxscore
         Column_Header_Box("middletitle", "", mWebSR)
         Team_Name = ""
         ' A game park above 0 overrides the home team's (Team 1) own park.
-        If glScheduleDB(glGA(glData.RTSGame).id).GamePark > 0 Then Team_Name = "at " & Trim(CStr(glParkDB(glScheduleDB(glGA(glData.RTSGame).id).GamePark).PName(0))) Else Team_Name = "at " & Trim(glParkDB(glTeamsDB(glGA(glData.RTSGame).Team(1).id).Park).PName(0))
+        If glScheduleDB(glGA(glData.RTSGame).id).GamePark > 0 Then Team_Name = "at " & Trim(glParkDB(glScheduleDB(glGA(glData.RTSGame).id).GamePark).PName(0)) Else Team_Name = "at " & Trim(glParkDB(glTeamsDB(glGA(glData.RTSGame).Team(1).id).Park).PName(0))
         mWebSR.Write("<p " & fClassName("title") & ">" & Team_Name & "</p>")
         Div_Footer_Box(mWebSR)
         Column_Header_Box("righttitle-box", "", mWebSR)
@@ -124,11 +124,11 @@ Module Web_Boxscore
         Dim b As Integer
         a = CInt(glSeriesR(40, 0))
         ' A team year of 3000 puts "_AF_" in place of the year.
-        If glTeamsDB(glScheduleDB(a).Team(1)).Year = 3000 Then TmpS = LCase(Replace(Trim(glYear), " ", "_")) & "_AF_" & Trim(glTeamsDB(glScheduleDB(a).Team(1)).sName) Else TmpS = LCase(Replace(Trim(glYear), " ", "_")) & "_" & CStr(Format(glTeamsDB(glScheduleDB(a).Team(1)).Year)) & "_" & Trim(glTeamsDB(glScheduleDB(a).Team(1)).sName)
-        TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & CStr(Format(glScheduleDB(a).Year)), 4)
-        TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & CStr(Format(glScheduleDB(a).Month)), 2)
+        If glTeamsDB(glScheduleDB(a).Team(1)).Year = 3000 Then TmpS = LCase(Replace(Trim(glYear), " ", "_")) & "_AF_" & Trim(glTeamsDB(glScheduleDB(a).Team(1)).sName) Else TmpS = LCase(Replace(Trim(glYear), " ", "_")) & "_" & Format(glTeamsDB(glScheduleDB(a).Team(1)).Year) & "_" & Trim(glTeamsDB(glScheduleDB(a).Team(1)).sName)
+        TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & Format(glScheduleDB(a).Year), 4)
+        TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & Format(glScheduleDB(a).Month), 2)
         b = glScheduleDB(a).Day
-        TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & CStr(Format(b)), 2) & "_s"
+        TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & Format(b), 2) & "_s"
 
         Return TmpS
     End Function
@@ -640,13 +640,13 @@ Module Web_Boxscore
             If glTeamsDB(glScheduleDB(sGA).Team(1)).Year = 3000 Then
                 TmpS = LCase(Replace(Trim(glYear), " ", "_")) & "_AF_" & Trim(glTeamsDB(glScheduleDB(sGA).Team(1)).sName)
             Else
-                TmpS = LCase(Replace(Trim(glYear), " ", "_")) & "_" & CStr(Format(glTeamsDB(glScheduleDB(sGA).Team(1)).Year)) & "_" & Trim(glTeamsDB(glScheduleDB(sGA).Team(1)).sName)
+                TmpS = LCase(Replace(Trim(glYear), " ", "_")) & "_" & Format(glTeamsDB(glScheduleDB(sGA).Team(1)).Year) & "_" & Trim(glTeamsDB(glScheduleDB(sGA).Team(1)).sName)
             End If
             ' The year is zero-padded to 4 digits, and the month and day below to 2. For example,
             ' April becomes "04".
-            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & CStr(Format(glScheduleDB(sGA).Year)), 4)
-            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & CStr(Format(glScheduleDB(sGA).Month)), 2)
-            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & CStr(Format(glScheduleDB(sGA).Day)), 2)
+            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & Format(glScheduleDB(sGA).Year), 4)
+            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & Format(glScheduleDB(sGA).Month), 2)
+            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & Format(glScheduleDB(sGA).Day), 2)
             ' The scan walks back from this game and counts games on the same month and day with
             ' the same home team. It stops at the first game on a different day, which assumes the
             ' schedule is ordered by date. A doubleheader's games get suffixes 1 and 2.
@@ -662,11 +662,11 @@ Module Web_Boxscore
             If glTeamsDB(glGA(glData.RTSGame).Team(1).id).Year = 3000 Then
                 TmpS = LCase(Replace(Trim(glYear), " ", "_")) & "_AF_" & Trim(glTeamsDB(glGA(glData.RTSGame).Team(1).id).sName)
             Else
-                TmpS = LCase(Replace(Trim(glYear), " ", "_")) & "_" & CStr(Format(glTeamsDB(glGA(glData.RTSGame).Team(1).id).Year)) & "_" & Trim(glTeamsDB(glGA(glData.RTSGame).Team(1).id).sName)
+                TmpS = LCase(Replace(Trim(glYear), " ", "_")) & "_" & Format(glTeamsDB(glGA(glData.RTSGame).Team(1).id).Year) & "_" & Trim(glTeamsDB(glGA(glData.RTSGame).Team(1).id).sName)
             End If
-            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & CStr(Format(glScheduleDB(glGA(glData.RTSGame).id).Year)), 4)
-            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & CStr(Format(glScheduleDB(glGA(glData.RTSGame).id).Month)), 2)
-            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & CStr(Format(glScheduleDB(glGA(glData.RTSGame).id).Day)), 2)
+            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & Format(glScheduleDB(glGA(glData.RTSGame).id).Year), 4)
+            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & Format(glScheduleDB(glGA(glData.RTSGame).id).Month), 2)
+            TmpS = TmpS & Microsoft.VisualBasic.Right("0000" & Format(glScheduleDB(glGA(glData.RTSGame).id).Day), 2)
             For X = glGA(glData.RTSGame).id To 1 Step -1
                 If glScheduleDB(X).Month = glScheduleDB(glGA(glData.RTSGame).id).Month Then
                     If glScheduleDB(X).Day = glScheduleDB(glGA(glData.RTSGame).id).Day Then
