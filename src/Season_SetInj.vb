@@ -37,7 +37,7 @@ Module Season_SetInj
         mCount = glTransactionsDB.Count - 1
 
         ' Indexed by team number directly, so slot 0 stays unused.
-        ReDim mTeamG(CInt(glTeamsDB.Count - 1))
+        ReDim mTeamG(glTeamsDB.Count - 1)
 
          ' These are the ones that are active in our db but not at the beginning of the season
         For z = 1 To glBattersDB.Count - 1
@@ -115,8 +115,8 @@ Module Season_SetInj
             mTeamG(glScheduleDB(z).Team(0)) = mTeamG(glScheduleDB(z).Team(0)) + 1
             mTeamG(glScheduleDB(z).Team(1)) = mTeamG(glScheduleDB(z).Team(1)) + 1
 
-            mTeamString = "*" & Trim(CStr(glTeamsDB(glScheduleDB(z).Team(0)).Name))
-            mTeamString = mTeamString & "*" & Trim(CStr(glTeamsDB(glScheduleDB(z).Team(1)).Name))
+            mTeamString = "*" & Trim(glTeamsDB(glScheduleDB(z).Team(0)).Name)
+            mTeamString = mTeamString & "*" & Trim(glTeamsDB(glScheduleDB(z).Team(1)).Name)
 
             ' Must follow the counters and team string above. It writes this game's state using
             ' Active as left by today's trades and transactions.
@@ -457,7 +457,7 @@ Module Season_SetInj
         'Team Batters
         For z = 1 To glBattersDB.Count - 1
             If glBattersDB(z).Team > 0 Then
-                zString = Trim(CStr(glTeamsDB(glBattersDB(z).Team).Name))
+                zString = Trim(glTeamsDB(glBattersDB(z).Team).Name)
 
                 If InStr(mTeamString & "*", "*" & zString & "*") Then
                     If glBattersDB(z).UIDS = "alexado01" Then
@@ -491,7 +491,7 @@ Module Season_SetInj
         'Team Pitchers
         For z = 1 To glPitchersDB.Count - 1
             If glPitchersDB(z).Team > 0 Then
-                zString = Trim(CStr(glTeamsDB(glPitchersDB(z).Team).Name))
+                zString = Trim(glTeamsDB(glPitchersDB(z).Team).Name)
 
                 If InStr(mTeamString & "*", "*" & zString & "*") Then
 
@@ -525,7 +525,7 @@ Module Season_SetInj
         'Team Batters
         For z = 1 To glBattersDB.Count - 1
             If glBattersDB(z).Team > 0 Then
-                zString = Trim(CStr(glTeamsDB(glBattersDB(z).Team).Name))
+                zString = Trim(glTeamsDB(glBattersDB(z).Team).Name)
 
                 If InStr(mTeamString, "*" & zString) Then
 
@@ -554,7 +554,7 @@ Module Season_SetInj
         'Team Pitchers
         For z = 1 To glPitchersDB.Count - 1
             If glPitchersDB(z).Team > 0 Then
-                zString = Trim(CStr(glTeamsDB(glPitchersDB(z).Team).Name))
+                zString = Trim(glTeamsDB(glPitchersDB(z).Team).Name)
 
                 If InStr(mTeamString, "*" & zString) Then
 
