@@ -31,7 +31,7 @@ Module Roster25_Injury
                     If .Profile.INJ(1, 0) < 1 Then
                         ' Inside this test the assigned expression is always True. Players not
                         ' marked for game 1 are made active, and players marked for it are cleared.
-                        glBattersDB(i).ODR = CBool((.Profile.INJ(1, 0) < 1))
+                        glBattersDB(i).ODR = .Profile.INJ(1, 0) < 1
                     Else
                         glBattersDB(i).ODR = False
                     End If
@@ -42,7 +42,7 @@ Module Roster25_Injury
             With glPitchersDB(i)
                 If .Team = tID Then
                     If .Profile.INJ(1, 0) < 1 Then
-                        glPitchersDB(i).ODR = CBool((.Profile.INJ(1, 0) < 1))
+                        glPitchersDB(i).ODR = .Profile.INJ(1, 0) < 1
                     Else
                         glPitchersDB(i).ODR = False
                     End If
@@ -244,7 +244,7 @@ Module Roster25_Injury
                 glPitchersDB(p).InjAdj -= 1
                 Dim b As Object
                 b = GetPitcherBatID(p, t1)
-                glBattersDB(b).Profile.INJ(Game + CInt(count), 0) = 3
+                glBattersDB(b).Profile.INJ(Game + count, 0) = 3
                 glBattersDB(b).InjAdj -= 1
             Next
         End If
@@ -577,9 +577,9 @@ Module Roster25_Injury
     Function fISCloser(ByVal iP As Integer) As Boolean
         If glPitchersDB(iP).Team > 0 Then
             If glTeamsDB(glPitchersDB(iP).Team).Profile.UseProfile = True Then
-                Return CBool((glPitchersDB(iP).Profile.Closer > 0))
+                Return glPitchersDB(iP).Profile.Closer > 0
             Else
-                Return CBool((glPitchersDB(iP).Closer))
+                Return glPitchersDB(iP).Closer
             End If
         Else
             Return False
