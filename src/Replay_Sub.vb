@@ -169,7 +169,7 @@ Module Test_Output
 
             ' The pitcher value is divided by 1000 before formatting. For example, 315 prints as
             ' ".315" because "#.000" drops the leading zero.
-            sOutput = sOutput + " wOBA=" + Format((CSng(Skill) / CSng(1000)), "#.000")
+            sOutput = sOutput + " wOBA=" + Format((Skill / 1000), "#.000")
 
             '/2/
 
