@@ -1072,7 +1072,7 @@ Module m_Startup_InitialLoad
     Sub ExportForStarts(ByVal sYear As String)
 
         For i = 0 To 0
-            m_Def_Globals.glYear = CInt(m_Def_Globals.glData.Year)
+            m_Def_Globals.glYear = m_Def_Globals.glData.Year
             Dim sDir As String = Library_AllProjects.glUserPath & "seasons\" & Trim(m_Def_Globals.glYear) & "\"
             LSBinary(m_Def_Globals.glBattersDB, sDir & "Batters.re4", True)
 
