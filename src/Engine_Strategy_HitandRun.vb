@@ -134,7 +134,7 @@ Module Engine_Strategy_HitandRun
                         glGame(glData.RTSGame).ThisPBP.Out(2) = 1
                         glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 5
                         AdvanceRunnersChartBook(1)
-                        glGame(glData.RTSGame).ThisPBP.Result = 6
+                        glGame(glData.RTSGame).ThisPBP.Result = PBPType.GO
                     Else
                         ShowChartBook("HitandRun", sKey & "ForceNH", False, False)
                         glGame(glData.RTSGame).ThisPBP.BaseResult(0) = 5
