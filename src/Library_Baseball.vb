@@ -962,6 +962,17 @@ Module Library_Baseball
 
     End Function
     ''' <summary>
+    ''' The first batter card (glBattersDB, from index 1) that has this UID, or 0 when none has it.
+    ''' glUIDDB's BatID is not one: it indexes the season stats (glPStatsB).
+    ''' </summary>
+    Public Function fFindBatterByUID(ByVal iUID As Integer) As Integer
+        For k As Integer = 1 To glBattersDB.Count - 1
+            If glBattersDB(k).UID = iUID Then Return k
+        Next
+        Return 0
+    End Function
+
+    ''' <summary>
     ''' Returns 0 when the current lineup slot is empty, instead of reading BatStats(0).
     ''' </summary>
     Public Function fGetBatterID() As Integer

@@ -305,14 +305,15 @@ Module Print_PlayerP
             For x = 1 To UBound(mSort)
                 mThisRow = mThisRow + 1
                 uid = glPTStatsB(mSort(x)).Data(1, 0, 0)
-                ' If no slot matches this team, BatID supplies Bats and Age.
+                ' If no slot matches this team, the first batter card with this UID supplies Bats
+                ' and Age.
                 t2 = 0
                 For x2 = 0 To 5
                     If glUIDDB(uid).ReverseID_BT(x2) > 0 Then
                         If glUIDDB(uid).ReverseID_BT(x2) = glData.Team Then t2 = glUIDDB(uid).ReverseID_BID(x2)
                     End If
                 Next x2
-                If t2 = 0 Then t2 = glUIDDB(uid).BatID
+                If t2 = 0 Then t2 = fFindBatterByUID(uid)
 
                 s = Trim(glUIDDB(glPTStatsB(mSort(x)).Data(1, 0, 0)).sName) & ", " & Trim(glUIDDB(glPTStatsB(mSort(x)).Data(1, 0, 0)).cName)
                 PrintText(e, s, mLMargin, mTMargin + mRowH * mThisRow, False, False, False, mFont, mRowH)

@@ -203,7 +203,8 @@ Module Print_Team
                 bP = 0
                 Team = glPTStatsB(X).Data(1, 0, 0)
                 ' Finds the batter record this player has on this team through up to six reverse
-                ' links. The last match wins. If none matches, BatID is used.
+                ' links. The last match wins. If none matches, the first batter card with this UID
+                ' is used.
                 For i = 0 To 5
                     If glUIDDB(Team).ReverseID_BT(i) > 0 Then
                         If glUIDDB(Team).ReverseID_BT(i) = glData.Team Then bP = glUIDDB(Team).ReverseID_BID(i)
@@ -212,7 +213,7 @@ Module Print_Team
 
                 If GStats = True Then
                     If glPTStatsB(X).Data(2, 0, 0) = glData.Team Then
-                        If bP = 0 Then bP = glUIDDB(Team).BatID
+                        If bP = 0 Then bP = fFindBatterByUID(Team)
                         ' Drops players whose only fielding games are at position 1.
                         If fNotPitcher_T(bP) = True Then
                             ReDim Preserve mSort(UBound(mSort) + 1)
@@ -358,7 +359,7 @@ Module Print_Team
                         End If
                     End If
                 Next i
-                If PR = 0 Then PR = glUIDDB(Tm).BatID
+                If PR = 0 Then PR = fFindBatterByUID(Tm)
                 sD = Trim(glUIDDB(glPTStatsB(mSort(X)).Data(1, 0, 0)).sName) & ", " & Trim(glUIDDB(glPTStatsB(mSort(X)).Data(1, 0, 0)).cName)
                 PrintText(e, sD, mLMargin, mTMargin + (mRowH * mThisRow), False, False, False, mFont, mRowH)
                 For B = 1 To UBound(aHead) + 1
