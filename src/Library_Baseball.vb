@@ -973,6 +973,16 @@ Module Library_Baseball
     End Function
 
     ''' <summary>
+    ''' The first pitcher card (glPitchersDB, from index 1) that has this UID, or 0 when none has it.
+    ''' </summary>
+    Public Function fFindPitcherByUID(ByVal iUID As Integer) As Integer
+        For k As Integer = 1 To glPitchersDB.Count - 1
+            If glPitchersDB(k).UID = iUID Then Return k
+        Next
+        Return 0
+    End Function
+
+    ''' <summary>
     ''' Returns 0 when the current lineup slot is empty, instead of reading BatStats(0).
     ''' </summary>
     Public Function fGetBatterID() As Integer

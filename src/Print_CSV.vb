@@ -306,14 +306,7 @@ Module Print_CSV
                             End If
                         Next
 
-                        If batid = 0 Then
-                            For k = 1 To glBattersDB.Count - 1
-                                If glBattersDB(k).UID = id Then
-                                    batid = k
-                                    Exit For
-                                End If
-                            Next
-                        End If
+                        If batid = 0 Then batid = fFindBatterByUID(id)
 
                         n1 = n1 & tname
                         ' Data rows 3 to 29 map to the 27 Rep columns G through SB%. 15 to 17 and
@@ -427,14 +420,7 @@ Module Print_CSV
 
                         ' With no match, the first batter with this UID is used. The scan starts
                         ' at 1, so it never chooses index 0.
-                        If batid = 0 Then
-                            For k = 1 To glBattersDB.Count - 1
-                                If glBattersDB(k).UID = id Then
-                                    batid = k
-                                    Exit For
-                                End If
-                            Next
-                        End If
+                        If batid = 0 Then batid = fFindBatterByUID(id)
 
 
                         For k = 1 To 25
@@ -599,14 +585,7 @@ Module Print_CSV
                             End If
                         Next
 
-                        If batid = 0 Then
-                            For k = 1 To glPitchersDB.Count - 1
-                                If glPitchersDB(k).UID = id Then
-                                    batid = k
-                                    Exit For
-                                End If
-                            Next
-                        End If
+                        If batid = 0 Then batid = fFindPitcherByUID(id)
 
                         n1 = n1 & tname
 
@@ -702,14 +681,7 @@ Module Print_CSV
                             End If
                         Next
 
-                        If batid = 0 Then
-                            For k = 1 To glPitchersDB.Count - 1
-                                If glPitchersDB(k).UID = id Then
-                                    batid = k
-                                    Exit For
-                                End If
-                            Next
-                        End If
+                        If batid = 0 Then batid = fFindPitcherByUID(id)
 
 
                         For k = 3 To 28
@@ -888,14 +860,7 @@ Module Print_CSV
                                 batid = glUIDDB(id).ReverseID_BID(k)
                             End If
                         Next
-                        If batid = 0 Then
-                            For k = 1 To glBattersDB.Count - 1
-                                If glBattersDB(k).UID = id Then
-                                    batid = k
-                                    Exit For
-                                End If
-                            Next
-                        End If
+                        If batid = 0 Then batid = fFindBatterByUID(id)
 
 
                         n1 = n1 & tname & "," & fGetFieldPosShort(pos, False)
@@ -1004,14 +969,7 @@ Module Print_CSV
                             End If
                         Next
 
-                        If batid = 0 Then
-                            For k = 1 To glBattersDB.Count - 1
-                                If glBattersDB(k).UID = id Then
-                                    batid = k
-                                    Exit For
-                                End If
-                            Next
-                        End If
+                        If batid = 0 Then batid = fFindBatterByUID(id)
 
 
 
