@@ -152,7 +152,6 @@ ExitRoutine:
         ' The result is a negated pitch roster index. 0 means no change.
         RetP = 0
 
-        If glTeamsDB(glGA(glData.RTSGame).Team(1 - iT).id).Profile.UseProfile Then GoTo ExitRoutine
         If fIsCloserInGame() Then GoTo ExitRoutine
         ' Example: with NoInns = 9 and iInnAdd = 0, innings 1 to 6 return 0.
         If glGA(glData.RTSGame).inn_2020 + iInnAdd < glGA(glData.RTSGame).NoInns - 2 Then GoTo ExitRoutine
