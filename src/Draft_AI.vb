@@ -612,9 +612,9 @@ Module Draft_AI
         If glDraft.LastPicked = 0 Then
             Dim fAIBodies As Single
             Dim i As Integer
-            ' Pinch-hit target: games / 5 * 4.1, which is 132.84 for 162 games, plus 4.25 for DH
+            ' Pinch-hit target per game: 8 lineup spots at 4.1 PA each, 32.8, plus 4.25 for DH
             ' teams. It is compared with the team's Real_S(18) total per game.
-            fAIBodies = glDraft.AI_Games / 5 * 4.1
+            fAIBodies = 8 * 4.1
 
             If isDHTeam Then fAIBodies = fAIBodies + 4.25
             Dim fTot As Single
