@@ -392,8 +392,8 @@ Module File_LoadSave
         Dim sSteal As c_Steal = New c_Steal
         For i As Integer = 0 To 3
             sSteal.BlockSteal(i) = glGame(glData.RTSGame).Steal.BlockSteal(i)
-            sSteal.CanManualSteal(i) = glGame(glData.RTSGame).Steal.BlockSteal(i)
-            sSteal.IsStealing(i) = glGame(glData.RTSGame).Steal.BlockSteal(i)
+            sSteal.CanManualSteal(i) = glGame(glData.RTSGame).Steal.CanManualSteal(i)
+            sSteal.IsStealing(i) = glGame(glData.RTSGame).Steal.IsStealing(i)
             sSteal.StealCode(i) = glGame(glData.RTSGame).Steal.StealCode(i)
         Next
         sSteal.CanCancel1st = glGame(glData.RTSGame).Steal.CanCancel1st
@@ -404,8 +404,8 @@ Module File_LoadSave
         With glGame(glData.RTSGame).Steal
             For i As Integer = 0 To 3
                 .BlockSteal(i) = sSteal.BlockSteal(i)
-                .CanManualSteal(i) = sSteal.BlockSteal(i)
-                .IsStealing(i) = sSteal.BlockSteal(i)
+                .CanManualSteal(i) = sSteal.CanManualSteal(i)
+                .IsStealing(i) = sSteal.IsStealing(i)
                 .StealCode(i) = sSteal.StealCode(i)
             Next
             .CanCancel1st = sSteal.CanCancel1st
