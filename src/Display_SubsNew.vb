@@ -29,14 +29,15 @@ Module Display_SubsNew
         If PitcherOK = False Then Exit Sub
 
         If Slot <> glSub.PitcherSlot Then
-            If glGA(glData.RTSGame).Team(bat).DH = 0 Then
+            If glGA(glData.RTSGame).Team(bat).DH = 0 Or glSub.DHOff Then
                 glSub.Field(glSub.PitcherSlot) = 0
                 glSub.PitcherSlot = Slot
                 glSub.Field(Slot) = 1
             Else
                 ' Moving the pitcher into the batting order ends the DH. The DH (position 10)
-                ' takes over whatever position the new pitcher's slot held.
-                glGA(glData.RTSGame).Team(bat).DH = 0
+                ' takes over whatever position the new pitcher's slot held. Only the working copy
+                ' drops the DH here; MakeNewSubs ends it in the game on Confirm.
+                glSub.DHOff = True
                 Dim HoldPos As Integer = glSub.Field(Slot)
                 For i = 1 To 9
                     If glSub.Field(i) = 10 Then glSub.Field(i) = HoldPos

@@ -165,6 +165,7 @@ Module Engine_Subs_New
 
         ' PitcherSlot must be set before MakeActualSubs applies the records for fT.
         glGame(glData.RTSGame).Team(fT).PitcherSlot = glSub.PitcherSlot
+        If glSub.DHOff Then glGA(glData.RTSGame).Team(fT).DH = 0
 
         MakeActualSubs(fT)
 

@@ -5,6 +5,7 @@ Public Class c_Sub
     Public Bat As Boolean
     Public ShowLineup As Boolean = False
     Public NeedDHSwitch As Boolean = False
+    Public DHOff As Boolean = False
     ''' <summary>
     ''' Lineup and Field each hold ten slots, indices 0 through 9.
     ''' </summary>
