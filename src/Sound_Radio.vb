@@ -896,7 +896,7 @@ Skip:
             glSound.RadioHighlight += "015" + Format(404)
         End If
         If glGame(glData.RTSGame).pitch.Radio_Error > 1 Then
-            glSound.RadioHighlight += "015" + Format(730 + cnt)
+            glSound.RadioHighlight += "015" + Format(730 + glGame(glData.RTSGame).pitch.Radio_Error)
         End If
 
 
