@@ -89,8 +89,8 @@ Module E_Mail
 		msg.Body = ""
 		msg.IsBodyHtml = True
 		Using smtp As New SmtpClient()
-		smtp.Host = "pop.mail.yahoo.com"
-		smtp.Port = 465
+		smtp.Host = "smtp.mail.yahoo.com"
+		smtp.Port = 587
 		smtp.EnableSsl = True
 		smtp.UseDefaultCredentials = False
 		smtp.Credentials = New System.Net.NetworkCredential("league.sender@mail.example", "YOUR_SMTP_PASSWORD")
