@@ -118,6 +118,7 @@ Module Print_PlayerB
                     For a = 1 To 30
                         mStatsP(a) = bbtDB.Stats.Real_T(a)
                     Next a
+                    mThisRow = mThisRow + 1
                     PrintPlayerRealStatsB(e)
                 Next iRow
             End If
@@ -145,6 +146,7 @@ Module Print_PlayerB
                         Exit For
                     End If
                 Next iRow
+                mThisRow = mThisRow + 1
                 PrintPlayerRealStatsB(e)
             End If
             mThisRow = mThisRow + 2
