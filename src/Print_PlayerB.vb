@@ -22,6 +22,11 @@ Module Print_PlayerB
     Dim mLMargin, mTMargin As Integer
     Dim mSort() As Integer, mStatsP() As Single
 
+    ''' <summary>
+    ''' The split row the next page starts at; 0 until the first page runs out of rows.
+    ''' </summary>
+    Dim mNextR As Integer
+
 
     Public Class c_PrintPlayerB
         Inherits PrintDocument
@@ -29,6 +34,7 @@ Module Print_PlayerB
         Private Sub PrintPlayerB_BeginPrint(sender As Object, e As PrintEventArgs) Handles MyBase.BeginPrint
             Dim ps = Me.PrinterSettings
             ps.PrinterName = glUserOptions.DefaultPrinter 'primary printer
+            mNextR = 0
         End Sub
 
         Private Sub PrintPlayerB_PrintPage(sender As Object, e As PrintPageEventArgs) Handles MyBase.PrintPage
@@ -64,7 +70,7 @@ Module Print_PlayerB
             ' 60 rows per page, kept as Single so row positions carry no rounding.
             mRowH = mHeight / 60
             mThisRow = 0
-            ' Everything is drawn on this one page; HasMorePages is never set.
+            ' Split rows that do not fit on this page go on a further one (mNextR).
             ShowPlayerB(e)
         End Sub
 
@@ -80,6 +86,8 @@ Module Print_PlayerB
 
             Dim i, x, Rows As Integer
 
+            ' Season lines print on the first page only; further pages carry on with the splits.
+            If mNextR > 0 Then GoTo Splits
             ' Counts how many of the six team slots hold a team.
             For x = 0 To 5
                 If glUIDDB(glData.PID).TeamBT(x) > 0 Then i = i + 1
@@ -169,13 +177,17 @@ Module Print_PlayerB
                 PrintPlayerReplayStatsB(e)
             Next g
 
+Splits:
             ' Split rows run in order: 0-5 months, 6-7 starter or substitute, 8-9 win or loss,
             ' 10-18 lineup spot, then opponents from 19, then ballparks. A heading prints where
             ' each group starts.
             GetBatterSplits()
             Dim iCol As Integer = 0, r As Integer
             Dim mSplit As String
-            For r = 0 To glSplits.Count - 1
+            For r = mNextR To glSplits.Count - 1
+                ' A heading and a row take at most three rows and row 59 is the last; a further page
+                ' starts with a heading.
+                If r > mNextR And mThisRow > 56 Then mNextR = r : e.HasMorePages = True : Exit Sub
                 mSplit = ""
                 Select Case r
                     Case 0
@@ -191,7 +203,7 @@ Module Print_PlayerB
                     Case 19 + glTeamsDB.Count - 1
                         mSplit = "Ballpark"
                 End Select
-                If mSplit <> "" Then
+                If mSplit <> "" Or r = mNextR Then
                     mThisRow = mThisRow + 2
                     PrintText(e, mSplit, mLMargin, mTMargin + (mRowH * mThisRow), True, False, False, mFont + 2, mRowH)
                     PrintPlayerStatsHeader(e, 1)
