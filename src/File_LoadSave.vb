@@ -391,17 +391,17 @@ Module File_LoadSave
         'West Coast Tracker......
         Dim sSteal As c_Steal = New c_Steal
         For i As Integer = 0 To 3
-            sSteal.BlockSteal(i) = glGame(glData.RTSGame).Steal.BlockSteal(i)
-            sSteal.CanManualSteal(i) = glGame(glData.RTSGame).Steal.CanManualSteal(i)
-            sSteal.IsStealing(i) = glGame(glData.RTSGame).Steal.IsStealing(i)
-            sSteal.StealCode(i) = glGame(glData.RTSGame).Steal.StealCode(i)
+            sSteal.BlockSteal(i) = glGame(RTS).Steal.BlockSteal(i)
+            sSteal.CanManualSteal(i) = glGame(RTS).Steal.CanManualSteal(i)
+            sSteal.IsStealing(i) = glGame(RTS).Steal.IsStealing(i)
+            sSteal.StealCode(i) = glGame(RTS).Steal.StealCode(i)
         Next
-        sSteal.CanCancel1st = glGame(glData.RTSGame).Steal.CanCancel1st
-        sSteal.JumpBase = glGame(glData.RTSGame).Steal.JumpBase
-        sSteal.StealBase = glGame(glData.RTSGame).Steal.StealBase
+        sSteal.CanCancel1st = glGame(RTS).Steal.CanCancel1st
+        sSteal.JumpBase = glGame(RTS).Steal.JumpBase
+        sSteal.StealBase = glGame(RTS).Steal.StealBase
 
-        glGame(glData.RTSGame).Steal = New c_Steal
-        With glGame(glData.RTSGame).Steal
+        glGame(RTS).Steal = New c_Steal
+        With glGame(RTS).Steal
             For i As Integer = 0 To 3
                 .BlockSteal(i) = sSteal.BlockSteal(i)
                 .CanManualSteal(i) = sSteal.CanManualSteal(i)
@@ -415,8 +415,8 @@ Module File_LoadSave
 
         '###########################################################################################
         'Also, holding on to pitcherx
-        glGame(glData.RTSGame).pitch.AminStarted = False
-        If glSeasonOptions.Undo Then glGame(glData.RTSGame).Input = False
+        glGame(RTS).pitch.AminStarted = False
+        If glSeasonOptions.Undo Then glGame(RTS).Input = False
 
     End Sub
 
