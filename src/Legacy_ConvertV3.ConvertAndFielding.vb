@@ -395,6 +395,11 @@ Partial Module Legacy_ConvertV3
                 ' 9, fields 11 to 20 are positions 1 to 10, and field 21 is the batter WAR.
                 If bat.UIDS = temp(0) Then
 
+                    ' Slot 0 is summed below, so it is cleared first.
+                    bat.Stats.FieldG(0) = 0
+                    For j = 0 To 2
+                        bat.Stats.LineupG(0, j) = 0 : bat.Stats.LineupG_S(0, j) = 0 : bat.Stats.Lineup(0, j) = 0
+                    Next
                     For j = 1 To 10
                         bat.Stats.FieldG(j) = Val(temp(10 + j))
                         bat.Stats.FieldG(0) += Val(temp(10 + j))

@@ -25,8 +25,12 @@ Partial Module Legacy_ConvertV3
 
                     With glBattersDB(i)
                         If .UIDS = strData(0) Then
-                            ' Slots 1-9 are assigned but slot 0 is added to, so slot 0 must start
-                            ' at zero to end up as the sum of slots 1 to 9.
+                            ' Slots 1-9 are assigned but slot 0 is added to, so slot 0 is cleared
+                            ' first to end up as the sum of slots 1 to 9.
+                            .Stats.FieldG(0) = 0
+                            For i2 As Integer = 0 To 2
+                                .Stats.LineupG(0, i2) = 0 : .Stats.LineupG_S(0, i2) = 0 : .Stats.Lineup(0, i2) = 0
+                            Next
                             For i2 As Integer = 1 To 9
                                 .Stats.FieldG(i2) = CInt(Val(strData(9 + i2)))
                                 .Stats.FieldG(0) += Val(strData(9 + i2))
@@ -90,6 +94,10 @@ Partial Module Legacy_ConvertV3
 
                     With glBattersDB(i)
                         If .UIDS = strData(0) Then
+                            .Stats.FieldG(0) = 0
+                            For i2 As Integer = 0 To 2
+                                .Stats.LineupG(0, i2) = 0 : .Stats.LineupG_S(0, i2) = 0 : .Stats.Lineup(0, i2) = 0
+                            Next
                             For i2 As Integer = 1 To 9
                                 .Stats.FieldG(i2) = CInt(Val(strData(9 + i2)))
                                 .Stats.FieldG(0) += Val(strData(9 + i2))
