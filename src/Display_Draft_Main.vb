@@ -622,8 +622,10 @@ Module Display_Draft_Main
 
         ' if single player, remove unused side
         If glDraft.SinglePlayer = 1 Then
+            ' The picked record's UIDS finds the player's other records; a pitcher may have no batter record.
+            Dim sUIDS As String = If(mBatting, glBattersDB(glDraft.LastPicked).UIDS, glPitchersDB(glDraft.LastPicked).UIDS)
             For i As Integer = 1 To glBattersDB.Count - 1
-                If glBattersDB(i).UIDS = glBattersDB(pickB).UIDS Then
+                If glBattersDB(i).UIDS = sUIDS Then
                     If glBattersDB(i).Team = 0 Then
                         glBattersDB(i).Team = -1
                         If glBattersDB(i).CrossPitcher > 0 Then
@@ -631,6 +633,9 @@ Module Display_Draft_Main
                         End If
                     End If
                 End If
+            Next
+            For i As Integer = 1 To glPitchersDB.Count - 1
+                If glPitchersDB(i).UIDS = sUIDS And glPitchersDB(i).Team = 0 Then glPitchersDB(i).Team = -1
             Next
         End If
 
